@@ -1,0 +1,7 @@
+Module UpgradeSupport
+	
+	''' <summary>
+	''' One shared DAO engine, created when the module is first used.
+	''' </summary>
+	Friend DAODBEngine_definst As DAO.DBEngine = New DAO.DBEngineClass
+End Module

@@ -1,0 +1,62 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmPlanExport
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overloads Overrides Sub Dispose(ByVal Disposing As Boolean)
+        If Disposing Then
+            If Not components Is Nothing Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(Disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    Public ToolTip1 As System.Windows.Forms.ToolTip
+    Public cmdDialogOpen As System.Windows.Forms.OpenFileDialog
+    Public cmdDialogSave As System.Windows.Forms.SaveFileDialog
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(frmPlanExport))
+        Me.components = New System.ComponentModel.Container
+        Me.ToolTip1 = New System.Windows.Forms.ToolTip(components)
+        Me.cmdDialogOpen = New System.Windows.Forms.OpenFileDialog
+        Me.cmdDialogSave = New System.Windows.Forms.SaveFileDialog
+        Me.SuspendLayout()
+        '
+        'ToolTip1
+        '
+        Me.ToolTip1.Active = True
+        '
+        'frmPlanExport
+        '
+        Me.Text = "Plan Export"
+        Me.ClientSize = New System.Drawing.Size(408, 181)
+        Me.Location = New System.Drawing.Point(4, 23)
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.WindowsDefaultLocation
+        Me.Font = New System.Drawing.Font("Arial", 8!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.BackColor = System.Drawing.SystemColors.Control
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.Sizable
+        Me.ControlBox = True
+        Me.Enabled = True
+        Me.KeyPreview = False
+        Me.MaximizeBox = True
+        Me.MinimizeBox = True
+        Me.Cursor = System.Windows.Forms.Cursors.Default
+        Me.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.ShowInTaskbar = True
+        Me.HelpButton = False
+        Me.WindowState = System.Windows.Forms.FormWindowState.Normal
+        Me.Name = "frmPlanExport"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+    End Sub
+End Class
