@@ -1,0 +1,6 @@
+// Stand-in for the host API namespace ESRI.ArcGIS.DataSourcesFile.
+
+namespace ESRI.ArcGIS.DataSourcesFile
+{
+    public class ShapefileWorkspaceFactory { }
+}

@@ -1,0 +1,6 @@
+// Stand-in for the host API namespace ESRI.ArcGIS.Geoprocessor.
+
+namespace ESRI.ArcGIS.Geoprocessor
+{
+    public class Geoprocessor { }
+}
