@@ -1,8 +1,11 @@
-// Stand-in for the host API namespace ESRI.ArcGIS.Catalog.
-
+// Stand-in for the host API namespace ESRI.ArcGIS.Catalog (catalog objects and filters).
 namespace ESRI.ArcGIS.Catalog
 {
-    public class GxFilterShapefilesClass { }
-    public interface IGxObject { }
+    public interface IGxObject { string FullName { get; } }
+
     public interface IGxObjectFilter { }
+
+    public class GxFilterShapefilesClass : IGxObjectFilter
+    {
+    }
 }

@@ -1,6 +1,25 @@
-// Stand-in for the host API namespace ESRI.ArcGIS.GeoDatabaseUI.
+// Stand-in for the host API namespace ESRI.ArcGIS.GeoDatabaseUI (the table view).
+using ESRI.ArcGIS.esriSystem;
+using ESRI.ArcGIS.Geodatabase;
 
 namespace ESRI.ArcGIS.GeoDatabaseUI
 {
-    public interface ITableView2 { }
+    public interface ITableView2
+    {
+        ITable Table { get; set; }
+        void Show(int hWndParent, tagRECT rect, bool Visible);
+    }
+
+    public class TableView : ITableView2
+    {
+        public ITable Table { get; set; }
+        public tagRECT Rect { get; private set; }
+        public bool Visible { get; private set; }
+
+        public void Show(int hWndParent, tagRECT rect, bool Visible)
+        {
+            Rect = rect;
+            this.Visible = Visible;
+        }
+    }
 }

@@ -1,81 +1,484 @@
-// Stand-in for the host API namespace ESRI.ArcGIS.Geodatabase.
+// Stand-in for the host API namespace ESRI.ArcGIS.Geodatabase (workspaces, tables, feature classes, rows, cursors, filters).
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Runtime.CompilerServices;
+using ESRI.ArcGIS.Display;
+using ESRI.ArcGIS.esriSystem;
+using ESRI.ArcGIS.Geometry;
 
 namespace ESRI.ArcGIS.Geodatabase
 {
-    public class DataStatistics { }
-    public class EnumFeatureGeometry { }
-    public class EnumFeatureGeometryClass : EnumFeatureGeometry { }
-    public class FeatureClassName { }
-    public class FeatureDataConverter { }
-    public class Field { }
-    public class FieldChecker { }
-    public class FieldClass : Field { }
-    public class Fields { }
-    public class FieldsClass : Fields { }
-    public interface IClass { }
-    public interface IClassSchemaEdit { }
-    public interface ICursor { }
-    public interface IDataStatistics { }
-    public interface IDataset { }
-    public interface IDatasetName { }
-    public interface IEnumDatasetName { }
-    public interface IEnumFieldError { }
-    public interface IEnumGeometryBind { }
-    public interface IFeature { }
-    public interface IFeatureBuffer { }
-    public interface IFeatureClass { }
-    public interface IFeatureClassName { }
-    public interface IFeatureCursor { }
-    public interface IFeatureDataConverter { }
-    public interface IFeatureDraw { }
-    public interface IFeatureWorkspace { }
-    public interface IFeatureWorkspaceManage { }
-    public interface IField { }
-    public interface IFieldChecker { }
-    public interface IFieldEdit { }
-    public interface IFields { }
-    public interface IFieldsEdit { }
+    public enum esriDatasetType { esriDTFeatureClass = 5, esriDTTable = 10 }
+    public enum esriDrawStyle { esriDSNormal = 0, esriDSInvalid = 3 }
+    public enum esriFeatureType { esriFTSimple = 1 }
+    public enum esriFieldType
+    {
+        esriFieldTypeSmallInteger = 0, esriFieldTypeInteger = 1, esriFieldTypeSingle = 2, esriFieldTypeDouble = 3,
+        esriFieldTypeString = 4, esriFieldTypeDate = 5, esriFieldTypeOID = 6, esriFieldTypeGeometry = 7, esriFieldTypeBlob = 8
+    }
+    public enum esriJoinType { esriLeftInnerJoin = 0, esriLeftOuterJoin = 1 }
+    public enum esriRelCardinality { esriRelCardinalityOneToOne = 1, esriRelCardinalityOneToMany = 2 }
+    public enum esriSQLPrivilege { esriSelectPrivilege = 1, esriUpdatePrivilege = 2, esriInsertPrivilege = 4, esriDeletePrivilege = 8 }
+    public enum esriSelectionOption { esriSelectionOptionNormal = 1, esriSelectionOptionOnlyOne = 2, esriSelectionOptionEmpty = 3 }
+    public enum esriSelectionType { esriSelectionTypeIDSet = 1, esriSelectionTypeSnapshot = 2, esriSelectionTypeHybrid = 3 }
+    public enum esriSpatialRelEnum { esriSpatialRelUndefined = 0, esriSpatialRelIntersects = 1, esriSpatialRelContains = 7, esriSpatialRelWithin = 8 }
+
     public interface IGPMessages { }
-    public interface IGeoDataset { }
-    public interface IMemoryRelationshipClassFactory { }
-    public interface IObject { }
-    public interface IObjectClass { }
-    public interface IObjectClassDescription { }
-    public interface IQueryDef { }
-    public interface IQueryFilter { }
-    public interface IRelQueryTable { }
-    public interface IRelationshipClass { }
-    public interface IRow { }
-    public interface IRowBuffer { }
-    public interface ISQLPrivilege { }
     public interface ISchemaLock { }
-    public interface IScratchWorkspaceFactory { }
-    public interface IScratchWorkspaceFactory2 { }
-    public interface ISelectionSet { }
-    public interface ISpatialFilter { }
-    public interface ITable { }
-    public interface ITableName { }
-    public interface IWorkspace { }
-    public interface IWorkspace2 { }
-    public interface IWorkspaceEdit { }
-    public interface IWorkspaceFactory { }
-    public interface IWorkspaceName { }
-    public class MemoryRelationshipClassFactory { }
-    public class ObjectClassDescription { }
-    public class QueryFilter { }
+    public interface IRelationshipClass { }
+    public interface IEnumFieldError { }
+
+    public interface IField
+    {
+        string Name { get; }
+        string AliasName { get; }
+        esriFieldType Type { get; }
+        int Length { get; }
+    }
+
+    public interface IFieldEdit : IField
+    {
+        new string Name { get; set; }
+        new string AliasName { get; set; }
+        new esriFieldType Type { get; set; }
+        new int Length { get; set; }
+        string Name_2 { set; }
+        esriFieldType Type_2 { set; }
+    }
+
+    public class Field : IFieldEdit, IClone
+    {
+        private string m_alias;
+
+        public string Name { get; set; }
+        public esriFieldType Type { get; set; }
+        public int Length { get; set; }
+        public string Name_2 { set { Name = value; } }
+        public esriFieldType Type_2 { set { Type = value; } }
+
+        public string AliasName
+        {
+            get { return m_alias ?? Name; }
+            set { m_alias = value; }
+        }
+
+        public IClone Clone() { return new Field { Name = Name, m_alias = m_alias, Type = Type, Length = Length }; }
+    }
+
+    public class FieldClass : Field { }
+
+    public interface IFields
+    {
+        int FieldCount { get; }
+        [IndexerName("Field")] IField this[int Index] { get; }
+        int FindField(string Name);
+    }
+
+    public interface IFieldsEdit : IFields
+    {
+        new int FieldCount { get; set; }
+        [IndexerName("Field")] new IField this[int Index] { get; set; }
+        void AddField(IField Field);
+    }
+
+    public class Fields : IFieldsEdit, IClone
+    {
+        private readonly List<IField> m_fields = new List<IField>();
+
+        public int FieldCount
+        {
+            get { return m_fields.Count; }
+            set
+            {
+                while (m_fields.Count < value) m_fields.Add(null);
+                if (m_fields.Count > value) m_fields.RemoveRange(value, m_fields.Count - value);
+            }
+        }
+
+        [IndexerName("Field")]
+        public IField this[int Index]
+        {
+            get { return m_fields[Index]; }
+            set { m_fields[Index] = value; }
+        }
+
+        public void AddField(IField Field) { m_fields.Add(Field); }
+
+        public int FindField(string Name)
+        {
+            return m_fields.FindIndex(f => f != null && string.Equals(f.Name, Name, StringComparison.OrdinalIgnoreCase));
+        }
+
+        public IClone Clone()
+        {
+            var copy = new Fields();
+            foreach (IField f in m_fields)
+                copy.AddField(f is IClone c ? (IField)c.Clone() : f);
+            return copy;
+        }
+    }
+
+    public class FieldsClass : Fields { }
+
+    public interface IQueryFilter
+    {
+        string WhereClause { get; set; }
+        string SubFields { get; set; }
+        [IndexerName("OutputSpatialReference")] ISpatialReference this[string FieldName] { get; set; }
+        void AddField(string SubField);
+    }
+
+    public interface ISpatialFilter : IQueryFilter
+    {
+        IGeometry Geometry { get; set; }
+        string GeometryField { get; set; }
+        esriSpatialRelEnum SpatialRel { get; set; }
+    }
+
+    public class QueryFilter : IQueryFilter
+    {
+        private readonly Dictionary<string, ISpatialReference> m_outputSR = new Dictionary<string, ISpatialReference>(StringComparer.OrdinalIgnoreCase);
+
+        public string WhereClause { get; set; } = "";
+        public string SubFields { get; set; } = "*";
+
+        [IndexerName("OutputSpatialReference")]
+        public ISpatialReference this[string FieldName]
+        {
+            get { return m_outputSR.TryGetValue(FieldName, out var sr) ? sr : null; }
+            set { m_outputSR[FieldName] = value; }
+        }
+
+        public void AddField(string SubField)
+        {
+            SubFields = string.IsNullOrEmpty(SubFields) || SubFields == "*" ? SubField : SubFields + "," + SubField;
+        }
+    }
+
     public class QueryFilterClass : QueryFilter { }
-    public class SpatialFilter { }
+
+    public class SpatialFilter : QueryFilter, ISpatialFilter
+    {
+        public IGeometry Geometry { get; set; }
+        public string GeometryField { get; set; }
+        public esriSpatialRelEnum SpatialRel { get; set; }
+    }
+
     public class SpatialFilterClass : SpatialFilter { }
-    public class TableName { }
-    public class WorkspaceName { }
-    public enum esriDatasetType { esriDTTable }
-    public enum esriDrawStyle { esriDSInvalid }
-    public enum esriFeatureType { esriFTSimple }
-    public enum esriFieldType { esriFieldTypeBlob, esriFieldTypeGeometry, esriFieldTypeInteger, esriFieldTypeOID, esriFieldTypeString }
-    public enum esriJoinType { esriLeftInnerJoin }
-    public enum esriRelCardinality { esriRelCardinalityOneToMany }
-    public enum esriSQLPrivilege { esriDeletePrivilege, esriInsertPrivilege, esriSelectPrivilege, esriUpdatePrivilege }
-    public enum esriSelectionOption { esriSelectionOptionNormal }
-    public enum esriSelectionType { esriSelectionTypeIDSet }
-    public enum esriSpatialRelEnum { esriSpatialRelContains, esriSpatialRelIntersects, esriSpatialRelWithin }
+
+    public interface IRowBuffer
+    {
+        IFields Fields { get; }
+        [IndexerName("Value")] object this[int Index] { get; set; }
+    }
+
+    public interface IRow : IRowBuffer
+    {
+        void Store();
+        void Delete();
+    }
+
+    public interface IObject : IRow { }
+
+    public interface IFeature : IObject
+    {
+        IGeometry Shape { get; set; }
+        IGeometry ShapeCopy { get; }
+        IEnvelope Extent { get; }
+    }
+
+    public interface IFeatureBuffer : IRowBuffer
+    {
+        IGeometry Shape { get; set; }
+    }
+
+    public interface ICursor
+    {
+        IRow NextRow();
+        object InsertRow(IRowBuffer buffer);
+        void UpdateRow(IRow Row);
+        void DeleteRow();
+        void Flush();
+    }
+
+    public interface IFeatureCursor
+    {
+        IFeature NextFeature();
+        object InsertFeature(IFeatureBuffer buffer);
+        void UpdateFeature(IFeature Feature);
+        void Flush();
+    }
+
+    public interface IClass
+    {
+        IFields Fields { get; }
+        int FindField(string Name);
+        void AddField(IField Field);
+        UID CLSID { get; }
+        string OIDFieldName { get; }
+    }
+
+    public interface ITable : IClass
+    {
+        ICursor Search(IQueryFilter QueryFilter, bool Recycling);
+        ICursor Update(IQueryFilter QueryFilter, bool Recycling);
+        ICursor Insert(bool useBuffering);
+        IRow CreateRow();
+        IRowBuffer CreateRowBuffer();
+        void DeleteSearchedRows(IQueryFilter QueryFilter);
+        int RowCount(IQueryFilter QueryFilter);
+    }
+
+    public interface IObjectClass : IClass
+    {
+        string AliasName { get; }
+    }
+
+    public interface IFeatureClass : IObjectClass
+    {
+        esriGeometryType ShapeType { get; }
+        IFeatureCursor Search(IQueryFilter filter, bool Recycling);
+        IFeatureCursor Update(IQueryFilter filter, bool Recycling);
+        IFeatureCursor Insert(bool useBuffering);
+        IFeature CreateFeature();
+        IFeatureBuffer CreateFeatureBuffer();
+        int FeatureCount(IQueryFilter QueryFilter);
+    }
+
+    public interface IClassSchemaEdit
+    {
+        void AlterAliasName(string Name);
+        void AlterModelName(string Name);
+        void AlterClassExtensionCLSID(IUID ClassExtensionCLSID, object classExtensionProperties);
+    }
+
+    public interface IGeoDataset
+    {
+        ISpatialReference SpatialReference { get; }
+    }
+
+    public interface IDataset
+    {
+        string Name { get; }
+        IName FullName { get; }
+        IWorkspace Workspace { get; }
+        bool CanDelete();
+        void Delete();
+    }
+
+    public interface ISelectionSet
+    {
+        int Count { get; }
+        void Search(IQueryFilter QueryFilter, bool Recycling, ref ICursor Cursor);
+    }
+
+    public interface IQueryDef
+    {
+        string Tables { get; set; }
+        string SubFields { get; set; }
+        string WhereClause { get; set; }
+        ICursor Evaluate();
+    }
+
+    public interface IRelQueryTable
+    {
+        ITable SourceTable { get; }
+        IRelationshipClass RelationshipClass { get; }
+    }
+
+    public interface IMemoryRelationshipClassFactory
+    {
+        IRelationshipClass Open(string Name, ITable OriginClass, string OriginPrimaryKey, ITable DestinationClass,
+            string OriginForeignKey, string ForwardPathLabel, string BackwardPathLabel, esriRelCardinality Cardinality);
+    }
+
+    public class MemoryRelationshipClassFactory : IMemoryRelationshipClassFactory
+    {
+        public IRelationshipClass Open(string Name, ITable OriginClass, string OriginPrimaryKey, ITable DestinationClass,
+            string OriginForeignKey, string ForwardPathLabel, string BackwardPathLabel, esriRelCardinality Cardinality)
+        {
+            throw new NotImplementedException();
+        }
+    }
+
+    public interface IWorkspace
+    {
+        string PathName { get; }
+        IEnumDatasetName DatasetNames(esriDatasetType DatasetType);
+    }
+
+    public interface IWorkspace2
+    {
+        bool NameExists(esriDatasetType Type, string Name);
+    }
+
+    public interface IFeatureWorkspace
+    {
+        ITable OpenTable(string Name);
+        IFeatureClass OpenFeatureClass(string Name);
+        ITable CreateTable(string Name, IFields Fields, UID CLSID, UID EXTCLSID, string ConfigKeyword);
+        IFeatureClass CreateFeatureClass(string Name, IFields Fields, UID CLSID, UID EXTCLSID, esriFeatureType FeatureType,
+            string ShapeFieldName, string ConfigKeyword);
+        IQueryDef CreateQueryDef();
+    }
+
+    public interface IFeatureWorkspaceManage
+    {
+        void DeleteByName(IDatasetName aName);
+    }
+
+    public interface IWorkspaceEdit
+    {
+        void StartEditing(bool withUndoRedo);
+        void StopEditing(bool saveEdits);
+        void StartEditOperation();
+        void StopEditOperation();
+    }
+
+    public interface ISQLPrivilege
+    {
+        void Grant(string Username, int Privileges, bool withGrant);
+    }
+
+    public interface IWorkspaceFactory
+    {
+        IWorkspaceName Create(string parentDirectory, string Name, IPropertySet ConnectionProperties, int hWnd);
+        IWorkspace Open(IPropertySet ConnectionProperties, int hWnd);
+        IWorkspace OpenFromFile(string fileName, int hWnd);
+    }
+
+    public interface IScratchWorkspaceFactory { }
+
+    public interface IScratchWorkspaceFactory2 : IScratchWorkspaceFactory
+    {
+        IWorkspace DefaultScratchWorkspace { get; }
+    }
+
+    public interface IWorkspaceName
+    {
+        string PathName { get; set; }
+        string WorkspaceFactoryProgID { get; set; }
+    }
+
+    public interface IDatasetName
+    {
+        string Name { get; set; }
+        IWorkspaceName WorkspaceName { get; set; }
+    }
+
+    public interface ITableName { }
+    public interface IFeatureClassName { }
+
+    public interface IEnumDatasetName
+    {
+        IDatasetName Next();
+        void Reset();
+    }
+
+    public class WorkspaceName : IWorkspaceName, IName
+    {
+        public string PathName { get; set; }
+        public string WorkspaceFactoryProgID { get; set; }
+
+        public object Open() { throw new NotImplementedException(); }
+    }
+
+    public class TableName : ITableName, IDatasetName, IName
+    {
+        public string Name { get; set; }
+        public IWorkspaceName WorkspaceName { get; set; }
+
+        public object Open() { throw new NotImplementedException(); }
+    }
+
+    public class FeatureClassName : TableName, IFeatureClassName { }
+
+    public interface IFieldChecker
+    {
+        void Validate(IFields Fields, ref IEnumFieldError Error, ref IFields FixedFields);
+    }
+
+    public class FieldChecker : IFieldChecker
+    {
+        public void Validate(IFields Fields, ref IEnumFieldError Error, ref IFields FixedFields)
+        {
+            Error = null;
+            FixedFields = (IFields)((IClone)Fields).Clone();
+        }
+    }
+
+    public interface IFeatureDataConverter
+    {
+        void ConvertFeatureClass(IFeatureClassName InputDatasetName, IQueryFilter InputQueryFilter, object OutputFDatasetName,
+            IFeatureClassName OutputFClassName, object OutputGeometryDef, IFields OutputFields, string ConfigKey,
+            int FlushInterval, int parentHWnd);
+    }
+
+    public class FeatureDataConverter : IFeatureDataConverter
+    {
+        public void ConvertFeatureClass(IFeatureClassName InputDatasetName, IQueryFilter InputQueryFilter, object OutputFDatasetName,
+            IFeatureClassName OutputFClassName, object OutputGeometryDef, IFields OutputFields, string ConfigKey,
+            int FlushInterval, int parentHWnd)
+        {
+            throw new NotImplementedException();
+        }
+    }
+
+    public interface IObjectClassDescription
+    {
+        IFields RequiredFields { get; }
+    }
+
+    public class ObjectClassDescription : IObjectClassDescription
+    {
+        public IFields RequiredFields
+        {
+            get
+            {
+                var fields = new Fields();
+                fields.AddField(new Field { Name = "OBJECTID", Type = esriFieldType.esriFieldTypeOID, Length = 4 });
+                return fields;
+            }
+        }
+    }
+
+    public interface IDataStatistics
+    {
+        ICursor Cursor { set; }
+        string Field { get; set; }
+        int SampleRate { get; set; }
+        bool SimpleStats { get; set; }
+        int UniqueValueCount { get; }
+        IEnumerator UniqueValues { get; }
+    }
+
+    public class DataStatistics : IDataStatistics
+    {
+        public ICursor Cursor { private get; set; }
+        public string Field { get; set; }
+        public int SampleRate { get; set; }
+        public bool SimpleStats { get; set; }
+        public int UniqueValueCount { get { throw new NotImplementedException(); } }
+        public IEnumerator UniqueValues { get { throw new NotImplementedException(); } }
+    }
+
+    public interface IEnumGeometryBind
+    {
+        void BindGeometrySource(IQueryFilter outputFilter, object Source);
+    }
+
+    public class EnumFeatureGeometry : IEnumGeometryBind, IEnumGeometry
+    {
+        public void BindGeometrySource(IQueryFilter outputFilter, object Source) { throw new NotImplementedException(); }
+        public IGeometry Next() { throw new NotImplementedException(); }
+        public void Reset() { throw new NotImplementedException(); }
+    }
+
+    public class EnumFeatureGeometryClass : EnumFeatureGeometry { }
+
+    public interface IFeatureDraw
+    {
+        void Draw(esriDrawPhase drawPhase, IDisplay Display, ISymbol Symbol, bool symbolInstalled, IGeometry Geometry, esriDrawStyle DrawStyle);
+    }
 }
