@@ -1,4 +1,5 @@
 // Stand-in for the host API namespace ESRI.ArcGIS.EditorExt (the layout table frame).
+using ESRI.ArcGIS.ArcMapUI;
 using ESRI.ArcGIS.Carto;
 using ESRI.ArcGIS.GeoDatabaseUI;
 using ESRI.ArcGIS.Geodatabase;
@@ -6,7 +7,7 @@ using ESRI.ArcGIS.Geometry;
 
 namespace ESRI.ArcGIS.EditorExt
 {
-    public class TableFrame : IElement, IElementProperties
+    public class TableFrame : ITableFrame, IElement, IElementProperties
     {
         public IGeometry Geometry { get; set; }
         public string Name { get; set; }
@@ -15,6 +16,8 @@ namespace ESRI.ArcGIS.EditorExt
         public int StartCol { get; set; }
         public int StartRow { get; set; }
         public ITableView2 TableView { get; } = new TableView();
+
+        object ITableFrame.TableView { get { return TableView; } }
     }
 
     public class TableFrameClass : TableFrame { }

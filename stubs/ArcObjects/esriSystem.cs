@@ -30,6 +30,7 @@ namespace ESRI.ArcGIS.esriSystem
     public interface IExtension
     {
         string Name { get; }
+        void Startup(ref object initializationData);
         void Shutdown();
     }
 
