@@ -5,7 +5,6 @@ namespace ESRI.ArcGIS.DataManagementTools
 {
     public class Dissolve : IGPProcess
     {
-        public string ToolName { get { return "Dissolve"; } }
         public object in_features { get; set; }
         public object out_feature_class { get; set; }
         public object multi_part { get; set; }
@@ -14,7 +13,6 @@ namespace ESRI.ArcGIS.DataManagementTools
 
     public class PackageLayer : IGPProcess
     {
-        public string ToolName { get { return "PackageLayer"; } }
         public object in_layer { get; set; }
         public object output_file { get; set; }
         public object convert_data { get; set; }
@@ -24,7 +22,6 @@ namespace ESRI.ArcGIS.DataManagementTools
 
     public class SharePackage : IGPProcess
     {
-        public string ToolName { get { return "SharePackage"; } }
         public object in_package { get; set; }
         public object username { get; set; }
         public object password { get; set; }

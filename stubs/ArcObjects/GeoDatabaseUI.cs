@@ -13,13 +13,7 @@ namespace ESRI.ArcGIS.GeoDatabaseUI
     public class TableView : ITableView2
     {
         public ITable Table { get; set; }
-        public tagRECT Rect { get; private set; }
-        public bool Visible { get; private set; }
 
-        public void Show(int hWndParent, tagRECT rect, bool Visible)
-        {
-            Rect = rect;
-            this.Visible = Visible;
-        }
+        public void Show(int hWndParent, tagRECT rect, bool Visible) { }
     }
 }

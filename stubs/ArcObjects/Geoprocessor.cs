@@ -5,10 +5,7 @@ using ESRI.ArcGIS.Geodatabase;
 
 namespace ESRI.ArcGIS.Geoprocessor
 {
-    public interface IGPProcess
-    {
-        string ToolName { get; }
-    }
+    public interface IGPProcess { }
 
     public class Geoprocessor
     {
