@@ -12,6 +12,16 @@ Module DxCreatePlan
     Private conRPMS As ConUtilADONET
 
     ''' <summary>
+    ''' The plan series numbers stored in plan_data.plan_series and in the plan name.
+    ''' </summary>
+    Enum enumPlanSeries
+        Full = 0
+        Alternate_1 = 1
+        Alternate_2 = 2
+        Alternate_3 = 3
+    End Enum
+
+    ''' <summary>
     ''' The version must be set before the name is built from it, and the ID before any table names.
     ''' The plan table must exist before InitPlanTable fills it. Returns False only when the plan
     ''' name is already taken.

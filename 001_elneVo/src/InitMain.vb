@@ -22,7 +22,7 @@ Public Module InitMain
     Public g_conDxData As ConUtilADONET
     Public g_ActivePlan As esriDistGenPlan.IPlanProperties
     Public g_DxSql As DxSQLADO
-    Public g_DxUserInfo As DxUserInfo
+    Public g_DxUserInfo As New DxUserInfo
     Public g_LogFileHandle As Short
 
     Public g_AppHome As String

@@ -36,7 +36,7 @@ Imports System.Xml
 
     Public Function PopulateTableInfoForPlan(ByRef PlanObject As IPlanProperties, ByRef PlanId As Integer) As Boolean
 
-        PopulateTableInfoForPlan = ReadDBPlan.ReadPlanDbById(PlanObject, PlanId)
+        PopulateTableInfoForPlan = ReadXMLPlan.ReadPlanXmlById(PlanObject, PlanId)
 
     End Function
 
@@ -172,8 +172,7 @@ Imports System.Xml
             sMsg = "PlanManager - OpenPlanGen: " & sPlanPath & " found so run the shell command to start ArcMap."
             Write2Log(sMsg)
 
-            Dim ArcMapType As Type = Type.GetTypeFromProgID("esriFramework.AppRef")
-            Dim ArcMapObject As Object = System.Activator.CreateInstance(ArcMapType)
+            Dim ArcMapObject As Object = CreateObject("esriFramework.AppRef")
             Dim ArcMapApplication As ESRI.ArcGIS.Framework.IApplication = ArcMapObject
 
             'OpenDocument is not supported in ArcGIS Engine.

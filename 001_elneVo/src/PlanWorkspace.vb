@@ -74,8 +74,7 @@ ErrorHandler:
         ' application, for example Plan.mxd becomes Plan.xml. Replace is case-sensitive, so a name
         ' without a lowercase ".mxd" leaves sFile unchanged and returns False.
         If Len(sPath) = 0 Then
-            Dim pType As Type = Type.GetTypeFromProgID("esriFramework.AppRef")
-            Dim pObj As Object = System.Activator.CreateInstance(pType)
+            Dim pObj As Object = CreateObject("esriFramework.AppRef")
 
             pApplication = pObj
             pTemplates = pApplication.Templates

@@ -120,9 +120,9 @@ Module WriteXmlRPMS
         '   I look at the first record and extract the values of state plantype and plangroup 
         '    note that I do not add any plan nodes - just the three folders needed from the first record
 
-        PrintLine(f, SPC(3) & "<state " & statename & "> ")
-        PrintLine(f, SPC(6) & "<plan_type " & plantypename & "> ")
-        PrintLine(f, SPC(9) & "<plan_group " & group_attr & "> ")
+        PrintLine(f, SPC(3), "<state " & statename & "> ")
+        PrintLine(f, SPC(6), "<plan_type " & plantypename & "> ")
+        PrintLine(f, SPC(9), "<plan_group " & group_attr & "> ")
 
         ' Each folder closes and reopens whenever its value differs from the previous row, so rows
         ' of one state, plan type and group must arrive together; scattered rows produce repeated
@@ -146,9 +146,9 @@ Module WriteXmlRPMS
                 plantype = plan_type
                 plangroupname = org
 
-                PrintLine(f, SPC(9) & "</plan_group>")
-                PrintLine(f, SPC(6) & "</plan_type>")
-                PrintLine(f, SPC(3) & "</state>")
+                PrintLine(f, SPC(9), "</plan_group>")
+                PrintLine(f, SPC(6), "</plan_type>")
+                PrintLine(f, SPC(3), "</state>")
                 PrintLine(f)
 
                 ''   now print the start of the next tree
@@ -166,9 +166,9 @@ Module WriteXmlRPMS
                 group_attr = group_attr & GetAttributeString(" name", dt.Rows(row)("plan_group_name").Value)
                 group_attr = group_attr & GetAttributeString(" nodetype", "folder")
 
-                PrintLine(f, SPC(3) & "<state " & statename & "> ")
-                PrintLine(f, SPC(6) & "<plan_type " & type_attr & "> ")
-                PrintLine(f, SPC(9) & "<plan_group " & group_attr & "> ")
+                PrintLine(f, SPC(3), "<state " & statename & "> ")
+                PrintLine(f, SPC(6), "<plan_type " & type_attr & "> ")
+                PrintLine(f, SPC(9), "<plan_group " & group_attr & "> ")
 
             End If
 
@@ -178,8 +178,8 @@ Module WriteXmlRPMS
                 plantype = plan_type
                 plangroupname = org
 
-                PrintLine(f, SPC(9) & "</plan_group>")
-                PrintLine(f, SPC(6) & "</plan_type>")
+                PrintLine(f, SPC(9), "</plan_group>")
+                PrintLine(f, SPC(6), "</plan_type>")
                 PrintLine(f)
 
                 type_attr = GetAttributeString(" type", plantype)
@@ -190,22 +190,22 @@ Module WriteXmlRPMS
                 group_attr = group_attr & GetAttributeString(" name", dt.Rows(row)("plan_group_name").Value)
                 group_attr = group_attr & GetAttributeString(" nodetype", "folder")
 
-                PrintLine(f, SPC(6) & "<plan_type " & type_attr & "> ")
-                PrintLine(f, SPC(9) & "<plan_group " & group_attr & "> ")
+                PrintLine(f, SPC(6), "<plan_type " & type_attr & "> ")
+                PrintLine(f, SPC(9), "<plan_group " & group_attr & "> ")
 
             End If
 
             ' Comparisons ignore case, so names that differ only in case stay in one folder.
             If StrComp(plangroupname, org, CompareMethod.Text) <> 0 Then
                 plangroupname = org
-                PrintLine(f, SPC(9) & "</plan_group>")
+                PrintLine(f, SPC(9), "</plan_group>")
                 PrintLine(f)
 
                 group_attr = GetAttributeString(" type", plantype)
                 group_attr = group_attr & GetAttributeString(" name", dt.Rows(row)("plan_group_name").Value)
                 group_attr = group_attr & GetAttributeString(" nodetype", "folder")
 
-                PrintLine(f, SPC(9) & "<plan_group " & group_attr & "> ")
+                PrintLine(f, SPC(9), "<plan_group " & group_attr & "> ")
 
             End If
             Dim strFullPath As String
@@ -225,14 +225,14 @@ Module WriteXmlRPMS
             state_attr = state_attr & GetAttributeString(" nodetype", "plan")
             state_attr = state_attr & " href=" & q & href & q
 
-            PrintLine(f, SPC(12) & "<plan " & state_attr & "> </plan>")
+            PrintLine(f, SPC(12), "<plan " & state_attr & "> </plan>")
 
         Next row
         ' Always balances the three folders opened before the loop or by the last change inside
         ' it.
-        PrintLine(f, SPC(9) & "</plan_group>")
-        PrintLine(f, SPC(6) & "</plan_type>")
-        PrintLine(f, SPC(3) & "</state>")
+        PrintLine(f, SPC(9), "</plan_group>")
+        PrintLine(f, SPC(6), "</plan_type>")
+        PrintLine(f, SPC(3), "</state>")
 
         PrintLine(f, "</rpms>")
         PrintLine(f)
@@ -297,7 +297,7 @@ Module WriteXmlRPMS
 
         recent_attr = GetAttributeString("name", "10 Recently Accessed Plans")
         recent_attr = recent_attr & GetAttributeString(" nodetype", "folder")
-        PrintLine(f, SPC(3) & "<recent_plans " & recent_attr & "> ")
+        PrintLine(f, SPC(3), "<recent_plans " & recent_attr & "> ")
 
         dict = New Dictionary(Of String, String)
         counter = 0
@@ -341,12 +341,12 @@ Module WriteXmlRPMS
                 state_attr = state_attr & " href=" & q & href & q
 
 
-                PrintLine(f, SPC(6) & "<plan " & state_attr & "> </plan>")
+                PrintLine(f, SPC(6), "<plan " & state_attr & "> </plan>")
 
             End If
         Next
 
-        PrintLine(f, SPC(3) & "</recent_plans>")
+        PrintLine(f, SPC(3), "</recent_plans>")
 
         dt = Nothing
 

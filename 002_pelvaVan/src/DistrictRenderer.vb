@@ -10,7 +10,7 @@ Imports ESRI.ArcGIS.Display
 Imports System.Xml
 Imports System.Runtime.InteropServices
 
-<ClassInterface(ClassInterfaceType.None)><ComVisible(True)><ProgId("DistrictRenderer_NET.DistrictRenderer")>
+<Guid("5FB46290-CC35-4CAD-8C84-DC9760236CF9"), ClassInterface(ClassInterfaceType.None)><ComVisible(True)><ProgId("DistrictRenderer_NET.DistrictRenderer")>
 Public Class DistrictRenderer
     Implements IFeatureRenderer
     Implements ILegendInfo
@@ -41,12 +41,10 @@ Public Class DistrictRenderer
     ''' ArcMap. Elsewhere m_pPlan stays unset until the Plan property is assigned.
     ''' </summary>
     Private Sub Class_Initialize_Renamed()
-        Dim pAppType As Type
         Dim pAppObject As Object
 
         Try
-            pAppType = Type.GetTypeFromProgID("esriFramework.AppRef")
-            pAppObject = System.Activator.CreateInstance(pAppType)
+            pAppObject = CreateObject("esriFramework.AppRef")
             m_pApp = CType(pAppObject, ESRI.ArcGIS.Framework.IApplication)
 
             If TypeOf m_pApp Is ESRI.ArcGIS.ArcMapUI.IMxApplication Then

@@ -65,8 +65,8 @@ Imports System.Environment
     Private m_bHelpVisible As Boolean
     Private m_bRegistryModified As Boolean
     Private m_sPGDBFile As String
-    Private m_pSAFormProperties As ISAFormProperties
-    Private m_pSGFormProperties As ISGFormProperties
+    Private m_pSAFormProperties As _ISAFormProperties
+    Private m_pSGFormProperties As _ISGFormProperties
     Private m_iPlanCount As Integer
     Private m_bOpenDocument As Boolean
     Private m_ExtState As esriExtensionState
@@ -375,20 +375,20 @@ Imports System.Environment
         End Set
     End Property
 
-    Private Property SAFormProperties() As ISAFormProperties Implements IDxExtension.SAFormProperties
+    Private Property SAFormProperties() As _ISAFormProperties Implements IDxExtension.SAFormProperties
         Get 
             Return m_pSAFormProperties
         End Get
-        Set(ByVal vNewValue As ISAFormProperties)
+        Set(ByVal vNewValue As _ISAFormProperties)
             m_pSAFormProperties = vNewValue
         End Set
     End Property
 
-    Private Property SGFormProperties() As ISGFormProperties Implements IDxExtension.SGFormProperties
+    Private Property SGFormProperties() As _ISGFormProperties Implements IDxExtension.SGFormProperties
         Get 
             Return m_pSGFormProperties
         End Get
-        Set(ByVal vNewValue As ISGFormProperties)
+        Set(ByVal vNewValue As _ISGFormProperties)
             m_pSGFormProperties = vNewValue
         End Set
     End Property
@@ -481,6 +481,15 @@ Imports System.Environment
             Return "Generic Districting Extension"
         End Get
     End Property
+
+    ''' <summary>
+    ''' The host passes its application; the document handlers are hooked to its document here.
+    ''' </summary>
+    Private Sub Startup(ByRef initializationData As Object) Implements IExtension.Startup
+        m_pApp = initializationData
+        m_pMxDoc = m_pApp.Document
+        m_pDocumentEvents = m_pMxDoc
+    End Sub
 
     Private ReadOnly Property Description() As String Implements IExtensionConfig.Description
         Get
@@ -1028,7 +1037,7 @@ Imports System.Environment
                 'Make sure the mxd has relative paths for deployment
 
                 If g_bModified Then
-                    pMgr.RecordPlanAction(PlanManager.dxPlanAction.dxActionModifyPlan, _
+                    pMgr.RecordPlanAction(PlanManager.dxPlanAction.dxHistoryModifyPlan, _
                                           m_pPlanProps, m_pPlanProps.PlanName)
                     pMgr = Nothing
                 End If
@@ -1224,7 +1233,7 @@ Imports System.Environment
 
             m_pDocumentEvents_OpenDocument = m_bOpenDocument
 
-            pMgr.RecordPlanAction(PlanManager.dxPlanAction.dxActionOpenPlan, m_pPlanProps, _
+            pMgr.RecordPlanAction(PlanManager.dxPlanAction.dxHistoryOpenPlan, m_pPlanProps, _
                 m_pPlanProps.PlanName)
             pMgr = Nothing
             m_sPGDBFile = m_pPlanProps.PlanWorkspacePath

@@ -22,7 +22,7 @@ Public Interface IDxExtension
     ReadOnly Property OverviewFrame() As IMap
     ReadOnly Property DxPrivileges() As DxPrivileges
     Property PlanStatistics() As PlanStatistics
-    Property SAFormProperties() As esriDistGenPlan.ISAFormProperties
-    Property SGFormProperties() As esriDistGenPlan.ISGFormProperties
+    Property SAFormProperties() As esriDistGenPlan._ISAFormProperties
+    Property SGFormProperties() As esriDistGenPlan._ISGFormProperties
 
 End Interface

@@ -33,7 +33,7 @@ Public Class LabelRenderer
         pTextSym = Nothing
     End Function
 
-    Private Function ILabelRenderer_GetLabelSymbol() As ESRI.ArcGIS.Display.ITextSymbol Implements ILabelRenderer.GetLabelSymbol
+    Public Function GetLabelSymbol() As ESRI.ArcGIS.Display.ITextSymbol Implements ILabelRenderer.GetLabelSymbol
 
         ' Retrieves a text symbol  
         On Error GoTo ErrHandler
@@ -43,7 +43,7 @@ Public Class LabelRenderer
 
         pTextSym = pPlanSym.GetLabelSymbol
 
-        ILabelRenderer_GetLabelSymbol = pTextSym
+        GetLabelSymbol = pTextSym
 
         Exit Function
 ' Errors are shown in a message box, and the function then returns Nothing.

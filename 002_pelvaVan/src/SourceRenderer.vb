@@ -134,8 +134,7 @@ Public Class SourceRenderer
         End With
 
         'Symbol Frame work
-        Dim appType As Type = Type.GetTypeFromProgID("esriFramework.AppRef")
-        Dim app As Object = Activator.CreateInstance(appType)
+        Dim app As Object = CreateObject("esriFramework.AppRef")
         pApp = app
         pMxDoc = pApp.Document
         pStyleGallery = pMxDoc.StyleGallery

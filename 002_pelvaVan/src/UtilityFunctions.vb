@@ -349,10 +349,8 @@ Public Function GetPlanGeographyLayer(ByRef pApp As ESRI.ArcGIS.Framework.IAppli
   ' With no application passed in, AppRef supplies the running ArcMap application, and the ByRef
   ' pApp is replaced for the caller too.
   If pApp Is Nothing Then
-    Dim pAppRefType As Type
-    pAppRefType = Type.GetTypeFromProgID("esriFramework.AppRef")
     Dim pAppRef As Object
-    pAppRef = System.Activator.CreateInstance(pAppRefType)
+    pAppRef = CreateObject("esriFramework.AppRef")
     pApp = pAppRef
   End If
   pMxDoc = pApp.Document

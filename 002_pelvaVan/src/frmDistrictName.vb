@@ -64,8 +64,7 @@ Friend Class frmDistrictName
         Dim i As Integer
         Dim m_bDuplicateName As Boolean
 
-        Dim appRefType As System.Type = System.Type.GetTypeFromProgID("esriFramework.AppRef")
-        Dim appRefObject As System.Object = System.Activator.CreateInstance(appRefType)
+        Dim appRefObject As System.Object = CreateObject("esriFramework.AppRef")
         pApp = appRefObject
 
         pDxExtension = UtilityFunctions.GetPlanProperties(pApp)

@@ -155,8 +155,7 @@ CleanUp:
 
         Dim SelectedIDs As ArrayList = New ArrayList
         If Not m_pPlanProps Is Nothing Then
-            Dim pType As Type = Type.GetTypeFromProgID("esriFramework.AppRef")
-            Dim pObj As Object = Activator.CreateInstance(pType)
+            Dim pObj As Object = CreateObject("esriFramework.AppRef")
             pApp = pObj
 
             pMxDoc = pApp.Document

@@ -32,11 +32,9 @@ Friend Class frmPropPage
     On Error GoTo L0
 
     If m_pApp Is Nothing Then
-      Dim appType As Type
       Dim appObj As System.Object
       ' AppRef hands back the application this extension is running inside, not a new instance.
-      appType = Type.GetTypeFromProgID("esriFramework.AppRef")
-      appObj = Activator.CreateInstance(appType)
+      appObj = CreateObject("esriFramework.AppRef")
       m_pApp = CType(appObj, ESRI.ArcGIS.Framework.IApplication)
     End If
 
@@ -184,14 +182,12 @@ L0:
   Public Sub InitRenderer(ByRef pInRend As IFeatureRenderer)
 
     Try
-      Dim appType As Type
       Dim appObj As System.Object
       Dim pPlanGeog As IFeatureLayer
       Dim pPlan As IPlan
 
       If m_pApp Is Nothing Then
-        appType = Type.GetTypeFromProgID("esriFramework.AppRef")
-        appObj = Activator.CreateInstance(appType)
+        appObj = CreateObject("esriFramework.AppRef")
         m_pApp = CType(appObj, ESRI.ArcGIS.Framework.IApplication)
       End If
 

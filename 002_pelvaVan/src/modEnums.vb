@@ -5,6 +5,29 @@ Public Enum esriDxEditState As Integer
     esriDxStateNotEditing = 0
     esriDxStateEditing = 1
     esriDxStateUnknown = 2
+    ' Other names the commands use for the same two states.
+    esriDxEditing = esriDxStateEditing
+    esriDxIsEditing = esriDxStateEditing
+    esriDxEdit = esriDxStateEditing
+    esriDxEditStateEditing = esriDxStateEditing
+    esriDxEditingEditState = esriDxStateEditing
+    esriDxEditStateTopology = esriDxStateEditing
+    esriDxStartEditing = esriDxStateEditing
+    DxStartState = esriDxStateEditing
+    esriDETResume = esriDxStateEditing
+    esriDxStateNormal = esriDxStateEditing
+    esriDxNotEditing = esriDxStateNotEditing
+    esriDxEditNotEditing = esriDxStateNotEditing
+    esriDxStopEditing = esriDxStateNotEditing
+End Enum
+
+''' <summary>
+''' The SYMBOLOGY_* codes as an enum, for the symbology form.
+''' </summary>
+Public Enum esriDxRendererType As Integer
+    DX_SOLIDFILL = 0
+    DX_DROPLINES = 1
+    DX_SINGLECOLORLINES = 2
 End Enum
 
 ''' <summary>
