@@ -101,7 +101,7 @@ Friend Class frmPropPage
       msGrid.Rows(i + 1).Cells(2).Value = tempName
 
       pSimpleFillSymbol = m_pLegendGroup.Class(i).Symbol
-      ' Drop-line plans carry the district colour in the fill. Other types carry it in the
+      ' Solid-fill plans carry the district colour in the fill. Other types carry it in the
       ' outline, and InitRenderer writes it back to the same place.
       If m_iSymbologyType = DrawType.FillWithDropLine Then
         pColor = pSimpleFillSymbol.Color

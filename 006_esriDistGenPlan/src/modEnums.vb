@@ -8,10 +8,11 @@ Public Enum esriDxRendererType As Integer
 End Enum
 
 ''' <summary>
-''' How a district colour is drawn: in the fill for drop lines, in the outlines for a single-colour fill.
+''' Where the property page finds a district colour: in the fill of a solid fill with its outline
+''' (SymbologyType 0), else in the outline; JustFillOColors is the single-colour fill (2).
 ''' </summary>
 Public Enum DrawType As Integer
-    FillWithDropLine = 1
+    FillWithDropLine = 0
     JustFillOColors = 2
 End Enum
 
