@@ -283,7 +283,7 @@ Public Class PlanGeography
         Dim p_max_level As Short
 
         Dim v_rows, v_lvl, i As Integer
-        Dim col_arr() As Object
+        Dim col_arr(,) As Object
 
         Dim sum_inserts As Integer = 0
         Dim sum_deletes As Integer = 0
@@ -371,7 +371,7 @@ Public Class PlanGeography
             ' there is nothing more to do here since is no mapping
             ' change (i.e. the association is the same)
             ' No more to do here.
-            candidate_id = col_arr(0)
+            candidate_id = col_arr(0, 0)
 
             ' insert all parents of the top level of the new assignment
             ' Put these in the appropriate level based on the current coverage being processed
