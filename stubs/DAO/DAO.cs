@@ -5,7 +5,7 @@ using Mono.Data.Sqlite;
 
 namespace DAO
 {
-    public enum RecordsetTypeEnum { dbOpenTable = 1, dbOpenDynaset = 2, dbOpenSnapshot = 4, dbOpenForwardOnly = 8 }
+    public enum RecordsetTypeEnum { dbOpenSnapshot = 4 }
     public enum RecordsetOptionEnum { dbFailOnError = 128 }
 
     public class DBEngine
@@ -87,13 +87,12 @@ namespace DAO
         string m_sql;
         internal QueryDef(Database db, string name) { m_db = db; Name = name; }
 
-        public string Name { get; private set; }
+        internal string Name { get; private set; }
         public bool Updatable { get { return true; } }
 
         // Setting the SQL of a saved query replaces its view.
         public string SQL
         {
-            get { return m_sql ?? (string)m_db.Scalar("SELECT sql FROM sqlite_master WHERE type = 'view' AND name = @n COLLATE NOCASE", Name); }
             set
             {
                 m_sql = value;
@@ -139,7 +138,7 @@ namespace DAO
 
         public Fields Fields { get { return m_fields; } }
         public int RecordCount { get { return Rows.Count; } }
-        public bool EOF { get { return Pos >= Rows.Count; } }
+        internal bool EOF { get { return Pos >= Rows.Count; } }
         public void MoveFirst() { Pos = 0; }
         public void MoveNext() { if (Pos < Rows.Count) Pos++; }
         public void Close() { }

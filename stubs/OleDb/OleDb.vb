@@ -3,27 +3,22 @@ Imports Mono.Data.Sqlite
 
 Namespace Global.System.Data.OleDb
 
-    Public Class OleDbConnection
-        Implements IDisposable
-
+    Friend Class OleDbConnection
         Friend Cn As SqliteConnection
-        Public Property ConnectionString As String
-
-        Public Sub New()
-        End Sub
+        Private m_sConnect As String
 
         Public Sub New(ByVal connectionString As String)
-            Me.ConnectionString = connectionString
+            m_sConnect = connectionString
         End Sub
 
         ' Opens the file named by "Data Source=" in a Jet connection string.
         Public Sub Open()
             Dim sPath As String = Nothing
-            For Each sPart As String In Split(ConnectionString, ";")
+            For Each sPart As String In Split(m_sConnect, ";")
                 Dim n As Integer = InStr(sPart, "=")
                 If n > 0 AndAlso String.Equals(Trim(Left(sPart, n - 1)), "Data Source", StringComparison.OrdinalIgnoreCase) Then sPath = Trim(Mid(sPart, n + 1)).Trim(""""c)
             Next
-            If String.IsNullOrEmpty(sPath) Then Throw New InvalidOperationException("The connection string names no Data Source: " & ConnectionString)
+            If String.IsNullOrEmpty(sPath) Then Throw New InvalidOperationException("The connection string names no Data Source: " & m_sConnect)
             Cn = Global.DAO.JetSql.Open(sPath)
         End Sub
 
@@ -37,29 +32,25 @@ Namespace Global.System.Data.OleDb
                 Return If(Cn Is Nothing, ConnectionState.Closed, ConnectionState.Open)
             End Get
         End Property
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Close()
-        End Sub
     End Class
 
-    Public Class OleDbCommand
-        Public Property CommandText As String
-        Public Property Connection As OleDbConnection
+    Friend Class OleDbCommand
+        Private m_sSql As String
+        Private m_conn As OleDbConnection
 
         Public Sub New(ByVal cmdText As String, ByVal connection As OleDbConnection)
-            CommandText = cmdText
-            Me.Connection = connection
+            m_sSql = cmdText
+            m_conn = connection
         End Sub
 
         Public Function ExecuteNonQuery() As Integer
-            Using cmd As New SqliteCommand(Global.DAO.JetSql.Translate(CommandText), Connection.Cn)
+            Using cmd As New SqliteCommand(Global.DAO.JetSql.Translate(m_sSql), m_conn.Cn)
                 Return cmd.ExecuteNonQuery()
             End Using
         End Function
     End Class
 
-    Public Class OleDbDataAdapter
+    Friend Class OleDbDataAdapter
         Friend Inner As SqliteDataAdapter
         Private m_conn As OleDbConnection
 
@@ -98,7 +89,7 @@ Namespace Global.System.Data.OleDb
         End Function
     End Class
 
-    Public Class OleDbCommandBuilder
+    Friend Class OleDbCommandBuilder
         Private m_builder As SqliteCommandBuilder
 
         Public Sub New(ByVal adapter As OleDbDataAdapter)

@@ -26,55 +26,33 @@ namespace Microsoft.VisualBasic.Compatibility.VB6
 
         public static IntPtr GetHInstance() { return Marshal.GetHINSTANCE(typeof(Support).Module); }
 
-        // VB6 Format: number styles go through Strings.Format; date styles use the VB6 tokens (mm is month unless after h, hh is 24-hour without AM/PM, c, ddddd, ttttt).
+        // VB6 Format: number styles go through Strings.Format; date styles use the VB6 tokens (mm is month unless after h or before s, hh is 24-hour, c, ddddd, ttttt).
         public static string Format(object expression, string style = "")
         {
             if (!(expression is DateTime) || string.IsNullOrEmpty(style)) return Strings.Format(expression, style ?? "");
             DateTime d = (DateTime)expression;
             if (style == "c") return Conversions.ToString(d);
             var f = DateTimeFormatInfo.CurrentInfo;
-            bool ampm = style.IndexOf("AM/PM", StringComparison.OrdinalIgnoreCase) >= 0 || style.IndexOf("A/P", StringComparison.OrdinalIgnoreCase) >= 0;
             var sb = new StringBuilder();
             char last = ' ';
             for (int i = 0; i < style.Length; )
             {
                 char c = style[i], lc = char.ToLowerInvariant(c);
                 int n = 1;
-                while (i + n < style.Length && char.ToLowerInvariant(style[i + n]) == lc && "dmnhsyt".IndexOf(lc) >= 0) n++;
+                while (i + n < style.Length && char.ToLowerInvariant(style[i + n]) == lc && "dmhsyt".IndexOf(lc) >= 0) n++;
                 switch (lc)
                 {
-                    case 'd': sb.Append(n >= 6 ? d.ToString("D") : n == 5 ? d.ToString("d") : d.ToString(n == 1 ? "%d" : new string('d', n))); break;
+                    case 'd': sb.Append(n >= 5 ? d.ToString("d") : d.ToString(n == 1 ? "%d" : new string('d', n))); break;
                     case 'm':
                         if (last == 'h' || NextIsSeconds(style, i + n)) sb.Append(d.ToString(n == 1 ? "%m" : "mm"));
                         else sb.Append(d.ToString(n == 1 ? "%M" : new string('M', Math.Min(n, 4))));
                         break;
-                    case 'n': sb.Append(d.ToString(n == 1 ? "%m" : "mm")); break;
-                    case 'h': sb.Append(d.ToString(n == 1 ? (ampm ? "%h" : "%H") : (ampm ? "hh" : "HH"))); break;
+                    case 'h': sb.Append(d.ToString(n == 1 ? "%H" : "HH")); break;
                     case 's': sb.Append(d.ToString(n == 1 ? "%s" : "ss")); break;
-                    case 'y': sb.Append(n == 1 ? d.DayOfYear.ToString() : d.ToString(n <= 2 ? "yy" : "yyyy")); break;
+                    case 'y': sb.Append(d.ToString(n <= 2 ? "yy" : "yyyy")); break;
                     case 't': sb.Append(n >= 5 ? d.ToString("T") : new string(c, n)); break;
                     case ':': sb.Append(f.TimeSeparator); break;
                     case '/': sb.Append(f.DateSeparator); break;
-                    case '\\': if (i + 1 < style.Length) { sb.Append(style[i + 1]); n = 2; } break;
-                    case '"':
-                        int j = style.IndexOf('"', i + 1);
-                        if (j < 0) j = style.Length;
-                        sb.Append(style, i + 1, j - i - 1);
-                        n = j - i + 1;
-                        break;
-                    case 'a':
-                        if (string.Compare(style, i, "AM/PM", 0, 5, StringComparison.OrdinalIgnoreCase) == 0)
-                        {
-                            string t = d.Hour < 12 ? "AM" : "PM";
-                            sb.Append(char.IsLower(c) ? t.ToLowerInvariant() : t); n = 5;
-                        }
-                        else if (string.Compare(style, i, "A/P", 0, 3, StringComparison.OrdinalIgnoreCase) == 0)
-                        {
-                            char t = d.Hour < 12 ? 'A' : 'P';
-                            sb.Append(char.IsLower(c) ? char.ToLowerInvariant(t) : t); n = 3;
-                        }
-                        else sb.Append(c);
-                        break;
                     default: sb.Append(c); break;
                 }
                 if (char.IsLetter(c)) last = lc;
@@ -102,7 +80,5 @@ namespace Microsoft.VisualBasic.Compatibility.VB6
             get { return m_value; }
             set { string v = value ?? ""; m_value = v.Length >= m_length ? v.Substring(0, m_length) : v.PadRight(m_length); }
         }
-
-        public override string ToString() { return m_value; }
     }
 }
