@@ -30,7 +30,8 @@ namespace HostStandIn
         {
             this.app = app;
             Size = new Size(1100, 760);
-            var split = new SplitContainer { Dock = DockStyle.Fill, SplitterDistance = 240 };
+            var split = new SplitContainer { Dock = DockStyle.Fill };
+            Load += (s, e) => split.SplitterDistance = 240;
             split.Panel1.Controls.Add(toc);
             split.Panel2.Controls.Add(view);
             Controls.Add(split);
@@ -79,13 +80,18 @@ namespace HostStandIn
             var help = bars.Create(null, HelpMenuID, "Help");
             foreach (Type t in MxCommandBars.Category.Classes)
             {
-                ICommandBar found;
-                try { found = bars.Find(ComClasses.KeyOf(t).Substring(@"HKEY_CLASSES_ROOT\CLSID\".Length)); }
+                CommandBar bar;
+                try { bar = Doc.Bars.Bars.FirstOrDefault(b => b.Def != null && b.Def.GetType() == t) ?? Doc.Bars.Create(app.GetCommand(t), t.GUID != Guid.Empty ? t.GUID.ToString("B") : t.FullName); }
                 catch (Exception ex) { Console.Error.WriteLine("Command bar " + t.FullName + ": " + (ex.InnerException ?? ex).Message); continue; }
-                var bar = found as CommandBar;
-                if (bar == null) { bar = Doc.Bars.Bars.FirstOrDefault(b => b.Def != null && b.Def.GetType() == t) ?? Doc.Bars.Create(app.GetCommand(t), t.FullName); }
                 if (bar.Def is IToolBarDef) { toolbars.Join(bar.Strip); bar.Dock(esriDockFlags.esriDockShow); }
                 else if (bar.Def is IRootLevelMenu) menu.Items.Add(bar.MenuItem);
+            }
+            // A root-level menu stands on the menu bar by itself, registered in MxCommandBars or not.
+            foreach (Type t in ComClasses.ByKey.Values.Where(t => typeof(IRootLevelMenu).IsAssignableFrom(t) && typeof(IMenuDef).IsAssignableFrom(t)).Distinct())
+            {
+                if (Doc.Bars.Bars.Any(b => b.Def != null && b.Def.GetType() == t && menu.Items.Contains(b.MenuItem))) continue;
+                try { var def = app.GetCommand(t); menu.Items.Add(Doc.Bars.Create(def, t.FullName).MenuItem); }
+                catch (Exception ex) { Console.Error.WriteLine("Menu " + t.FullName + ": " + (ex.InnerException ?? ex).Message); }
             }
             menu.Items.Add(help.MenuItem);
             foreach (ToolStripMenuItem m in menu.Items.OfType<ToolStripMenuItem>())
@@ -124,7 +130,8 @@ namespace HostStandIn
             if (t == null) return;
             try { a(t); }
             catch (Exception ex) { Console.Error.WriteLine("Tool: " + ex.Message); }
-            try { int c = t.Cursor; view.Cursor = c == 0 ? Cursors.Default : new Cursor(new IntPtr(c)); } catch { view.Cursor = Cursors.Default; }
+            // A tool's cursor handle is a 32-bit cut of a native pointer here; a tool with a cursor gets the cross.
+            try { view.Cursor = t.Cursor == 0 ? Cursors.Default : Cursors.Cross; } catch { view.Cursor = Cursors.Default; }
         }
 
         static int Button(MouseEventArgs e)

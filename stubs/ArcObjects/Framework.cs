@@ -442,6 +442,7 @@ namespace ESRI.ArcGIS.Framework
                 var sub = new CommandBar(app, cmd, id, null);
                 ToolStripDropDownItem dd = onToolbar ? (ToolStripDropDownItem)new ToolStripDropDownButton(sub.Caption) : new ToolStripMenuItem(sub.Caption);
                 foreach (var it in sub.Strip.Items.Cast<ToolStripItem>().ToArray()) dd.DropDownItems.Add(it);
+                dd.DropDownOpening += (s, e) => sub.UpdateItems();
                 item.UI = dd;
             }
             else if (cmd is IToolControl && onToolbar)
@@ -459,13 +460,8 @@ namespace ESRI.ArcGIS.Framework
                 string caption = Safe(() => c.Caption), tip = Safe(() => c.Tooltip);
                 b.Text = caption ?? tip ?? Safe(() => c.Name) ?? t.Name;
                 b.ToolTipText = tip ?? caption;
-                if (onToolbar)
-                {
-                    Image img = null;
-                    try { int h = c.Bitmap; if (h != 0) img = Image.FromHbitmap(new IntPtr(h)); } catch { }
-                    if (img != null) { b.Image = img; b.DisplayStyle = ToolStripItemDisplayStyle.Image; }
-                    else b.DisplayStyle = ToolStripItemDisplayStyle.Text;
-                }
+                // The Bitmap handle is a 32-bit cut of a native pointer here, so the button shows its caption.
+                if (onToolbar) b.DisplayStyle = ToolStripItemDisplayStyle.Text;
                 b.Click += (s, e) => Click(c);
                 item.UI = b;
             }
@@ -555,11 +551,10 @@ namespace ESRI.ArcGIS.Framework
 
     public class MouseCursor : IMouseCursor
     {
-        // 2 is the busy cursor, 0 the normal one; a number above that is a cursor handle.
+        // 2 is the busy cursor; anything else gives the normal one back.
         public void SetCursor(object cursor)
         {
-            int c = Convert.ToInt32(cursor);
-            System.Windows.Forms.Cursor.Current = c == 2 ? Cursors.WaitCursor : c == 0 ? Cursors.Default : new System.Windows.Forms.Cursor(new IntPtr(c));
+            System.Windows.Forms.Cursor.Current = Convert.ToInt32(cursor) == 2 ? Cursors.WaitCursor : Cursors.Default;
         }
     }
 
