@@ -153,34 +153,13 @@ namespace HostStandIn
             var maps = Doc.Maps;
             for (int i = 0; maps != null && i < maps.Count; i++)
             {
-                object map = maps[i];
-                var node = toc.Nodes.Add(Convert.ToString(Get(map, "Name")) ?? "Map");
-                int n = Convert.ToInt32(Get(map, "LayerCount") ?? 0);
-                for (int j = 0; j < n; j++) node.Nodes.Add(Convert.ToString(Get(Call(map, "Layer", j), "Name")));
+                var map = maps[i];
+                var node = toc.Nodes.Add(map.Name);
+                for (int j = 0; j < map.LayerCount; j++) node.Nodes.Add(map.Layer(j).Name);
                 node.Expand();
             }
             toc.EndUpdate();
             view.Invalidate();
-        }
-
-        static MemberInfo[] Members(object o, string name)
-        {
-            var t = o.GetType();
-            return t.GetMember(name).Concat(t.GetInterfaces().SelectMany(i => i.GetMember(name))).ToArray();
-        }
-
-        static object Get(object o, string name)
-        {
-            if (o == null) return null;
-            var p = Members(o, name).OfType<PropertyInfo>().FirstOrDefault(x => x.GetIndexParameters().Length == 0);
-            return p == null ? null : p.GetValue(o, null);
-        }
-
-        static object Call(object o, string name, int i)
-        {
-            if (o == null) return null;
-            var m = Members(o, name).OfType<MethodInfo>().FirstOrDefault() ?? Members(o, "get_" + name).OfType<MethodInfo>().FirstOrDefault();
-            return m == null ? null : m.Invoke(o, new object[] { i });
         }
     }
 

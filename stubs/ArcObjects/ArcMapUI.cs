@@ -93,8 +93,7 @@ namespace ESRI.ArcGIS.ArcMapUI
         {
             Title = title;
             RelativePaths = false;
-            var map = new Map();
-            Framework.Late.Set(map, "Name", "Layers");
+            var map = new Map { Name = "Layers" };
             maps.Items.Clear();
             maps.Items.Add(map);
             focusMap = map;
@@ -131,7 +130,7 @@ namespace ESRI.ArcGIS.ArcMapUI
         internal AppDisplay(MxDocument doc) { this.doc = doc; }
         public IDisplayTransformation DisplayTransformation
         {
-            get { return Framework.Late.Get(Framework.Late.Get(doc.ActiveView, "ScreenDisplay"), "DisplayTransformation") as IDisplayTransformation; }
+            get { var v = doc.ActiveView; return v == null || v.ScreenDisplay == null ? null : v.ScreenDisplay.DisplayTransformation; }
         }
     }
 }

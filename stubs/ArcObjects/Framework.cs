@@ -248,7 +248,7 @@ namespace ESRI.ArcGIS.Framework
         }
 
         public IAppDisplay Display { get { return new AppDisplay(S.Document); } }
-        public ISelectionEnvironment SelectionEnvironment { get { return S.SelectionEnvironment ?? (S.SelectionEnvironment = Late.New<ISelectionEnvironment>(typeof(SelectionEnvironmentClass))); } }
+        public ISelectionEnvironment SelectionEnvironment { get { return S.SelectionEnvironment ?? (S.SelectionEnvironment = new SelectionEnvironmentClass()); } }
 
         public IDockableWindow GetDockableWindow(UID guid)
         {
@@ -298,7 +298,7 @@ namespace ESRI.ArcGIS.Framework
     }
 
     // AppRef: the running application, as the parts reach it through CreateObject("esriFramework.AppRef").
-    [ProgId("esriFramework.AppRef"), Guid("e1740ec5-9513-11d2-a2df-0000f8774fb5"), ComVisible(true)]
+    [ProgId("esriFramework.AppRef"), ComVisible(true)]
     public class AppRef : Application
     {
         public AppRef() : base(AppState.Current ?? throw new InvalidOperationException("No application is running")) { }
@@ -568,12 +568,9 @@ namespace ESRI.ArcGIS.Framework
         {
             using (var d = new ColorDialog { FullOpen = true })
             {
-                object rgb = Color == null ? null : Late.Get(Color, "RGB");
-                if (rgb != null) d.Color = ColorTranslator.FromWin32(Convert.ToInt32(rgb));
+                if (Color != null) d.Color = ColorTranslator.FromWin32(Color.RGB);
                 if (d.ShowDialog() != DialogResult.OK) return false;
-                var c = Late.New<IColor>(typeof(RgbColor));
-                Late.Set(c, "RGB", ColorTranslator.ToWin32(d.Color));
-                Color = c;
+                Color = new RgbColor { RGB = ColorTranslator.ToWin32(d.Color) };
                 return true;
             }
         }
@@ -614,17 +611,4 @@ namespace ESRI.ArcGIS.Framework
 
     // The style gallery; its reading of the project's style file is written in the job that draws the plan's symbology.
     public partial class StyleGallery { }
-
-    // Reaches members of the other host types by name, for the few the application reads from them.
-    internal static class Late
-    {
-        static PropertyInfo Prop(object o, string name)
-        {
-            var t = o.GetType();
-            return t.GetProperty(name) ?? t.GetInterfaces().Select(i => i.GetProperty(name)).FirstOrDefault(p => p != null);
-        }
-        internal static object Get(object o, string name) { var p = o == null ? null : Prop(o, name); return p == null ? null : p.GetValue(o, null); }
-        internal static void Set(object o, string name, object v) { var p = o == null ? null : Prop(o, name); if (p != null && p.CanWrite) p.SetValue(o, Convert.ChangeType(v, p.PropertyType), null); }
-        internal static T New<T>(Type t) where T : class { try { return Activator.CreateInstance(t) as T; } catch { return null; } }
-    }
 }
