@@ -4,7 +4,7 @@ Imports ESRI.ArcGIS.SystemUI
 Imports ESRI.ArcGIS.Carto
 Imports pelvaVan.IDxDiagramExt
 Imports ESRI.ArcGIS.Geodatabase
-Imports esriDistGenPlan.IPlanProperties
+Imports esriDistGenPlan
 Imports System.Runtime.InteropServices
 Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Framework
@@ -16,7 +16,7 @@ Imports System.IO
 ''' Command that exports the current plan's geography layer to a shapefile, appends each district's
 ''' statistics and can add the result to the map.
 ''' </summary>
-<ProgId("CreateShapefile_NET.CreateShapefile")> _
+<ProgId("CreateShapefile_NET.CreateShapefile"), Guid("676455C9-B5DE-4F03-9382-E4148878EDC5")> _
 Public Class CreateShapefile
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

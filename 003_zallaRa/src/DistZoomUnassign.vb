@@ -7,7 +7,7 @@ Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.CatalogUI
 Imports ESRI.ArcGIS.SystemUI
 Imports pelvaVan
-Imports fensaTroPlan
+Imports esriDistGenPlan
 Imports System
 Imports System.Runtime.InteropServices
 Imports System.Drawing
@@ -17,7 +17,7 @@ Imports ESRI.ArcGIS.ADF.CATIDs
 ''' <summary>
 ''' Command that zooms the map to an unassigned feature of the plan geography layer.
 ''' </summary>
-<ProgId("DistZoomUnassign_NET.DistZoomUnassign")> _
+<ProgId("DistZoomUnassign_NET.DistZoomUnassign"), Guid("2C9C2A20-129F-4C5E-839A-8BB501C7B7EB")> _
 Public Class DistZoomUnassign
     Implements ICommand
 

@@ -9,7 +9,7 @@ Imports ESRI.ArcGIS.SystemUI
 Imports System
 Imports System.Runtime.InteropServices
 Imports pelvaVan
-Imports fensaTroPlan
+Imports esriDistGenPlan
 Imports elneVo
 Imports System.Windows.Forms
 
@@ -18,7 +18,7 @@ Imports System.Windows.Forms
 ''' Enabled, and that poll also refreshes the control and repopulates it when the district list
 ''' looks stale.
 ''' </summary>
-<ProgId("DistrictComboBox_NET.DistrictComboBox")> _
+<ProgId("DistrictComboBox_NET.DistrictComboBox"), Guid("D412BDF5-6449-40CA-BE55-3A3071E56DC0")> _
 Public Class DistrictComboBox
     Implements ICommand, IToolControl, IDistrictComboBox
 

@@ -11,7 +11,7 @@ Imports pelvaVan
 ''' <summary>
 ''' Command that opens the preferences form for the districting extension.
 ''' </summary>
-<ProgId("DistrictOptions_NET.DistrictOptions")> _
+<ProgId("DistrictOptions_NET.DistrictOptions"), Guid("B75AF4DB-2DBB-425A-8C98-6E854F797A94")> _
 Public Class DistrictOptions
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

@@ -1,6 +1,6 @@
 Imports ESRI.ArcGIS.Geodatabase
 Imports pelvaVan
-Imports fensaTroPlan
+Imports esriDistGenPlan
 Imports elneVo
 
 ''' <summary>

@@ -1,6 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports pelvaVan
-Imports fensaTroPlan
+Imports esriDistGenPlan
 Imports ESRI.ArcGIS.SystemUI
 Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Framework

@@ -11,7 +11,7 @@ Imports System.Runtime.InteropServices
 Imports System.Drawing
 Imports System.Windows.Forms
 Imports pelvaVan
-Imports fensaTroPlan
+Imports esriDistGenPlan
 Imports elneVo
 
 ''' <summary>

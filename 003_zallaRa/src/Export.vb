@@ -10,7 +10,7 @@ Imports ESRI.ArcGIS.esriSystem
 ''' <summary>
 ''' Command that exports the current plan into the plan's own workspace path.
 ''' </summary>
-<System.Runtime.InteropServices.ProgId("Export_NET.Export")> _
+<System.Runtime.InteropServices.ProgId("Export_NET.Export"), System.Runtime.InteropServices.Guid("765C7EDE-E701-49FF-9F7B-DBA0AE3E1735")> _
 Public Class Export
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

@@ -17,7 +17,7 @@ Imports zallaRa.UtilityFunctions
 ''' <summary>
 ''' Toolbar command that imports a plan into the districting extension.
 ''' </summary>
-<Runtime.InteropServices.ProgId("Import_NET.Import")> Public Class Import
+<Runtime.InteropServices.ProgId("Import_NET.Import"), Runtime.InteropServices.Guid("FC5DC90B-446D-4BCF-9365-58A6E339367F")> Public Class Import
 	Implements ESRI.ArcGIS.SystemUI.ICommand
 
 	Private m_pApp As IApplication

@@ -16,7 +16,7 @@ Imports esriDistGenUM
 ''' ArcMap tool that flips the LOCK_STATUS of the plan table row whose key matches the source
 ''' geography unit under a left click.
 ''' </summary>
-<ProgId("zallaRa.LockPlanGeography")> _
+<ProgId("zallaRa.LockPlanGeography"), Guid("AA4BD0EF-BFD5-4CE8-A2A4-0466356A061C")> _
 Public Class LockPlanGeography
     Implements ESRI.ArcGIS.SystemUI.ITool
     Implements ESRI.ArcGIS.SystemUI.ICommand

@@ -7,7 +7,7 @@ Imports ESRI.ArcGIS.esriSystem
 ''' <summary>
 ''' Command that opens the plan properties dialog modally.
 ''' </summary>
-<ProgId("PlanProperties_NET.PlanProperties")> _
+<ProgId("PlanProperties_NET.PlanProperties"), Guid("31103C93-7C1B-4893-8937-FFC996CD1E54")> _
 Public Class PlanProperties
     Implements ESRI.ArcGIS.SystemUI.ICommand
     Private m_pApp As IApplication

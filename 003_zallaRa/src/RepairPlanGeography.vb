@@ -4,18 +4,16 @@ Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.SystemUI
 
-Imports pelvaVan.IDxEdit
-Imports pelvaVan.IDxProperties
-Imports pelvaVan.IFileOperations
+Imports pelvaVan
 Imports esriDistGenPF.PlanGeographyUtil
-Imports esriDistGenPlan.IPlanProperties
+Imports esriDistGenPlan
 
 
 ''' <summary>
 ''' Toolbar command that rebuilds the current plan's geography through PlanGeographyUtil. It is only
 ''' enabled during an edit session.
 ''' </summary>
-<ProgId("RepairPlanGeography_NET.RepairPlanGeography")> _
+<ProgId("RepairPlanGeography_NET.RepairPlanGeography"), Guid("CFB65F30-6E79-4298-954A-FA1B808FE34F")> _
 Public Class RepairPlanGeography
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

@@ -2,14 +2,12 @@ Option Explicit On
 Imports System.Runtime.InteropServices
 Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.SystemUI
-Imports pelvaVan.IDxEdit
-Imports pelvaVan.IDxProperties
-Imports pelvaVan.IFileOperations
+Imports pelvaVan
 
 ''' <summary>
 ''' Command that writes plan edits to file and to the edit session while an edit session is open.
 ''' </summary>
-<ProgId("SaveEdits_NET.SaveEdits")> _
+<ProgId("SaveEdits_NET.SaveEdits"), Guid("72CF9512-5CFE-4D7B-9940-EEC2015098AC")> _
 Public Class SaveEdits
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

@@ -8,7 +8,7 @@ Imports PublishToArcGISOnlineUI
 ''' <summary>
 ''' Publishes the plan as a layer package to ArcGIS Online after signing the user in.
 ''' </summary>
-<ProgId("SharePlanPackage_NET.SharePlanPackage")> _
+<ProgId("SharePlanPackage_NET.SharePlanPackage"), Guid("32381AFD-B852-4B39-AF04-EAF2E0EF095C")> _
 Public Class SharePlanPackage
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

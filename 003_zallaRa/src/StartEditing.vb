@@ -7,7 +7,7 @@ Imports ESRI.ArcGIS.esriSystem
 ''' <summary>
 ''' Command that opens a plan edit session.
 ''' </summary>
-<ProgId("StartEditing_NET.StartEditing")> _
+<ProgId("StartEditing_NET.StartEditing"), Guid("81053F7E-8ABC-4599-B3B3-7F32C929BC54")> _
 Public Class StartEditing
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

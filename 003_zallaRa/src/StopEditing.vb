@@ -5,15 +5,13 @@ Imports ESRI.ArcGIS.SystemUI
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Carto
-Imports pelvaVan.IDxEdit
-Imports pelvaVan.IDxProperties
-Imports pelvaVan.IFileOperations
+Imports pelvaVan
 
 
 ''' <summary>
 ''' Ends a plan edit session, saving or discarding pending edits first.
 ''' </summary>
-<ProgId("StopEditing_NET.StopEditing")> _
+<ProgId("StopEditing_NET.StopEditing"), Guid("E480E5AB-0F0F-44F6-93AD-CA75BC017553")> _
 Public Class StopEditing
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

@@ -12,14 +12,13 @@ Imports ESRI.ArcGIS.Display
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports pelvaVan
-Imports pelvaVan.IDxProperties
 
 
 ''' <summary>
 ''' Shows the symbology form and applies its choices to the plan geography layer's renderer and
 ''' district labels.
 ''' </summary>
-<ProgId("SymbologyPlan_NET.SymbologyPlan")> _
+<ProgId("SymbologyPlan_NET.SymbologyPlan"), Guid("29920770-27A3-419A-B6EB-9A586322F427")> _
 Public Class SymbologyPlan
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

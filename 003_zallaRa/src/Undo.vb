@@ -11,7 +11,7 @@ Imports ESRI.ArcGIS.SystemUI
 ''' Command that undoes the extension's last edit operation and redraws the layer found for the
 ''' plan.
 ''' </summary>
-<ProgId("zallaRa.Undo")>
+<ProgId("zallaRa.Undo"), Guid("0DEE01F3-CE91-4307-882F-2F373C15A20F")>
 Public Class Undo
     Implements ICommand
     '

@@ -317,8 +317,7 @@ Module UtilityFunctions
     ' With no application passed, the running application is obtained and written back through
     ' ByRef to the caller's variable.
     If pApp Is Nothing Then
-      pType = Type.GetTypeFromProgID("esriFramework.AppRef")
-      pObj = Activator.CreateInstance(pType)
+      pObj = CreateObject("esriFramework.AppRef")
       pApp = pObj
     End If
     pMxDocument = pApp.Document

@@ -19,7 +19,7 @@ Imports elneVo
 ''' element is found again by its name, so running the command again replaces those elements instead
 ''' of adding copies.
 ''' </summary>
-<ProgId("cmdLayout_NET.cmdLayout")> _
+<ProgId("cmdLayout_NET.cmdLayout"), Guid("E97F94DF-12DF-4423-AD0B-541C1288B6C3")> _
 Public Class cmdLayout
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

@@ -11,7 +11,7 @@ Imports pelvaVan
 ''' Opens the plan report window. It is enabled under the same extension rules as the layout
 ''' command.
 ''' </summary>
-<ProgId("cmdReport_NET.cmdReport")> _
+<ProgId("cmdReport_NET.cmdReport"), Guid("D629AF46-77C1-425C-AF93-F8BF12549F51")> _
 Public Class cmdReport
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

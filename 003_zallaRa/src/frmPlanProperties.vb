@@ -18,7 +18,7 @@ Imports System.Windows.Forms
 Imports System.Xml
 
 Imports pelvaVan
-Imports fensaTroPlan
+Imports esriDistGenPlan
 Imports ESRI.ArcGIS.esriSystem.UID
 Imports elneVo
 Imports ESRI.ArcGIS.ArcMapUI
@@ -30,7 +30,7 @@ Imports ESRI.ArcGIS.ArcMapUI
 Friend Class frmPlanProperties
     Inherits System.Windows.Forms.Form
     ' VARIABLES
-    Private m_pPlanProps As fensaTroPlan.IPlanProperties      ' Property Object
+    Private m_pPlanProps As IPlanProperties      ' Property Object
     Private m_sVarsXML As String
 
     Private m_DocXML As XmlDocument

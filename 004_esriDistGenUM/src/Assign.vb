@@ -11,7 +11,7 @@ Imports pelvaVan
 ''' Toolbar command that hands the assignment to AssignDistrict. It holds only the application hook
 ''' and the extension interfaces it reads.
 ''' </summary>
-<ProgId("Assign_NET.Assign")> _
+<ProgId("Assign_NET.Assign"), Guid("85F21952-8C61-4631-9005-C11D99F7E1BF")> _
 Public Class Assign
     Implements ICommand
 

@@ -11,7 +11,7 @@ Imports ESRI.ArcGIS.esriSystem
 ''' <summary>
 ''' Toolbar button that previews statistics for the current selection.
 ''' </summary>
-<System.Runtime.InteropServices.ProgId("PreviewStatistics_NET.PreviewStatistics")> _
+<System.Runtime.InteropServices.ProgId("PreviewStatistics_NET.PreviewStatistics"), System.Runtime.InteropServices.Guid("32110C93-9E44-4595-9989-CE78A844E5EB")> _
 Public Class PreviewStatistics
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

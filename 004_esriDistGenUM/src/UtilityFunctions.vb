@@ -91,8 +91,7 @@ Const c_sModuleFileName As String = "C:\Prjs\AIDistricting\Source\UnionManager\U
 
         ' With no application passed in, AppRef attaches to the running ArcMap session.
         If pApp Is Nothing Then
-            appType = Type.GetTypeFromProgID("esriFramework.AppRef")
-            appObj = Activator.CreateInstance(appType)
+            appObj = CreateObject("esriFramework.AppRef")
             pApp = CType(appObj, IApplication)
         End If
 

@@ -64,8 +64,7 @@ Public Class DockWinChart
     Dim oChartFrm As frmChart
     ' The application comes from AppRef rather than the hook, so this also works from the
     ' constructor, before OnCreate has run.
-    oAppRefType = System.Type.GetTypeFromProgID("esriFramework.AppRef")
-    oAppRef = System.Activator.CreateInstance(oAppRefType)
+    oAppRef = CreateObject("esriFramework.AppRef")
     m_pApp = oAppRef
 
     If m_pApp Is Nothing Then

@@ -16,7 +16,7 @@ Imports esriDistGenUM
 ''' <summary>
 ''' Command, not a tool, that opens the attribute query dialog for selecting source geography.
 ''' </summary>
-<ProgId("SelectAttribute_NET.SelectAttribute")> _
+<ProgId("SelectAttribute_NET.SelectAttribute"), Guid("1FB81F34-76C4-472B-9179-33FA10BF72DB")> _
 Public Class SelectAttribute
     Implements ICommand
 

@@ -305,8 +305,7 @@ gotError:
         Dim iLayer As Integer
 
         If pApp Is Nothing Then
-            Dim mxAppRefType As Type = System.Type.GetTypeFromProgID("esriFramework.AppRef")
-            Dim mxAppRefObj As Object = System.Activator.CreateInstance(mxAppRefType)
+            Dim mxAppRefObj As Object = CreateObject("esriFramework.AppRef")
             pApp = CType(mxAppRefObj, IApplication)
         End If
 

@@ -1,0 +1,89 @@
+Imports System.Runtime.InteropServices
+Imports ESRI.ArcGIS.Framework
+Imports ESRI.ArcGIS.SystemUI
+
+Namespace Global.esriDistGenPF
+
+    ''' <summary>
+    ''' Districting Admin menu command. Removes source geography from a plan workspace.
+    ''' </summary>
+    <ProgId("esriDistGenPF.RemoveSG"), Guid("B276E7B9-0B2D-4EA7-BCE7-A7119029F93C")> _
+    Public Class RemoveSG
+        Implements ESRI.ArcGIS.SystemUI.ICommand
+
+        Private m_pApp As IApplication
+
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
+        ReadOnly Property ICommand_Bitmap() As Integer Implements ESRI.ArcGIS.SystemUI.ICommand.Bitmap
+            Get
+
+            End Get
+        End Property
+
+        ReadOnly Property ICommand_Caption() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Caption
+            Get
+                ICommand_Caption = "Remove Source Geography..."
+            End Get
+        End Property
+
+        ReadOnly Property ICommand_Category() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Category
+            Get
+                ICommand_Category = "Districting Tools"
+            End Get
+        End Property
+
+        ReadOnly Property ICommand_Checked() As Boolean Implements ESRI.ArcGIS.SystemUI.ICommand.Checked
+            Get
+            End Get
+        End Property
+
+        ReadOnly Property ICommand_Enabled() As Boolean Implements ESRI.ArcGIS.SystemUI.ICommand.Enabled
+            Get
+                ICommand_Enabled = True
+            End Get
+        End Property
+
+        ReadOnly Property ICommand_HelpContextID() As Integer Implements ESRI.ArcGIS.SystemUI.ICommand.HelpContextID
+            Get
+
+            End Get
+        End Property
+
+        ReadOnly Property ICommand_HelpFile() As String Implements ESRI.ArcGIS.SystemUI.ICommand.HelpFile
+            Get
+                ICommand_HelpFile = zallaRa.InitMain.g_sHelpFile
+            End Get
+        End Property
+
+        ReadOnly Property ICommand_Message() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Message
+            Get
+                ICommand_Message = "Remove source geography from a plan workspace."
+            End Get
+        End Property
+
+        ReadOnly Property ICommand_Name() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Name
+            Get
+                ICommand_Name = "RemoveSG"
+            End Get
+        End Property
+
+        ReadOnly Property ICommand_Tooltip() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Tooltip
+            Get
+                ICommand_Tooltip = "Remove Source Geography"
+            End Get
+        End Property
+
+        Sub ICommand_OnClick() Implements ESRI.ArcGIS.SystemUI.ICommand.OnClick
+
+        End Sub
+
+        Sub ICommand_OnCreate(ByVal hook As Object) Implements ESRI.ArcGIS.SystemUI.ICommand.OnCreate
+            m_pApp = hook
+        End Sub
+
+    End Class
+
+End Namespace
