@@ -312,7 +312,6 @@ Module UtilityFunctions
     Dim pFeatureLayer As IFeatureLayer
 
     Dim lCount As Integer
-    Dim pType As Type
     Dim pObj As Object
     ' With no application passed, the running application is obtained and written back through
     ' ByRef to the caller's variable.

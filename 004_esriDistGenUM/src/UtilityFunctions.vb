@@ -84,7 +84,6 @@ Const c_sModuleFileName As String = "C:\Prjs\AIDistricting\Source\UnionManager\U
         Dim lIndex As Integer
         Dim pLayer As ILayer
 
-        Dim appType As Type
         Dim appObj As Object
 
         On Error GoTo ErrorHandler

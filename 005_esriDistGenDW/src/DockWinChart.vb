@@ -58,7 +58,6 @@ Public Class DockWinChart
     On Error GoTo UpdateChart_Error
 
     'get appref for this document
-    Dim oAppRefType As Type
     Dim oAppRef As Object
 
     Dim oChartFrm As frmChart
