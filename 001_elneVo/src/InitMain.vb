@@ -154,7 +154,7 @@ Public Module InitMain
 
 End Module
 ''' <summary>
-''' Asks Windows for the user name through WNetGetUser. Passing Nothing as the local name
+''' Asks Windows for the user name through WNetGetUser. Passing an empty local name
 ''' requests the current user of the process rather than the user of a mapped drive.
 ''' </summary>
 Friend Module NetUserId
@@ -167,7 +167,7 @@ Friend Module NetUserId
         Dim iRet As Short
         Dim szBuf As String
         Dim nlen As Integer
-        Dim szLocalName As Object = Nothing
+        Dim szLocalName As Object = ""
         sRet = ""
         ' The buffer has 256 spaces and 255 is passed as its length, which leaves room for the
         ' terminating null that the call writes.
