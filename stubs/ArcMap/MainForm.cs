@@ -12,7 +12,7 @@ using App = ESRI.ArcGIS.Framework.Application;
 
 namespace HostStandIn
 {
-    class MainForm : Form
+    public class MainForm : Form
     {
         // The id under which the parts find the host's Help menu.
         const string HelpMenuID = "{119591D1-0255-11D2-8D20-080009EE4E51}";

@@ -12,7 +12,7 @@ using App = ESRI.ArcGIS.Framework.Application;
 
 namespace HostStandIn
 {
-    static class Program
+    public static class Program
     {
         [STAThread]
         static void Main(string[] args)
@@ -53,7 +53,7 @@ namespace HostStandIn
         }
 
         // As registration does: each public class is entered in the class registry, then its ComRegisterFunction runs with its key.
-        static void RegisterParts()
+        public static void RegisterParts()
         {
             foreach (Assembly a in LoadParts())
                 foreach (Type t in TypesOf(a).Where(t => t.IsClass && t.IsPublic && !t.IsAbstract && t.GetConstructor(Type.EmptyTypes) != null))
@@ -69,7 +69,7 @@ namespace HostStandIn
         }
 
         // Each class registered under MxExtension is made and started with the application.
-        static void StartExtensions(App app)
+        public static void StartExtensions(App app)
         {
             foreach (Type t in MxExtension.Category.Classes)
             {
