@@ -2,6 +2,8 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
+using System.IO;
+using System.Linq;
 using System.Runtime.CompilerServices;
 using ESRI.ArcGIS.Display;
 using ESRI.ArcGIS.esriSystem;
@@ -56,6 +58,7 @@ namespace ESRI.ArcGIS.Geodatabase
         public int Length { get; set; }
         public string Name_2 { set { Name = value; } }
         public esriFieldType Type_2 { set { Type = value; } }
+        internal esriGeometryType GeometryType { get; set; }
 
         public string AliasName
         {
@@ -63,7 +66,7 @@ namespace ESRI.ArcGIS.Geodatabase
             set { m_alias = value; }
         }
 
-        public IClone Clone() { return new Field { Name = Name, m_alias = m_alias, Type = Type, Length = Length }; }
+        public IClone Clone() { return new Field { Name = Name, m_alias = m_alias, Type = Type, Length = Length, GeometryType = GeometryType }; }
     }
 
     public class FieldClass : Field { }
@@ -105,9 +108,13 @@ namespace ESRI.ArcGIS.Geodatabase
 
         public void AddField(IField Field) { m_fields.Add(Field); }
 
+        // A plain name also finds the one joined field <table>.<name> it stands for.
         public int FindField(string Name)
         {
-            return m_fields.FindIndex(f => f != null && string.Equals(f.Name, Name, StringComparison.OrdinalIgnoreCase));
+            int i = m_fields.FindIndex(f => f != null && string.Equals(f.Name, Name, StringComparison.OrdinalIgnoreCase));
+            if (i >= 0 || Name.Contains(".")) return i;
+            var joined = m_fields.FindAll(f => f != null && f.Name.EndsWith("." + Name, StringComparison.OrdinalIgnoreCase));
+            return joined.Count == 1 ? m_fields.IndexOf(joined[0]) : -1;
         }
 
         public IClone Clone()
@@ -298,7 +305,11 @@ namespace ESRI.ArcGIS.Geodatabase
         public IRelationshipClass Open(string Name, ITable OriginClass, string OriginPrimaryKey, ITable DestinationClass,
             string OriginForeignKey, string ForwardPathLabel, string BackwardPathLabel, esriRelCardinality Cardinality)
         {
-            throw new NotImplementedException();
+            return new MemoryRelationshipClass
+            {
+                Name = Name, Origin = (GdbTable)OriginClass, OriginPrimaryKey = OriginPrimaryKey,
+                Destination = (GdbTable)DestinationClass, OriginForeignKey = OriginForeignKey
+            };
         }
     }
 
@@ -381,7 +392,17 @@ namespace ESRI.ArcGIS.Geodatabase
         public string PathName { get; set; }
         public string WorkspaceFactoryProgID { get; set; }
 
-        public object Open() { throw new NotImplementedException(); }
+        // A shapefile workspace is a folder (made if missing); the rest are SQLite files.
+        public object Open()
+        {
+            if (WorkspaceFactoryProgID == ShapefileWorkspace.ShapefileProgID)
+            {
+                string folder = Workspace.FullPath(PathName);
+                Directory.CreateDirectory(folder);
+                return Workspace.OpenFile(folder, false);
+            }
+            return Workspace.OpenFile(PathName, false);
+        }
     }
 
     public class TableName : ITableName, IDatasetName, IName
@@ -389,7 +410,7 @@ namespace ESRI.ArcGIS.Geodatabase
         public string Name { get; set; }
         public IWorkspaceName WorkspaceName { get; set; }
 
-        public object Open() { throw new NotImplementedException(); }
+        public object Open() { return ((Workspace)((IName)WorkspaceName).Open()).Open(Name); }
     }
 
     public class FeatureClassName : TableName, IFeatureClassName { }
@@ -421,7 +442,12 @@ namespace ESRI.ArcGIS.Geodatabase
             IFeatureClassName OutputFClassName, object OutputGeometryDef, IFields OutputFields, string ConfigKey,
             int FlushInterval, int parentHWnd)
         {
-            throw new NotImplementedException();
+            var input = (GdbTable)((IName)InputDatasetName).Open();
+            var ws = (Workspace)((IName)((IDatasetName)OutputFClassName).WorkspaceName).Open();
+            var output = (ITable)ws.CreateFeatureClass(((IDatasetName)OutputFClassName).Name, OutputFields, null, null, esriFeatureType.esriFTSimple, null, ConfigKey);
+            var cursor = output.Insert(true);
+            foreach (var row in input.Rows(InputQueryFilter)) cursor.InsertRow(row);
+            cursor.Flush();
         }
     }
 
@@ -455,12 +481,36 @@ namespace ESRI.ArcGIS.Geodatabase
 
     public class DataStatistics : IDataStatistics
     {
-        public ICursor Cursor { private get; set; }
+        private ICursor m_cursor;
+        private List<object> m_values;
+
         public string Field { get; set; }
         public int SampleRate { get; set; }
         public bool SimpleStats { get; set; }
-        public int UniqueValueCount { get { throw new NotImplementedException(); } }
-        public IEnumerator UniqueValues { get { throw new NotImplementedException(); } }
+        public int UniqueValueCount { get { return Values().Count; } }
+        public IEnumerator UniqueValues { get { return new ValueEnum(Values()); } }
+
+        public ICursor Cursor
+        {
+            set
+            {
+                m_cursor = value;
+                m_values = null;
+            }
+        }
+
+        // The field's distinct values over the cursor's rows, nulls left out, in sorted order.
+        private List<object> Values()
+        {
+            if (m_values != null) return m_values;
+            var values = new SortedSet<object>(Comparer<object>.Create((a, b) => Comparer.DefaultInvariant.Compare(a, b)));
+            for (IRow row = m_cursor.NextRow(); row != null; row = m_cursor.NextRow())
+            {
+                object v = row.Value[row.Fields.FindField(Field)];
+                if (!(v is DBNull)) values.Add(v);
+            }
+            return m_values = values.ToList();
+        }
     }
 
     public interface IEnumGeometryBind
@@ -470,9 +520,19 @@ namespace ESRI.ArcGIS.Geodatabase
 
     public class EnumFeatureGeometry : IEnumGeometryBind, IEnumGeometry
     {
-        public void BindGeometrySource(IQueryFilter outputFilter, object Source) { throw new NotImplementedException(); }
-        public IGeometry Next() { throw new NotImplementedException(); }
-        public void Reset() { throw new NotImplementedException(); }
+        private List<IGeometry> m_shapes = new List<IGeometry>();
+        private int m_next;
+
+        // Source is a selection set or a feature class; the shapes of its rows that pass the filter are gone through.
+        public void BindGeometrySource(IQueryFilter outputFilter, object Source)
+        {
+            var rows = Source is SelectionSet set ? set.Rows(outputFilter) : ((GdbTable)Source).Rows(outputFilter);
+            m_shapes = rows.Select(r => r.Shape).Where(s => s != null).ToList();
+            m_next = 0;
+        }
+
+        public IGeometry Next() { return m_next < m_shapes.Count ? m_shapes[m_next++] : null; }
+        public void Reset() { m_next = 0; }
     }
 
     public class EnumFeatureGeometryClass : EnumFeatureGeometry { }
