@@ -1,6 +1,7 @@
 // Stand-in for the host API namespace ESRI.ArcGIS.Carto (maps, layers, renderers, legends, layout elements, graphs).
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Runtime.CompilerServices;
 using ESRI.ArcGIS.Display;
 using ESRI.ArcGIS.esriSystem;
@@ -132,8 +133,11 @@ namespace ESRI.ArcGIS.Carto
         string LayerDescription { get; set; }
     }
 
-    public class FeatureLayer : IGeoFeatureLayer, IFeatureSelection, IDisplayTable, IDisplayRelationshipClass, ILayerGeneralProperties
+    public class FeatureLayer : IGeoFeatureLayer, IFeatureSelection, IDisplayTable, IDisplayRelationshipClass, ILayerGeneralProperties, IGeoDataset
     {
+        private RelQueryTable m_join;
+        private ISelectionSet m_selection;
+
         public string Name { get; set; }
         public bool Selectable { get; set; } = true;
         public bool Cached { get; set; }
@@ -143,23 +147,67 @@ namespace ESRI.ArcGIS.Carto
         public IAnnotateLayerPropertiesCollection AnnotationProperties { get; set; }
         public string LayerDescription { get; set; }
         public esriSelectionResultEnum CombinationMethod { get; set; }
-        public ISelectionSet SelectionSet { get; set; }
-        public IEnvelope AreaOfInterest { get { throw new NotImplementedException(); } }
-        public ITable DisplayTable { get { throw new NotImplementedException(); } }
+        public ISpatialReference SpatialReference { get { return ((IGeoDataset)FeatureClass).SpatialReference; } }
+
+        // The whole extent of the layer's features.
+        public IEnvelope AreaOfInterest
+        {
+            get
+            {
+                var bag = new GeometryBag();
+                var cursor = FeatureClass.Search(null, false);
+                for (IFeature f = cursor.NextFeature(); f != null; f = cursor.NextFeature())
+                    if (f.Shape != null) bag.AddGeometry(f.Shape);
+                return bag.Envelope;
+            }
+        }
+
+        // The feature class, or the feature class with the joined table while a join is shown.
+        public ITable DisplayTable { get { return m_join ?? (ITable)FeatureClass; } }
+
+        // The selection holds OIDs of the layer's feature class.
+        public ISelectionSet SelectionSet
+        {
+            get { return m_selection ?? (m_selection = new SelectionSet((GdbTable)FeatureClass, new int[0])); }
+            set { m_selection = value; }
+        }
 
         public IFeatureCursor Search(IQueryFilter QueryFilter, bool Recycling) { return FeatureClass.Search(QueryFilter, Recycling); }
 
-        public void Add(IFeature Feature) { throw new NotImplementedException(); }
-        public void Clear() { throw new NotImplementedException(); }
-        public void SelectFeatures(IQueryFilter Filter, esriSelectionResultEnum Method, bool justOne) { throw new NotImplementedException(); }
-        public ICursor SearchDisplayTable(IQueryFilter pQueryFilter, bool Recycling) { throw new NotImplementedException(); }
+        public void Add(IFeature Feature) { ((SelectionSet)SelectionSet).Add(((GdbRow)Feature).Oid); }
+        public void Clear() { m_selection = null; }
+
+        // The filter runs on the display table, so it may name joined fields.
+        public void SelectFeatures(IQueryFilter Filter, esriSelectionResultEnum Method, bool justOne)
+        {
+            var found = ((SelectionSet)SelectDisplayTable(Filter, esriSelectionType.esriSelectionTypeIDSet, esriSelectionOption.esriSelectionOptionNormal, null)).Oids;
+            if (justOne && found.Count > 1) found = found.GetRange(0, 1);
+            var old = (SelectionSet)SelectionSet;
+            var hits = new HashSet<int>(found);
+            IEnumerable<int> oids;
+            switch (Method)
+            {
+                case esriSelectionResultEnum.esriSelectionResultAdd: oids = old.Oids.Concat(found); break;
+                case esriSelectionResultEnum.esriSelectionResultSubtract: oids = old.Oids.Where(o => !hits.Contains(o)); break;
+                case esriSelectionResultEnum.esriSelectionResultAnd: oids = old.Oids.Where(hits.Contains); break;
+                case esriSelectionResultEnum.esriSelectionResultXOR: oids = old.Oids.Where(o => !hits.Contains(o)).Concat(found.Where(o => !old.Contains(o))); break;
+                default: oids = found; break;
+            }
+            m_selection = new SelectionSet((GdbTable)FeatureClass, oids.ToList());
+        }
+
+        public ICursor SearchDisplayTable(IQueryFilter pQueryFilter, bool Recycling) { return DisplayTable.Search(pQueryFilter, Recycling); }
 
         public ISelectionSet SelectDisplayTable(IQueryFilter pQueryFilter, esriSelectionType selType, esriSelectionOption selOption, IWorkspace pSelWorkspace)
         {
-            throw new NotImplementedException();
+            var table = (GdbTable)DisplayTable;
+            return new SelectionSet(table, table.Rows(pQueryFilter).Select(r => r.Oid));
         }
 
-        public void DisplayRelationshipClass(IRelationshipClass relClass, esriJoinType JoinType) { throw new NotImplementedException(); }
+        public void DisplayRelationshipClass(IRelationshipClass relClass, esriJoinType JoinType)
+        {
+            m_join = relClass == null ? null : new RelQueryTable((MemoryRelationshipClass)relClass, JoinType);
+        }
     }
 
     public class FeatureLayerClass : FeatureLayer { }
@@ -170,10 +218,26 @@ namespace ESRI.ArcGIS.Carto
         ITable Table { get; set; }
     }
 
-    public class StandaloneTable : IStandaloneTable
+    public class StandaloneTable : IStandaloneTable, IDisplayTable, IDisplayRelationshipClass
     {
+        private RelQueryTable m_join;
+
         public string Name { get; set; }
         public ITable Table { get; set; }
+        public ITable DisplayTable { get { return m_join ?? Table; } }
+
+        public ICursor SearchDisplayTable(IQueryFilter pQueryFilter, bool Recycling) { return DisplayTable.Search(pQueryFilter, Recycling); }
+
+        public ISelectionSet SelectDisplayTable(IQueryFilter pQueryFilter, esriSelectionType selType, esriSelectionOption selOption, IWorkspace pSelWorkspace)
+        {
+            var table = (GdbTable)DisplayTable;
+            return new SelectionSet(table, table.Rows(pQueryFilter).Select(r => r.Oid));
+        }
+
+        public void DisplayRelationshipClass(IRelationshipClass relClass, esriJoinType JoinType)
+        {
+            m_join = relClass == null ? null : new RelQueryTable((MemoryRelationshipClass)relClass, JoinType);
+        }
     }
 
     public class StandaloneTableClass : StandaloneTable { }
@@ -243,7 +307,7 @@ namespace ESRI.ArcGIS.Carto
         public IEnvelope Extent { get; set; }
         public IScreenDisplay ScreenDisplay { get; set; }
         public int LayerCount { get { return m_layers.Count; } }
-        public int SelectionCount { get { throw new NotImplementedException(); } }
+        public int SelectionCount { get { return FeatureLayers(m_layers).Sum(l => l.SelectionSet.Count); } }
         public int StandaloneTableCount { get { return m_tables.Count; } }
 
         public ILayer Layer(int Index) { return m_layers[Index]; }
@@ -271,7 +335,21 @@ namespace ESRI.ArcGIS.Carto
             ContentsChanged?.Invoke();
         }
 
-        public void ClearSelection() { throw new NotImplementedException(); }
+        public void ClearSelection()
+        {
+            foreach (var layer in FeatureLayers(m_layers)) layer.Clear();
+            SelectionChanged?.Invoke();
+        }
+
+        private static IEnumerable<IFeatureSelection> FeatureLayers(IEnumerable<ILayer> layers)
+        {
+            foreach (var layer in layers)
+            {
+                if (layer is IFeatureSelection selection) yield return selection;
+                if (layer is ICompositeLayer group)
+                    foreach (var inner in FeatureLayers(Enumerable.Range(0, group.Count).Select(group.Layer))) yield return inner;
+            }
+        }
 
         public void Refresh() { }
 

@@ -64,8 +64,6 @@ namespace ESRI.ArcGIS.Geodatabase
             }
         }
 
-        internal static string Q(string name) { return "\"" + name.Replace("\"", "\"\"") + "\""; }
-
         internal SqliteCommand Command(string sql, params object[] args)
         {
             var cmd = new SqliteCommand(sql, Cn);
@@ -148,15 +146,15 @@ namespace ESRI.ArcGIS.Geodatabase
             esriGeometryType shapeType = esriGeometryType.esriGeometryPolygon;
             for (int i = 0; i < fields.FieldCount; i++)
             {
-                IField f = fields.Field[i];
-                cols.Add(Q(FieldName(f.Name)) + " " + GdbTable.SqlType(f));
+                IField f = fields[i];
+                cols.Add(Sql.Q(FieldName(f.Name)) + " " + GdbTable.SqlType(f));
                 if (f.Type == esriFieldType.esriFieldTypeGeometry)
                 {
                     if (string.IsNullOrEmpty(shapeField)) shapeField = f.Name;
                     if (f is Field fd && fd.GeometryType != esriGeometryType.esriGeometryNull) shapeType = fd.GeometryType;
                 }
             }
-            Exec("CREATE TABLE " + Q(name) + " (" + string.Join(", ", cols) + ")");
+            Exec("CREATE TABLE " + Sql.Q(name) + " (" + string.Join(", ", cols) + ")");
             if (!string.IsNullOrEmpty(shapeField))
                 Exec("INSERT OR REPLACE INTO GDB_ShapeInfo (TableName, ShapeField, ShapeType) VALUES (@p0, @p1, @p2)", name, FieldName(shapeField), (int)shapeType);
             var table = new GdbTable(this, name);
@@ -168,7 +166,7 @@ namespace ESRI.ArcGIS.Geodatabase
 
         internal virtual void Drop(string name)
         {
-            Exec("DROP TABLE IF EXISTS " + Q(name));
+            Exec("DROP TABLE IF EXISTS " + Sql.Q(name));
             Exec("DELETE FROM GDB_ShapeInfo WHERE TableName = @p0", name);
         }
 
@@ -262,6 +260,11 @@ namespace ESRI.ArcGIS.Geodatabase
         }
     }
 
+    internal static class Sql
+    {
+        public static string Q(string name) { return "\"" + name.Replace("\"", "\"\"") + "\""; }
+    }
+
     internal class DatasetNameEnum : IEnumDatasetName
     {
         private readonly List<IDatasetName> m_names;
@@ -306,7 +309,7 @@ namespace ESRI.ArcGIS.Geodatabase
             FieldList = new Fields();
             OidColumn = null;
             ShapeIndex = -1;
-            using (var cmd = Ws.Command("PRAGMA table_info(" + Workspace.Q(Name) + ")"))
+            using (var cmd = Ws.Command("PRAGMA table_info(" + Sql.Q(Name) + ")"))
             using (var reader = cmd.ExecuteReader())
                 while (reader.Read())
                 {
@@ -355,9 +358,9 @@ namespace ESRI.ArcGIS.Geodatabase
         }
 
         // The SQL the rows are read from, and each field's column in it.
-        internal virtual string FromSql { get { return Workspace.Q(Name); } }
-        internal virtual string ColumnSql(int index) { return Workspace.Q(Name) + "." + Workspace.Q(FieldList.Field[index].Name); }
-        internal virtual string OidSql { get { return Workspace.Q(Name) + "." + (OidColumn == null ? "rowid" : Workspace.Q(OidColumn)); } }
+        internal virtual string FromSql { get { return Sql.Q(Name); } }
+        internal virtual string ColumnSql(int index) { return Sql.Q(Name) + "." + Sql.Q(FieldList[index].Name); }
+        internal virtual string OidSql { get { return Sql.Q(Name) + "." + (OidColumn == null ? "rowid" : Sql.Q(OidColumn)); } }
 
         public IFields Fields { get { return FieldList; } }
         public int FindField(string Name) { return FieldList.FindField(Name); }
@@ -401,7 +404,7 @@ namespace ESRI.ArcGIS.Geodatabase
                 {
                     var row = new GdbRow(this) { Oid = oidColumns == 1 && !reader.IsDBNull(0) ? Convert.ToInt32(reader.GetValue(0)) : -1 };
                     for (int i = 0; i < FieldList.FieldCount; i++)
-                        row.Values[i] = FromDb(reader.IsDBNull(i + oidColumns) ? null : reader.GetValue(i + oidColumns), FieldList.Field[i].Type);
+                        row.Values[i] = FromDb(reader.IsDBNull(i + oidColumns) ? null : reader.GetValue(i + oidColumns), FieldList[i].Type);
                     rows.Add(row);
                 }
             return rows;
@@ -437,11 +440,11 @@ namespace ESRI.ArcGIS.Geodatabase
             for (int i = 0; i < values.Length; i++)
             {
                 if (i == OidFieldIndex || values[i] == null) continue;
-                cols.Add(Workspace.Q(FieldList.Field[i].Name));
+                cols.Add(Sql.Q(FieldList[i].Name));
                 args.Add(ToDb(values[i]));
             }
-            string sql = cols.Count == 0 ? "INSERT INTO " + Workspace.Q(Name) + " DEFAULT VALUES"
-                : "INSERT INTO " + Workspace.Q(Name) + " (" + string.Join(", ", cols) + ") VALUES (" + string.Join(", ", args.Select((a, i) => "@p" + i)) + ")";
+            string sql = cols.Count == 0 ? "INSERT INTO " + Sql.Q(Name) + " DEFAULT VALUES"
+                : "INSERT INTO " + Sql.Q(Name) + " (" + string.Join(", ", cols) + ") VALUES (" + string.Join(", ", args.Select((a, i) => "@p" + i)) + ")";
             Ws.Exec(sql, args.ToArray());
             return Convert.ToInt32(Ws.Scalar("SELECT last_insert_rowid()"));
         }
@@ -454,15 +457,15 @@ namespace ESRI.ArcGIS.Geodatabase
             {
                 if (i == OidFieldIndex) continue;
                 args.Add(ToDb(values[i]));
-                sets.Add(Workspace.Q(FieldList.Field[i].Name) + " = @p" + (args.Count - 1));
+                sets.Add(Sql.Q(FieldList[i].Name) + " = @p" + (args.Count - 1));
             }
             if (sets.Count > 0)
-                Ws.Exec("UPDATE " + Workspace.Q(Name) + " SET " + string.Join(", ", sets) + " WHERE " + (OidColumn == null ? "rowid" : Workspace.Q(OidColumn)) + " = @p0", args.ToArray());
+                Ws.Exec("UPDATE " + Sql.Q(Name) + " SET " + string.Join(", ", sets) + " WHERE " + (OidColumn == null ? "rowid" : Sql.Q(OidColumn)) + " = @p0", args.ToArray());
         }
 
         internal virtual void DeleteOid(int oid)
         {
-            Ws.Exec("DELETE FROM " + Workspace.Q(Name) + " WHERE " + (OidColumn == null ? "rowid" : Workspace.Q(OidColumn)) + " = @p0", oid);
+            Ws.Exec("DELETE FROM " + Sql.Q(Name) + " WHERE " + (OidColumn == null ? "rowid" : Sql.Q(OidColumn)) + " = @p0", oid);
         }
 
         // A row of this table holding the values of a row or buffer of any table, matched by field name.
@@ -472,7 +475,7 @@ namespace ESRI.ArcGIS.Geodatabase
             var values = new object[FieldList.FieldCount];
             for (int i = 0; i < values.Length; i++)
             {
-                int j = buffer.Fields.FindField(FieldList.Field[i].Name);
+                int j = buffer.Fields.FindField(FieldList[i].Name);
                 if (j >= 0) values[i] = buffer[j];
             }
             return values;
@@ -500,7 +503,7 @@ namespace ESRI.ArcGIS.Geodatabase
 
         public void AddField(IField Field)
         {
-            Ws.Exec("ALTER TABLE " + Workspace.Q(Name) + " ADD COLUMN " + Workspace.Q(Ws.FieldName(Field.Name)) + " " + SqlType(Field));
+            Ws.Exec("ALTER TABLE " + Sql.Q(Name) + " ADD COLUMN " + Sql.Q(Ws.FieldName(Field.Name)) + " " + SqlType(Field));
             Refresh();
             Ws.Changed(this);
         }
@@ -556,11 +559,11 @@ namespace ESRI.ArcGIS.Geodatabase
             foreach (var t in new[] { m_source, m_origin })
                 for (int i = 0; i < t.FieldList.FieldCount; i++)
                 {
-                    var f = (Field)((Field)t.FieldList.Field[i]).Clone();
+                    var f = (Field)((Field)t.FieldList[i]).Clone();
                     if (!(t is RelQueryTable)) f.Name = t.Name + "." + f.Name;
                     FieldList.AddField(f);
                 }
-            string origin = Workspace.Q(m_origin.Name);
+            string origin = Sql.Q(m_origin.Name);
             if (m_origin.Ws != Ws) origin = Ws.Attach(m_origin.Ws) + "." + origin + " AS " + origin;
             m_from = m_source.FromSql + (joinType == esriJoinType.esriLeftInnerJoin ? " INNER JOIN " : " LEFT JOIN ") + origin +
                      " ON " + m_source.ColumnSql(m_source.FindField(rel.OriginForeignKey)) + " = " + m_origin.ColumnSql(m_origin.FindField(rel.OriginPrimaryKey));

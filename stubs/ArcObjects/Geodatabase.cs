@@ -506,7 +506,7 @@ namespace ESRI.ArcGIS.Geodatabase
             var values = new SortedSet<object>(Comparer<object>.Create((a, b) => Comparer.DefaultInvariant.Compare(a, b)));
             for (IRow row = m_cursor.NextRow(); row != null; row = m_cursor.NextRow())
             {
-                object v = row.Value[row.Fields.FindField(Field)];
+                object v = row[row.Fields.FindField(Field)];
                 if (!(v is DBNull)) values.Add(v);
             }
             return m_values = values.ToList();

@@ -48,7 +48,7 @@ namespace ESRI.ArcGIS.Geodatabase
             var columns = new List<int>();
             for (int i = 0; i < table.FieldList.FieldCount; i++)
             {
-                IField f = table.FieldList.Field[i];
+                IField f = table.FieldList[i];
                 DbfField dbf;
                 switch (f.Type)
                 {
