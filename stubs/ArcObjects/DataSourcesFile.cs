@@ -14,7 +14,7 @@ namespace ESRI.ArcGIS.DataSourcesFile
         public IWorkspaceName Create(string parentDirectory, string Name, IPropertySet ConnectionProperties, int hWnd)
         {
             var name = new WorkspaceName { PathName = Path.Combine(parentDirectory, Name), WorkspaceFactoryProgID = ShapefileWorkspace.ShapefileProgID };
-            name.Open();
+            Directory.CreateDirectory(Workspace.FullPath(name.PathName));
             return name;
         }
 

@@ -48,8 +48,8 @@ namespace ESRI.ArcGIS.Geodatabase
             {
                 Workspace ws;
                 if (s_open.TryGetValue(path, out ws)) return ws;
-                if (!create && !File.Exists(path)) throw new FileNotFoundException("Workspace not found: " + path, path);
                 if (Directory.Exists(path)) return Shared(path, () => new ShapefileWorkspace(path));
+                if (!create && !File.Exists(path)) throw new FileNotFoundException("Workspace not found: " + path, path);
                 return Shared(path, () => new Workspace(path, path, AccessProgID));
             }
         }

@@ -392,17 +392,8 @@ namespace ESRI.ArcGIS.Geodatabase
         public string PathName { get; set; }
         public string WorkspaceFactoryProgID { get; set; }
 
-        // A shapefile workspace is a folder (made if missing); the rest are SQLite files.
-        public object Open()
-        {
-            if (WorkspaceFactoryProgID == ShapefileWorkspace.ShapefileProgID)
-            {
-                string folder = Workspace.FullPath(PathName);
-                Directory.CreateDirectory(folder);
-                return Workspace.OpenFile(folder, false);
-            }
-            return Workspace.OpenFile(PathName, false);
-        }
+        // A shapefile workspace is a folder; the rest are SQLite files.
+        public object Open() { return Workspace.OpenFile(PathName, false); }
     }
 
     public class TableName : ITableName, IDatasetName, IName
