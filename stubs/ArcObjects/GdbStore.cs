@@ -140,7 +140,7 @@ namespace ESRI.ArcGIS.Geodatabase
             return Create(TableName(Name), Fields, ShapeFieldName);
         }
 
-        internal GdbTable Create(string name, IFields fields, string shapeField)
+        internal GdbTable Create(string name, IFields fields, string shapeField, bool write = true)
         {
             var cols = new List<string>();
             esriGeometryType shapeType = esriGeometryType.esriGeometryPolygon;
@@ -158,7 +158,7 @@ namespace ESRI.ArcGIS.Geodatabase
             if (!string.IsNullOrEmpty(shapeField))
                 Exec("INSERT OR REPLACE INTO GDB_ShapeInfo (TableName, ShapeField, ShapeType) VALUES (@p0, @p1, @p2)", name, FieldName(shapeField), (int)shapeType);
             var table = new GdbTable(this, name);
-            Changed(table);
+            if (write) Changed(table);
             return table;
         }
 

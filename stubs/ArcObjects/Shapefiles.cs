@@ -31,7 +31,7 @@ namespace ESRI.ArcGIS.Geodatabase
                         : f.NumericScale > 0 || f.FieldType == DbfType.Float ? esriFieldType.esriFieldTypeDouble : esriFieldType.esriFieldTypeInteger;
                     fields.AddField(field);
                 }
-                var table = ws.Create(name, fields, "Shape");
+                var table = ws.Create(name, fields, "Shape", false);
                 var values = new object[fields.FieldCount];
                 while (reader.Read())
                 {
