@@ -1,12 +1,18 @@
 // Stands in for the host program's main window: menus, toolbars, table of contents and map view.
 using System;
+using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
 using System.Reflection;
+using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using ESRI.ArcGIS.ADF.CATIDs;
 using ESRI.ArcGIS.ArcMapUI;
+using ESRI.ArcGIS.Carto;
+using ESRI.ArcGIS.Display;
+using ESRI.ArcGIS.esriSystem;
 using ESRI.ArcGIS.Framework;
+using ESRI.ArcGIS.Geodatabase;
 using ESRI.ArcGIS.SystemUI;
 using App = ESRI.ArcGIS.Framework.Application;
 
@@ -29,6 +35,7 @@ namespace HostStandIn
         public MainForm(App app)
         {
             this.app = app;
+            view.App = app;
             Size = new Size(1100, 760);
             var split = new SplitContainer { Dock = DockStyle.Fill };
             Load += (s, e) => split.SplitterDistance = 240;
@@ -100,7 +107,7 @@ namespace HostStandIn
                 if (bar != null) m.DropDownOpening += (s, e) => bar.UpdateItems();
             }
             Doc.ContentsUpdated += (s, e) => ShowContents();
-            Doc.ActiveViewChanged += (s, e) => view.Invalidate();
+            Doc.ActiveViewChanged += (s, e) => view.Redraw();
         }
 
         void UpdateBars()
@@ -159,14 +166,190 @@ namespace HostStandIn
                 node.Expand();
             }
             toc.EndUpdate();
-            view.Invalidate();
+            view.Redraw();
         }
     }
 
-    // The map view: it hands its mouse and key events to the current tool; the layers' drawing comes with the map job.
+    // The map view: draws the focus map's feature layers through their renderers, the selection and the labels, and the feedbacks
+    // being dragged; it hands its mouse and key events to the current tool.
     class MapView : Panel
     {
+        public App App;
+        Bitmap layers;
+        ScreenDisplay display;
+        Map map;
+
         public MapView() { DoubleBuffered = true; TabStop = true; }
         protected override void OnMouseDown(MouseEventArgs e) { Focus(); base.OnMouseDown(e); }
+        protected override void OnSizeChanged(EventArgs e) { base.OnSizeChanged(e); Redraw(); }
+
+        // The layers are drawn anew at the next paint.
+        public void Redraw()
+        {
+            if (layers != null) layers.Dispose();
+            layers = null;
+            Display();
+            Invalidate();
+        }
+
+        // The focus map's display, sized to the window; its refreshes and the map's new contents draw the view again.
+        ScreenDisplay Display()
+        {
+            var doc = App == null ? null : App.Document as MxDocument;
+            var m = doc == null ? null : doc.FocusMap as Map;
+            if (m != map)
+            {
+                if (map != null) { display.Invalidated -= Invalidated; map.ContentsChanged -= Redraw; }
+                map = m;
+                display = m == null ? null : m.ScreenDisplay as ScreenDisplay;
+                if (map != null) { display.Invalidated += Invalidated; map.ContentsChanged += Redraw; }
+            }
+            if (display != null) display.SetDeviceFrame(ClientSize.Width, ClientSize.Height);
+            return display;
+        }
+
+        void Invalidated(bool all)
+        {
+            if (InvokeRequired) { BeginInvoke(new Action<bool>(Invalidated), all); return; }
+            if (all) Redraw(); else Invalidate();
+        }
+
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            base.OnPaint(e);
+            var d = Display();
+            if (d == null || ClientSize.Width == 0 || ClientSize.Height == 0) return;
+            if (layers == null)
+            {
+                layers = new Bitmap(ClientSize.Width, ClientSize.Height);
+                using (var g = Graphics.FromImage(layers))
+                {
+                    g.Clear(BackColor);
+                    DrawMap(g);
+                }
+            }
+            e.Graphics.DrawImage(layers, 0, 0);
+            d.DrawFeedbacks(e.Graphics);
+        }
+
+        // Bottom to top: each layer's features through its renderer, then the labels, then the selected features.
+        void DrawMap(Graphics g)
+        {
+            var all = FeatureLayers(Enumerable.Range(0, map.LayerCount).Select(map.Layer)).Reverse().ToList();
+            // A map not yet zoomed shows all its layers.
+            if (map.Extent.IsEmpty && all.Count > 0)
+            {
+                var bag = new ESRI.ArcGIS.Geometry.GeometryBag();
+                foreach (var l in all) { var aoi = l.AreaOfInterest; if (!aoi.IsEmpty) bag.AddGeometry(aoi); }
+                map.Extent = bag.Envelope;
+            }
+            display.StartDrawing(g);
+            try
+            {
+                foreach (var l in all) Try(l, DrawLayer);
+                foreach (var l in all) Try(l, DrawLabels);
+                foreach (var l in all) Try(l, DrawSelection);
+            }
+            finally { display.FinishDrawing(); }
+        }
+
+        static IEnumerable<IGeoFeatureLayer> FeatureLayers(IEnumerable<ILayer> layers)
+        {
+            foreach (var l in layers)
+            {
+                if (l is IGeoFeatureLayer f && f.FeatureClass != null) yield return f;
+                if (l is ICompositeLayer c)
+                    foreach (var inner in FeatureLayers(Enumerable.Range(0, c.Count).Select(c.Layer))) yield return inner;
+            }
+        }
+
+        static void Try(IGeoFeatureLayer layer, Action<IGeoFeatureLayer> draw)
+        {
+            try { draw(layer); }
+            catch (Exception ex) { Console.Error.WriteLine("Draw " + layer.Name + ": " + ex.Message); }
+        }
+
+        // The layer's features as it shows them: with the joined table's fields while a join is shown.
+        static IFeatureCursor Search(IGeoFeatureLayer layer, IQueryFilter filter)
+        {
+            var table = layer as IDisplayTable;
+            return table != null ? (IFeatureCursor)table.SearchDisplayTable(filter, false) : layer.Search(filter, false);
+        }
+
+        // Through the layer's renderer; a layer without one gets a plain fill.
+        void DrawLayer(IGeoFeatureLayer layer)
+        {
+            var renderer = layer.Renderer;
+            var filter = new QueryFilter();
+            if (renderer == null)
+            {
+                display.SetSymbol(new SimpleFillSymbol { Color = new RgbColor { Red = 230, Green = 226, Blue = 200 }, Outline = new SimpleLineSymbol { Color = new RgbColor { Red = 110, Green = 110, Blue = 110 } } });
+                var cursor = Search(layer, filter);
+                for (IFeature f = cursor.NextFeature(); f != null; f = cursor.NextFeature()) display.DrawPolygon(f.Shape);
+                return;
+            }
+            if (!renderer.CanRender(layer.FeatureClass, display) || !renderer[esriDrawPhase.esriDPGeography]) return;
+            renderer.PrepareFilter(layer.FeatureClass, filter);
+            renderer.Draw(Search(layer, filter), esriDrawPhase.esriDPGeography, display, new CancelTracker());
+        }
+
+        // The selected features outlined in the selection colour.
+        void DrawSelection(IGeoFeatureLayer layer)
+        {
+            var set = layer is IFeatureSelection sel ? sel.SelectionSet : null;
+            if (set == null || set.Count == 0) return;
+            ICursor cursor = null;
+            set.Search(null, false, ref cursor);
+            display.SetSymbol(new SimpleFillSymbol { Style = esriSimpleFillStyle.esriSFSHollow, Outline = new SimpleLineSymbol { Width = 2, Color = App.SelectionEnvironment.DefaultColor } });
+            for (var f = cursor.NextRow() as IFeature; f != null; f = cursor.NextRow() as IFeature) display.DrawPolygon(f.Shape);
+        }
+
+        // The labels of the layer's first label class, when the layer shows labels.
+        void DrawLabels(IGeoFeatureLayer layer)
+        {
+            if (!layer.DisplayAnnotation || layer.AnnotationProperties == null) return;
+            IAnnotateLayerProperties props = null;
+            object placed = null, unplaced = null;
+            layer.AnnotationProperties.QueryItem(0, ref props, ref placed, ref unplaced);
+            var label = props as ILabelEngineLayerProperties;
+            if (label == null || !label.DisplayAnnotation || string.IsNullOrEmpty(label.Expression)) return;
+            display.SetSymbol(label.Symbol);
+            var cursor = Search(layer, new QueryFilter());
+            for (IFeature f = cursor.NextFeature(); f != null; f = cursor.NextFeature())
+                display.DrawText(f.Shape, label.IsExpressionSimple ? Value(label.Expression, f) : Function(label.Expression, f));
+        }
+
+        // A simple expression: its [field] values and "text" parts, joined.
+        static string Value(string expression, IRow row)
+        {
+            var text = new System.Text.StringBuilder();
+            foreach (Match m in Regex.Matches(expression, "\\[([^\\]]+)\\]|\"([^\"]*)\""))
+            {
+                if (!m.Groups[1].Success) { text.Append(m.Groups[2].Value); continue; }
+                int i = row.Fields.FindField(m.Groups[1].Value);
+                if (i < 0) throw new ArgumentException("No field " + m.Groups[1].Value);
+                text.Append(Convert.ToString(row[i] is DBNull ? "" : row[i]));
+            }
+            return text.ToString();
+        }
+
+        // A label function: the value last given to its name, through If a = b Then ... End If blocks.
+        static string Function(string code, IRow row)
+        {
+            var lines = code.Split('\n').Select(l => l.Trim()).Where(l => l.Length > 0).ToList();
+            string name = Regex.Match(lines[0], "^Function\\s+(\\w+)", RegexOptions.IgnoreCase).Groups[1].Value, result = "";
+            var skip = new Stack<bool>();
+            foreach (var line in lines.Skip(1))
+            {
+                Match m;
+                bool skipping = skip.Count > 0 && skip.Peek();
+                if ((m = Regex.Match(line, "^If\\s+(.+?)\\s*=\\s*(.+?)\\s+Then$", RegexOptions.IgnoreCase)).Success)
+                    skip.Push(skipping || Value(m.Groups[1].Value, row) != Value(m.Groups[2].Value, row));
+                else if (Regex.IsMatch(line, "^End\\s+If$", RegexOptions.IgnoreCase)) skip.Pop();
+                else if (!skipping && (m = Regex.Match(line, "^" + name + "\\s*=\\s*(.+)$", RegexOptions.IgnoreCase)).Success)
+                    result = Value(m.Groups[1].Value, row);
+            }
+            return result;
+        }
     }
 }

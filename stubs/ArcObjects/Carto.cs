@@ -100,6 +100,22 @@ namespace ESRI.ArcGIS.Carto
         void QueryItem(int Index, ref IAnnotateLayerProperties Properties, ref object placedElements, ref object unplacedElements);
     }
 
+    public class LabelEngineLayerProperties : ILabelEngineLayerProperties
+    {
+        public bool DisplayAnnotation { get; set; } = true;
+        public string Expression { get; set; } = "";
+        public bool IsExpressionSimple { get; set; } = true;
+        public ITextSymbol Symbol { get; set; } = new TextSymbol();
+    }
+
+    // A layer's label classes; a layer starts with one.
+    public class AnnotateLayerPropertiesCollection : IAnnotateLayerPropertiesCollection
+    {
+        private readonly List<IAnnotateLayerProperties> m_items = new List<IAnnotateLayerProperties> { new LabelEngineLayerProperties() };
+
+        public void QueryItem(int Index, ref IAnnotateLayerProperties Properties, ref object placedElements, ref object unplacedElements) { Properties = m_items[Index]; }
+    }
+
     public interface IGeoFeatureLayer : IFeatureLayer
     {
         IFeatureRenderer Renderer { get; set; }
@@ -144,7 +160,7 @@ namespace ESRI.ArcGIS.Carto
         public IFeatureClass FeatureClass { get; set; }
         public IFeatureRenderer Renderer { get; set; }
         public bool DisplayAnnotation { get; set; }
-        public IAnnotateLayerPropertiesCollection AnnotationProperties { get; set; }
+        public IAnnotateLayerPropertiesCollection AnnotationProperties { get; set; } = new AnnotateLayerPropertiesCollection();
         public string LayerDescription { get; set; }
         public esriSelectionResultEnum CombinationMethod { get; set; }
         public ISpatialReference SpatialReference { get { return ((IGeoDataset)FeatureClass).SpatialReference; } }
@@ -304,8 +320,8 @@ namespace ESRI.ArcGIS.Carto
 
         public string Name { get; set; } = "Layers";
         public ISpatialReference SpatialReference { get; set; }
-        public IEnvelope Extent { get; set; }
-        public IScreenDisplay ScreenDisplay { get; set; }
+        public IScreenDisplay ScreenDisplay { get; set; } = new ScreenDisplay();
+        public IEnvelope Extent { get { return ScreenDisplay.DisplayTransformation.VisibleBounds; } set { ScreenDisplay.DisplayTransformation.VisibleBounds = value; } }
         public int LayerCount { get { return m_layers.Count; } }
         public int SelectionCount { get { return FeatureLayers(m_layers).Sum(l => l.SelectionSet.Count); } }
         public int StandaloneTableCount { get { return m_tables.Count; } }
@@ -351,9 +367,9 @@ namespace ESRI.ArcGIS.Carto
             }
         }
 
-        public void Refresh() { }
+        public void Refresh() { (ScreenDisplay as ScreenDisplay)?.Invalidate(true); }
 
-        public void PartialRefresh(esriViewDrawPhase phase, object Data, IEnvelope envelope) { }
+        public void PartialRefresh(esriViewDrawPhase phase, object Data, IEnvelope envelope) { Refresh(); }
 
         public IStandaloneTable StandaloneTable(int Index) { return m_tables[Index]; }
 
@@ -594,11 +610,37 @@ namespace ESRI.ArcGIS.Carto
         double IClassBreaksUIProperties.this[int Index] { get { return m_lowBreaks[Index]; } set { m_lowBreaks[Index] = value; } }
         ILegendGroup ILegendInfo.this[int Index] { get { return m_group; } }
         bool IFeatureRenderer.this[esriDrawPhase drawPhase] { get { return drawPhase == esriDrawPhase.esriDPGeography; } }
-        ISymbol IFeatureRendererSymbol.this[IFeature Feature] { get { throw new NotImplementedException(); } }
+
+        // The class of the first break the field's value does not pass.
+        ISymbol IFeatureRendererSymbol.this[IFeature Feature]
+        {
+            get
+            {
+                object v = Feature[Feature.Fields.FindField(Field)];
+                if (v == null || v is DBNull) return null;
+                int i = m_breaks.FindIndex(b => Convert.ToDouble(v) <= b);
+                return i < 0 ? null : m_group.Class(i).Symbol;
+            }
+        }
 
         public bool CanRender(IFeatureClass featClass, IDisplay Display) { return featClass != null; }
         public void PrepareFilter(IFeatureClass fc, IQueryFilter QueryFilter) { }
-        public void Draw(IFeatureCursor Cursor, esriDrawPhase drawPhase, IDisplay Display, ITrackCancel trackCancel) { throw new NotImplementedException(); }
+        public void Draw(IFeatureCursor Cursor, esriDrawPhase drawPhase, IDisplay Display, ITrackCancel trackCancel) { Renderers.Draw(this, Cursor, Display); }
+    }
+
+    internal static class Renderers
+    {
+        // Each feature with the symbol the renderer gives it; a feature without one is not drawn.
+        internal static void Draw(IFeatureRendererSymbol renderer, IFeatureCursor cursor, IDisplay display)
+        {
+            for (IFeature f = cursor.NextFeature(); f != null; f = cursor.NextFeature())
+            {
+                var symbol = renderer[f];
+                if (symbol == null) continue;
+                display.SetSymbol(symbol);
+                display.DrawPolygon(f.Shape);
+            }
+        }
     }
 
     public interface IUniqueValueField
@@ -652,11 +694,20 @@ namespace ESRI.ArcGIS.Carto
         ISymbol IUniqueValueRenderer.this[string Value] { get { return m_values[Value].Symbol; } set { m_values[Value].Symbol = value; } }
         ILegendGroup ILegendInfo.this[int Index] { get { return m_group; } }
         bool IFeatureRenderer.this[esriDrawPhase drawPhase] { get { return drawPhase == esriDrawPhase.esriDPGeography; } }
-        ISymbol IFeatureRendererSymbol.this[IFeature Feature] { get { throw new NotImplementedException(); } }
+
+        // The symbol of the feature's value (the fields' values joined by commas).
+        ISymbol IFeatureRendererSymbol.this[IFeature Feature]
+        {
+            get
+            {
+                var values = m_fields.Select(name => Feature[Feature.Fields.FindField(name)]);
+                return m_values.TryGetValue(string.Join(",", values.Select(v => Convert.ToString(v))), out var c) ? c.Symbol : null;
+            }
+        }
 
         public bool CanRender(IFeatureClass featClass, IDisplay Display) { return featClass != null; }
         public void PrepareFilter(IFeatureClass fc, IQueryFilter QueryFilter) { }
-        public void Draw(IFeatureCursor Cursor, esriDrawPhase drawPhase, IDisplay Display, ITrackCancel trackCancel) { throw new NotImplementedException(); }
+        public void Draw(IFeatureCursor Cursor, esriDrawPhase drawPhase, IDisplay Display, ITrackCancel trackCancel) { Renderers.Draw(this, Cursor, Display); }
     }
 
     public interface IClassify

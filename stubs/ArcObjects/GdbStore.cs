@@ -588,7 +588,7 @@ namespace ESRI.ArcGIS.Geodatabase
     }
 
     // A row, feature or buffer: its OID (-1 until stored) and its values in field order; a shape is read from WKB when first asked for.
-    public class GdbRow : IFeature, IFeatureBuffer
+    public class GdbRow : IFeature, IFeatureBuffer, IFeatureDraw
     {
         internal readonly GdbTable Table;
         internal int Oid = -1;
@@ -644,6 +644,13 @@ namespace ESRI.ArcGIS.Geodatabase
         {
             Table.DeleteOid(Oid);
             Table.Ws.Changed(Table);
+        }
+
+        // Draws the feature's shape, or the geometry given, with the symbol (installed on the display already, or this one).
+        public void Draw(esriDrawPhase drawPhase, Display.IDisplay Display, Display.ISymbol Symbol, bool symbolInstalled, IGeometry Geometry, esriDrawStyle DrawStyle)
+        {
+            if (!symbolInstalled) Display.SetSymbol(Symbol);
+            Display.DrawPolygon(Geometry ?? Shape);
         }
     }
 
