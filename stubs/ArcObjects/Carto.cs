@@ -320,8 +320,8 @@ namespace ESRI.ArcGIS.Carto
 
         public string Name { get; set; } = "Layers";
         public ISpatialReference SpatialReference { get; set; }
-        public IScreenDisplay ScreenDisplay { get; set; } = new ScreenDisplay();
         public IEnvelope Extent { get { return ScreenDisplay.DisplayTransformation.VisibleBounds; } set { ScreenDisplay.DisplayTransformation.VisibleBounds = value; } }
+        public IScreenDisplay ScreenDisplay { get; set; } = new ScreenDisplay();
         public int LayerCount { get { return m_layers.Count; } }
         public int SelectionCount { get { return FeatureLayers(m_layers).Sum(l => l.SelectionSet.Count); } }
         public int StandaloneTableCount { get { return m_tables.Count; } }
@@ -611,7 +611,7 @@ namespace ESRI.ArcGIS.Carto
         ILegendGroup ILegendInfo.this[int Index] { get { return m_group; } }
         bool IFeatureRenderer.this[esriDrawPhase drawPhase] { get { return drawPhase == esriDrawPhase.esriDPGeography; } }
 
-        // The class of the first break the field's value does not pass.
+        // The class of the first break at or above the field's value.
         ISymbol IFeatureRendererSymbol.this[IFeature Feature]
         {
             get
