@@ -119,6 +119,10 @@ Partial Class frmDXWorkspace
 		Me.Text1.Visible = True
 		Me.Text1.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
 		Me.Text1.Name = "Text1"
+		Me.Command1.DialogResult = System.Windows.Forms.DialogResult.OK
+		Me.Command2.DialogResult = System.Windows.Forms.DialogResult.Cancel
+		Me.AcceptButton = Me.Command1
+		Me.CancelButton = Me.Command2
 		Me.Controls.Add(Command2)
 		Me.Controls.Add(Command1)
 		Me.Controls.Add(Frame1)

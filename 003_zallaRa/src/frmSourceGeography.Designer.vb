@@ -304,6 +304,9 @@ Partial Friend Class frmSourceGeography
         '
         'frmSourceGeography
         '
+        Me.Command2.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.Command3.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.AcceptButton = Me.Command2
         Me.Controls.Add(Command3)
         Me.Controls.Add(Command2)
         Me.Controls.Add(Frame1)

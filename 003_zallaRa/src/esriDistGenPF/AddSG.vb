@@ -77,8 +77,41 @@ Namespace Global.esriDistGenPF
         End Property
 
         Sub ICommand_OnClick() Implements ESRI.ArcGIS.SystemUI.ICommand.OnClick
-
+            Dim frm As New zallaRa.frmSourceGeography
+            If frm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                Dim pSG As esriDistGenPlan._ISGFormProperties = New esriDistGenPlan.SGFormProperties
+                pSG.PlanWSPath = frm.Combo2.Text
+                pSG.SourceDataSetPath = frm.Text1.Text
+                pSG.SGSourceType = frm.Combo3.Text
+                pSG.SGKeyFld = frm.Combo1.Text
+                If AddSourceGeography(pSG) Then MsgBox("Source geography " & pSG.SGName & " added.", MsgBoxStyle.Information, "Add Source Geography")
+            End If
+            frm.Dispose()
         End Sub
+
+        ''' <summary>
+        ''' Copies the source feature class into the plan workspace and records it with its key field in DX_SG.
+        ''' </summary>
+        Public Function AddSourceGeography(ByVal pSG As esriDistGenPlan._ISGFormProperties) As Boolean
+            Dim pWS As ESRI.ArcGIS.Geodatabase.IFeatureWorkspace = OpenWorkspace(pSG.PlanWSPath)
+            Dim pInFC As ESRI.ArcGIS.Geodatabase.IFeatureClass = OpenSource(pSG.SourceDataSetPath)
+            pSG.SourceDataSetName = CType(pInFC, ESRI.ArcGIS.Geodatabase.IDataset).Name
+            pSG.SGName = pSG.SourceDataSetName
+            If CType(pWS, ESRI.ArcGIS.Geodatabase.IWorkspace2).NameExists(ESRI.ArcGIS.Geodatabase.esriDatasetType.esriDTFeatureClass, pSG.SGName) Or pInFC.FindField(pSG.SGKeyFld) < 0 Then
+                MsgBox("The workspace already holds " & pSG.SGName & ", or the source has no field " & pSG.SGKeyFld & ".", MsgBoxStyle.Exclamation, "Add Source Geography")
+                Return False
+            End If
+            Dim pOutName As ESRI.ArcGIS.Geodatabase.IDatasetName = New ESRI.ArcGIS.Geodatabase.FeatureClassName
+            pOutName.Name = pSG.SGName
+            pOutName.WorkspaceName = CType(pWS, ESRI.ArcGIS.Geodatabase.IDataset).FullName
+            Dim pConverter As ESRI.ArcGIS.Geodatabase.IFeatureDataConverter = New ESRI.ArcGIS.Geodatabase.FeatureDataConverter
+            pConverter.ConvertFeatureClass(CType(pInFC, ESRI.ArcGIS.Geodatabase.IDataset).FullName, Nothing, Nothing, pOutName, Nothing, pInFC.Fields, "", 1000, 0)
+            pSG.SGFeatureClass = pWS.OpenFeatureClass(pSG.SGName)
+            Dim pTable As ESRI.ArcGIS.Geodatabase.ITable = pWS.OpenTable("DX_SG")
+            pSG.SGNameID = NextID(pTable, "SG_NAME_ID")
+            InsertRow(pTable, New String() {"SG_NAME_ID", "SG_NAME", "SG_TABLE_NAME", "SG_COLNAME"}, New Object() {pSG.SGNameID, pSG.SGName, pSG.SGName, pSG.SGKeyFld})
+            Return True
+        End Function
 
         Sub ICommand_OnCreate(ByVal hook As Object) Implements ESRI.ArcGIS.SystemUI.ICommand.OnCreate
             m_pApp = hook

@@ -77,8 +77,27 @@ Namespace Global.esriDistGenPF
         End Property
 
         Sub ICommand_OnClick() Implements ESRI.ArcGIS.SystemUI.ICommand.OnClick
-
+            Dim frm As New zallaRa.frmDXWorkspace
+            If frm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                If CreateWorkspace(Trim(frm.Text1.Text)) <> "" Then MsgBox("Plan workspace " & Trim(frm.Text1.Text) & " created.", MsgBoxStyle.Information, "Create Plan Workspace")
+            End If
+            frm.Dispose()
         End Sub
+
+        ''' <summary>
+        ''' Copies the template workspace to &lt;PLAN_HOME&gt;\&lt;name&gt;.mdb; returns its path, or "" when the name is taken.
+        ''' </summary>
+        Public Function CreateWorkspace(ByVal sName As String) As String
+            Dim sHome As String = InstallPath(elneVo.InitMain.g_PlanHome)
+            Dim sPath As String = System.IO.Path.Combine(sHome, sName & ".mdb")
+            If sName = "" Or System.IO.File.Exists(sPath) Then
+                MsgBox("Plan workspace " & sPath & " already exists or has no name.", MsgBoxStyle.Exclamation, "Create Plan Workspace")
+                Return ""
+            End If
+            System.IO.Directory.CreateDirectory(sHome)
+            System.IO.File.Copy(System.IO.Path.Combine(InstallPath(elneVo.InitMain.g_Templates), "PlanWorkspace.mdb"), sPath)
+            Return sPath
+        End Function
 
         Sub ICommand_OnCreate(ByVal hook As Object) Implements ESRI.ArcGIS.SystemUI.ICommand.OnCreate
             m_pApp = hook
