@@ -428,6 +428,7 @@ namespace ESRI.ArcGIS.Geodatabase
         private static object ToDb(object value)
         {
             if (value is IGeometry g) return Nts.ToWkb(g);
+            if (value is MemoryBlobStream blob) return blob.Bytes;
             return value is DBNull ? null : value;
         }
 

@@ -15,7 +15,12 @@ Namespace Global.esriDistGenPF
         Friend Function PlanWorkspaces() As String()
             Dim sHome As String = InstallPath(elneVo.InitMain.g_PlanHome)
             If Not System.IO.Directory.Exists(sHome) Then Return New String() {}
-            Return System.IO.Directory.GetFiles(sHome, "*.mdb")
+            Dim sFiles() As String = System.IO.Directory.GetFiles(sHome, "*.mdb")
+            ' Plan paths are joined with "\" as the plan code splits them.
+            For i As Integer = 0 To sFiles.Length - 1
+                sFiles(i) = sHome & "\" & System.IO.Path.GetFileName(sFiles(i))
+            Next
+            Return sFiles
         End Function
 
         Friend Function OpenWorkspace(ByVal sPath As String) As IFeatureWorkspace
@@ -24,6 +29,7 @@ Namespace Global.esriDistGenPF
 
         ' A shapefile path, or &lt;file.mdb&gt;\&lt;feature class&gt;.
         Friend Function OpenSource(ByVal sPath As String) As IFeatureClass
+            sPath = sPath.Replace("\"c, System.IO.Path.DirectorySeparatorChar)
             Dim sFolder As String = System.IO.Path.GetDirectoryName(sPath)
             Dim sName As String = System.IO.Path.GetFileNameWithoutExtension(sPath)
             Dim pFactory As IWorkspaceFactory
@@ -103,6 +109,19 @@ Namespace Global.esriDistGenPF
                 Loop
             Next
             Return names.ToArray()
+        End Function
+
+        ' Fields from (name, esriFieldType value, length) triples.
+        Friend Function NewFields(ByVal vDefs() As Object) As IFields
+            Dim pFields As IFieldsEdit = New Fields
+            For i As Integer = 0 To vDefs.Length - 1 Step 3
+                Dim pField As IFieldEdit = New Field
+                pField.Name_2 = vDefs(i)
+                pField.Type_2 = vDefs(i + 1)
+                pField.Length = vDefs(i + 2)
+                pFields.AddField(pField)
+            Next
+            Return pFields
         End Function
 
         ' "id: name" items for a DX_SG or DX_SA list.

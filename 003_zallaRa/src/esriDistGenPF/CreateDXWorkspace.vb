@@ -89,7 +89,7 @@ Namespace Global.esriDistGenPF
         ''' </summary>
         Public Function CreateWorkspace(ByVal sName As String) As String
             Dim sHome As String = InstallPath(elneVo.InitMain.g_PlanHome)
-            Dim sPath As String = System.IO.Path.Combine(sHome, sName & ".mdb")
+            Dim sPath As String = sHome & "\" & sName & ".mdb"
             If sName = "" Or System.IO.File.Exists(sPath) Then
                 MsgBox("Plan workspace " & sPath & " already exists or has no name.", MsgBoxStyle.Exclamation, "Create Plan Workspace")
                 Return ""

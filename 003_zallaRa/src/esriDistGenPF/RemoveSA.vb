@@ -77,8 +77,34 @@ Namespace Global.esriDistGenPF
         End Property
 
         Sub ICommand_OnClick() Implements ESRI.ArcGIS.SystemUI.ICommand.OnClick
-
+            Dim frm As New zallaRa.frmAdmin("Remove Source Attributes")
+            Dim cboWS As ComboBox = frm.AddRow("Plan workspace:", New ComboBox)
+            Dim lstSources As ListBox = frm.AddRow("Source Attributes:", New ListBox)
+            AddHandler cboWS.SelectedIndexChanged, Sub()
+                                                       lstSources.Items.Clear()
+                                                       lstSources.Items.AddRange(SourceItems(OpenWorkspace(cboWS.Text), "DX_SA", "SA").ToArray())
+                                                   End Sub
+            cboWS.Items.AddRange(PlanWorkspaces())
+            If cboWS.Items.Count > 0 Then cboWS.SelectedIndex = 0
+            If frm.ShowAdmin() And lstSources.SelectedIndex >= 0 Then
+                If RemoveSA(cboWS.Text, ItemID(lstSources.Text)) Then MsgBox("Source Attributes removed.", MsgBoxStyle.Information, "Remove Source Attributes")
+            End If
+            frm.Dispose()
         End Sub
+
+        ''' <summary>
+        ''' Deletes the source attributes' DX_SA row and DX_VARS rows, unless a plan uses them; the table stays.
+        ''' </summary>
+        Public Function RemoveSA(ByVal sWSPath As String, ByVal nID As Integer) As Boolean
+            Dim pWS As ESRI.ArcGIS.Geodatabase.IFeatureWorkspace = OpenWorkspace(sWSPath)
+            If Not FindRow(pWS.OpenTable("DX_PLAN_DATA"), "SA_NAME_ID", nID) Is Nothing Then
+                MsgBox("A plan uses these source attributes; they stay.", MsgBoxStyle.Exclamation, "Remove Source Attributes")
+                Return False
+            End If
+            DeleteRows(pWS.OpenTable("DX_SA"), "SA_NAME_ID", nID)
+            DeleteRows(pWS.OpenTable("DX_VARS"), "SA_NAME_ID", nID)
+            Return True
+        End Function
 
         Sub ICommand_OnCreate(ByVal hook As Object) Implements ESRI.ArcGIS.SystemUI.ICommand.OnCreate
             m_pApp = hook
