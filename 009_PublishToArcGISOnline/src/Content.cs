@@ -18,7 +18,8 @@ namespace PublishToArcGISOnline
     {
         #region Data members
         protected const string GeowarehouseRoot = "http://www.arcgis.com/sharing";
-        protected const string GeowarehouseSecureRoot = "https://www.arcgis.com/sharing";
+        // The portal's sharing root: the PORTAL_URL environment setting, else the public portal.
+        protected internal static string GeowarehouseSecureRoot { get { return Environment.GetEnvironmentVariable("PORTAL_URL") ?? "https://www.arcgis.com/sharing"; } }
 
         private string[] m_userSelectedTags;
         private string[] m_userSelectedGroups;
@@ -144,7 +145,7 @@ namespace PublishToArcGISOnline
                 WebClient wc = new WebClient();
 
                 //it's probably a better idea to just build the url url  string.
-                string URL = @"https://www.arcgis.com/sharing/content/users/" + Username;
+                string URL = GeowarehouseSecureRoot + @"/content/users/" + Username;
                 // An empty folder id means the user's root content; a null folder id throws here
                 // because of the != comparison only being against "", so pass "" not null.
                 if (folderId != "")
@@ -346,7 +347,7 @@ namespace PublishToArcGISOnline
             try
             {
                 //build the url string
-                string URL = @"https://www.arcgis.com/sharing/content/users/" + Username;
+                string URL = GeowarehouseSecureRoot + @"/content/users/" + Username;
                 if (folderId != "")
                 {
                     URL += "/" + folderId;
@@ -411,7 +412,7 @@ namespace PublishToArcGISOnline
             try
             {
                 //build the url string
-                string URL = @"https://www.arcgis.com/sharing/content/users/" + username;
+                string URL = GeowarehouseSecureRoot + @"/content/users/" + username;
                 if (folderId != "")
                 {
                     URL += "/" + folderId;
@@ -474,7 +475,7 @@ namespace PublishToArcGISOnline
             try
             {
                 //build the url string
-                string URL = @"https://www.arcgis.com/sharing/content/users/" + Username + "/createFolder";
+                string URL = GeowarehouseSecureRoot + @"/content/users/" + Username + "/createFolder";
                 Uri u = new Uri(URL);
 
                 WebClient wc = new WebClient();
@@ -519,7 +520,7 @@ namespace PublishToArcGISOnline
             try
             {
                 //build the url string
-                string URL = @"https://www.arcgis.com/sharing/community/users/" + username + "/tags";
+                string URL = GeowarehouseSecureRoot + @"/community/users/" + username + "/tags";
                 Uri u = new Uri(URL);
 
                 WebClient wc = new WebClient();
@@ -570,7 +571,7 @@ namespace PublishToArcGISOnline
             try
             {
                 //build the url string
-                string url = @"https://www.arcgis.com/sharing/community/users/" + username;
+                string url = GeowarehouseSecureRoot + @"/community/users/" + username;
                 Uri u = new Uri(url);
 
                 WebClient wc = new WebClient();
@@ -638,7 +639,7 @@ namespace PublishToArcGISOnline
             try
             {
                 //build the url string
-                string url = @"https://www.arcgis.com/sharing/content/users/" + username;
+                string url = GeowarehouseSecureRoot + @"/content/users/" + username;
                 Uri u = new Uri(url);
 
                 WebClient wc = new WebClient();
@@ -715,7 +716,7 @@ namespace PublishToArcGISOnline
             try
             {
                 //build the url string
-                string URL = @"https://www.arcgis.com/sharing/content/users/" + Username + "/updateItem";
+                string URL = GeowarehouseSecureRoot + @"/content/users/" + Username + "/updateItem";
                 Uri u = new Uri(URL);
 
                 WebClient wc = new WebClient();
@@ -773,7 +774,7 @@ namespace PublishToArcGISOnline
             try
             {
                 //build the url string
-                string URL = @"https://www.arcgis.com/sharing/content/users/" + Username + "/items/" +
+                string URL = GeowarehouseSecureRoot + @"/content/users/" + Username + "/items/" +
                                 itemID + "/move";
                 Uri u = new Uri(URL);
 

@@ -696,7 +696,13 @@ namespace ESRI.ArcGIS.Carto
 
         public void New(string Filename) { this.Filename = Filename; }
         public void ReplaceContents(ILayer Layer) { this.Layer = Layer; }
-        public void Save() { throw new NotImplementedException(); }
+        // The stand-in's plain layer file: name, description and the data source (workspace path, dataset name), one per line.
+        public void Save()
+        {
+            var data = (Layer as IFeatureLayer)?.FeatureClass as IDataset;
+            System.IO.File.WriteAllLines(Workspace.FullPath(Filename), new[] { "name=" + Layer.Name, "description=" + (Layer as ILayerGeneralProperties)?.LayerDescription,
+                "workspace=" + data?.Workspace.PathName, "dataset=" + data?.Name });
+        }
     }
 
     public interface IBasicOverposterLayerProperties { }

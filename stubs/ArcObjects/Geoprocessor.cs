@@ -17,11 +17,13 @@ namespace ESRI.ArcGIS.Geoprocessor
 
         public void ResetEnvironments() { }
 
-        public IGPMessages Validate(IGPProcess process, bool updateValues) { throw new NotImplementedException(); }
+        public IGPMessages Validate(IGPProcess process, bool updateValues) { return null; }
 
         // Dissolve unions the input's features (a layer's selected ones when it has a selection) into one feature of a new feature class.
         public object Execute(IGPProcess process, ITrackCancel trackCancel)
         {
+            if (process is DataManagementTools.PackageLayer) return ((DataManagementTools.PackageLayer)process).Run(OverwriteOutput);
+            if (process is DataManagementTools.SharePackage) return ((DataManagementTools.SharePackage)process).Run();
             var dissolve = process as DataManagementTools.Dissolve;
             if (dissolve == null) throw new NotImplementedException("Tool not available: " + process.GetType().Name);
             var layer = dissolve.in_features as IFeatureLayer;
