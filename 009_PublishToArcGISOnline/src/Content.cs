@@ -442,9 +442,9 @@ namespace PublishToArcGISOnline
                         JToken groupToken = groupsProp.Value.First.Next;
                         if (groupToken != null)
                         {
-                            // Json.NET formats arrays with "\r\n" and indentation, which these
-                            // replacements remove; an empty group array gives "".
-                            itemGroupsStr = groupToken.First.ToString().Replace("\r\n ", "").Replace("]", "").
+                            // Json.NET formats arrays with the platform's line break and indentation,
+                            // which these replacements remove; an empty group array gives "".
+                            itemGroupsStr = groupToken.First.ToString().Replace(Environment.NewLine + " ", "").Replace("]", "").
                                                                  Replace("[", "").Replace("\"", "").Trim();
                         }
                     }

@@ -108,8 +108,7 @@ namespace PublishToArcGISOnlineUI
                 .Union(lstTags.CheckedItems.Cast<string>()).ToArray();
             m_content.UserSelectedGroups = lstGroups.CheckedItems.Cast<Group>().Select(g => g.ID).ToArray();
             m_content.Credits = txtCredits.Text;
-            Folder chosen = cboFolder.SelectedItem as Folder ??
-                cboFolder.Items.Cast<Folder>().FirstOrDefault(f => String.Equals(f.Name, cboFolder.Text.Trim(), StringComparison.OrdinalIgnoreCase) ||
+            Folder chosen = cboFolder.Items.Cast<Folder>().FirstOrDefault(f => String.Equals(f.Name, cboFolder.Text.Trim(), StringComparison.OrdinalIgnoreCase) ||
                     (f.Id == "" && cboFolder.Text.Trim() == ""));
             if (chosen != null)
             {
