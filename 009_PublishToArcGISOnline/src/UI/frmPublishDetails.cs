@@ -44,7 +44,6 @@ namespace PublishToArcGISOnlineUI
             FormBorderStyle = FormBorderStyle.FixedDialog;
             StartPosition = FormStartPosition.CenterScreen;
             MinimizeBox = MaximizeBox = false;
-            ClientSize = new Size(430, 440);
             int y = 12;
             AddRow("File:", new Label { Text = Path.GetFileName(filePath), AutoSize = true }, ref y);
             AddRow("Title:", txtTitle, ref y);
@@ -61,6 +60,7 @@ namespace PublishToArcGISOnlineUI
             Controls.Add(btnPublish);
             Controls.Add(btnCancel);
             CancelButton = btnCancel;
+            ClientSize = new Size(430, y + 40);
             txtTitle.Text = Path.GetFileNameWithoutExtension(filePath);
             Load += frmPublishDetails_Load;
         }
