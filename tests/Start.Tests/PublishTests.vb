@@ -109,7 +109,7 @@ Public Class PublishTests
                                            DirectCast(c("lstGroups"), CheckedListBox).SetItemChecked(0, True)
                                            DirectCast(c("btnPublish"), Button).PerformClick()
                                        ElseIf form IsNot app.MainWindow AndAlso form.Text <> "Creating Layer Package" Then
-                                           unexpected.Add(form.Text & ": " & String.Join(" ", form.GetType().GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Select(Function(x) x.Name & "=" & CStr(x.GetValue(form)?.ToString()))))
+                                           unexpected.Add(form.Text & ": " & CStr(form.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(form)))
                                            form.Close()
                                        End If
                                    Next
