@@ -18,8 +18,8 @@ namespace PublishToArcGISOnline
     {
         #region Data members
         protected const string GeowarehouseRoot = "http://www.arcgis.com/sharing";
-        // The portal's sharing root: the PORTAL_URL environment setting, else the public portal.
-        protected internal static string GeowarehouseSecureRoot { get { return Environment.GetEnvironmentVariable("PORTAL_URL") ?? "https://www.arcgis.com/sharing"; } }
+        // The portal's sharing root: the PORTAL_URL environment setting, else the portal stand-in's address on this machine.
+        protected internal static string GeowarehouseSecureRoot { get { return Environment.GetEnvironmentVariable("PORTAL_URL") ?? "http://127.0.0.1:8580/sharing"; } }
 
         private string[] m_userSelectedTags;
         private string[] m_userSelectedGroups;
