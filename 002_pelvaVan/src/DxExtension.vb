@@ -1889,7 +1889,12 @@ errhandler:
             pTextSymbol = pLabelRenderer.GetLabelSymbol()
             DisplayLabels(pPlanFC, pTextSymbol, "[" & sFieldName & "]")
 
-            ' Renderer settings are applied only when the layer already uses a plan renderer.
+            ' A freshly loaded plan layer gets the district renderer and its legend.
+            If Not TypeOf pPlanFC.Renderer Is IPlanRenderer Then
+                pPlanRend = New DistrictRenderer
+                pPlanRend.CreateLegend()
+                pPlanFC.Renderer = pPlanRend
+            End If
             If TypeOf pPlanFC.Renderer Is IPlanRenderer Then
                 pPlanRend = pPlanFC.Renderer
                 pPlanRend.Plan = m_pPlan
