@@ -253,6 +253,8 @@ namespace ESRI.ArcGIS.Framework
         public IDockableWindow GetDockableWindow(UID guid)
         {
             Type t = ComTypes.Resolve(guid == null ? null : Convert.ToString(guid.Value));
+            // A registered window asked for before the host made its windows is made then.
+            if (t != null && MxDockableWindows.Category.Classes.Contains(t)) CreateDockableWindows();
             return S.DockableWindows.FirstOrDefault(w => t != null && w.Def.GetType() == t);
         }
 

@@ -76,8 +76,13 @@ Namespace Global.esriDistGenPF
             End Get
         End Property
 
+        ' The user picks a plan's document under the plan home; the host opens it and the extension loads the plan.
         Sub ICommand_OnClick() Implements ESRI.ArcGIS.SystemUI.ICommand.OnClick
-
+            Dim pDialog As New OpenFileDialog
+            pDialog.Title = "Open Plan"
+            pDialog.Filter = "Plan documents (*.mxd)|*.mxd"
+            pDialog.InitialDirectory = elneVo.InitMain.g_PlanHome
+            If pDialog.ShowDialog() = DialogResult.OK Then m_pApp.OpenDocument(pDialog.FileName)
         End Sub
 
         Sub ICommand_OnCreate(ByVal hook As Object) Implements ESRI.ArcGIS.SystemUI.ICommand.OnCreate
