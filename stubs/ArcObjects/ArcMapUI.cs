@@ -1,6 +1,7 @@
 // Stands in for the host's map document and map application (ESRI.ArcGIS.ArcMapUI): the document, its maps, layout and events.
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using ESRI.ArcGIS.Carto;
 using ESRI.ArcGIS.Display;
 using ESRI.ArcGIS.Framework;
@@ -81,7 +82,11 @@ namespace ESRI.ArcGIS.ArcMapUI
         // Host side: raised when the contents (table of contents) or the active view must be shown again.
         public event EventHandler ContentsUpdated;
         public event EventHandler ActiveViewChanged;
-        public void UpdateContents() { if (ContentsUpdated != null) ContentsUpdated(this, EventArgs.Empty); }
+        public void UpdateContents()
+        {
+            foreach (var map in maps.Items.ToArray()) (map as Map)?.RaiseContentsChanged();
+            if (ContentsUpdated != null) ContentsUpdated(this, EventArgs.Empty);
+        }
 
         public event IDocumentEvents_OpenDocumentEventHandler OpenDocument;
         public event IDocumentEvents_NewDocumentEventHandler NewDocument;

@@ -221,8 +221,10 @@ namespace ESRI.ArcGIS.Carto
     public class StandaloneTable : IStandaloneTable, IDisplayTable, IDisplayRelationshipClass
     {
         private RelQueryTable m_join;
+        private string m_name;
 
-        public string Name { get; set; }
+        // Named after its table until given a name.
+        public string Name { get { return m_name ?? (Table as IDataset)?.Name; } set { m_name = value; } }
         public ITable Table { get; set; }
         public ITable DisplayTable { get { return m_join ?? Table; } }
 
@@ -318,22 +320,22 @@ namespace ESRI.ArcGIS.Carto
         {
             m_layers.Insert(0, Layer);
             ItemAdded?.Invoke(Layer);
-            ContentsChanged?.Invoke();
         }
 
         public void DeleteLayer(ILayer Layer)
         {
             if (!m_layers.Remove(Layer)) return;
             ItemDeleted?.Invoke(Layer);
-            ContentsChanged?.Invoke();
         }
 
         public void MoveLayer(ILayer Layer, int toIndex)
         {
             if (!m_layers.Remove(Layer)) return;
             m_layers.Insert(Math.Max(0, Math.Min(toIndex, m_layers.Count)), Layer);
-            ContentsChanged?.Invoke();
         }
+
+        // Raised when the document's contents are brought up to date, not by each layer change.
+        internal void RaiseContentsChanged() { ContentsChanged?.Invoke(); }
 
         public void ClearSelection()
         {
