@@ -1060,6 +1060,8 @@ Imports System.Environment
     End Function
 
     Private Function m_pDocumentEvents_CloseDocument() As Boolean Handles m_pDocumentEvents.CloseDocument
+        ' The closed document's plan is no longer open in this session.
+        m_sPGDBFile = ""
 
         If m_ExtState <> esriExtensionState.esriESEnabled Then
             Exit Function
