@@ -133,7 +133,7 @@ namespace ESRI.ArcGIS.Carto
         string LayerDescription { get; set; }
     }
 
-    public class FeatureLayer : IGeoFeatureLayer, IFeatureSelection, IDisplayTable, IDisplayRelationshipClass, ILayerGeneralProperties, IGeoDataset
+    public class FeatureLayer : IGeoFeatureLayer, IFeatureSelection, IDisplayTable, IDisplayRelationshipClass, ILayerGeneralProperties, IGeoDataset, ILegendInfo
     {
         private RelQueryTable m_join;
         private ISelectionSet m_selection;
@@ -208,6 +208,12 @@ namespace ESRI.ArcGIS.Carto
         {
             m_join = relClass == null ? null : new RelQueryTable((MemoryRelationshipClass)relClass, JoinType);
         }
+
+        // The layer's legend is its renderer's.
+        public ILegendGroup this[int Index] { get { return ((ILegendInfo)Renderer)[Index]; } }
+        public int LegendGroupCount { get { return (Renderer as ILegendInfo)?.LegendGroupCount ?? 0; } }
+        public ILegendItem LegendItem { get { return (Renderer as ILegendInfo)?.LegendItem; } }
+        public bool SymbolsAreGraduated { get { return (Renderer as ILegendInfo)?.SymbolsAreGraduated ?? false; } set { } }
     }
 
     public class FeatureLayerClass : FeatureLayer { }

@@ -611,6 +611,67 @@ namespace ESRI.ArcGIS.Framework
         void Pump() { if (form.Visible) form.Refresh(); }
     }
 
-    // The style gallery; its reading of the project's style file is written in the job that draws the plan's symbology.
-    public partial class StyleGallery { }
+    // The style gallery: the host's own default fill symbols and the items of each style file added to it.
+    public partial class StyleGallery : IStyleGallery, IStyleGalleryStorage
+    {
+        readonly List<string[]> keys = new List<string[]>();
+        readonly List<IStyleGalleryItem> items = new List<IStyleGalleryItem>();
+
+        public StyleGallery()
+        {
+            Add("ESRI.style", "Fill Symbols", "Default", "Hollow", new SimpleFillSymbol { Style = esriSimpleFillStyle.esriSFSHollow });
+            Add("ESRI.style", "Fill Symbols", "Default", "10% Simple hatch", new SimpleFillSymbol { Style = esriSimpleFillStyle.esriSFSForwardDiagonal });
+        }
+
+        void Add(string style, string cls, string category, string name, object item)
+        {
+            keys.Add(new[] { style, cls, category });
+            items.Add(new GalleryItem { Name = name, Item = item });
+        }
+
+        // A style file in plain text: per line "class|category|name|fill or label|red,green,blue[|size]"; "#" begins a comment.
+        public void AddFile(string Path)
+        {
+            string file = Path.Replace('\\', System.IO.Path.DirectorySeparatorChar);
+            foreach (string line in System.IO.File.ReadAllLines(file))
+            {
+                string[] f = line.Split('|');
+                if (f.Length < 5 || line.TrimStart().StartsWith("#")) continue;
+                int[] rgb = f[4].Split(',').Select(v => int.Parse(v.Trim())).ToArray();
+                var color = new RgbColor { Red = rgb[0], Green = rgb[1], Blue = rgb[2] };
+                object item = f[3].Trim() == "label"
+                    ? (object)new GalleryLabel { Symbol = new TextSymbol { Color = color, Font = new stdole.StdFont { Size = f.Length > 5 ? decimal.Parse(f[5], System.Globalization.CultureInfo.InvariantCulture) : 8 } } }
+                    : new SimpleFillSymbol { Color = color };
+                Add(System.IO.Path.GetFileName(file), f[0].Trim(), f[1].Trim(), f[2].Trim(), item);
+            }
+        }
+
+        // An empty style set means every style in the gallery.
+        public IEnumStyleGalleryItem Items(string ClassName, string styleSet, string category)
+        {
+            var found = Enumerable.Range(0, items.Count).Where(i => keys[i][1] == ClassName && keys[i][2] == category &&
+                (string.IsNullOrEmpty(styleSet) || string.Equals(keys[i][0], styleSet, StringComparison.OrdinalIgnoreCase)));
+            return new GalleryItems(found.Select(i => items[i]).ToList());
+        }
+    }
+
+    internal class GalleryItem : IStyleGalleryItem
+    {
+        public string Name { get; set; }
+        public object Item { get; set; }
+    }
+
+    internal class GalleryLabel : ILabelStyle
+    {
+        public ITextSymbol Symbol { get; set; }
+    }
+
+    internal class GalleryItems : IEnumStyleGalleryItem
+    {
+        readonly List<IStyleGalleryItem> items;
+        int next;
+        internal GalleryItems(List<IStyleGalleryItem> items) { this.items = items; }
+        public IStyleGalleryItem Next() { return next < items.Count ? items[next++] : null; }
+        public void Reset() { next = 0; }
+    }
 }
