@@ -1060,6 +1060,8 @@ Imports System.Environment
     End Function
 
     Private Function m_pDocumentEvents_CloseDocument() As Boolean Handles m_pDocumentEvents.CloseDocument
+        ' The closed document's plan is no longer open in this session.
+        m_sPGDBFile = ""
 
         If m_ExtState <> esriExtensionState.esriESEnabled Then
             Exit Function
@@ -1889,7 +1891,12 @@ errhandler:
             pTextSymbol = pLabelRenderer.GetLabelSymbol()
             DisplayLabels(pPlanFC, pTextSymbol, "[" & sFieldName & "]")
 
-            ' Renderer settings are applied only when the layer already uses a plan renderer.
+            ' A freshly loaded plan layer gets the district renderer and its legend.
+            If Not TypeOf pPlanFC.Renderer Is IPlanRenderer Then
+                pPlanRend = New DistrictRenderer
+                pPlanRend.CreateLegend()
+                pPlanFC.Renderer = pPlanRend
+            End If
             If TypeOf pPlanFC.Renderer Is IPlanRenderer Then
                 pPlanRend = pPlanFC.Renderer
                 pPlanRend.Plan = m_pPlan

@@ -149,7 +149,7 @@ namespace ESRI.ArcGIS.Carto
         string LayerDescription { get; set; }
     }
 
-    public class FeatureLayer : IGeoFeatureLayer, IFeatureSelection, IDisplayTable, IDisplayRelationshipClass, ILayerGeneralProperties, IGeoDataset
+    public class FeatureLayer : IGeoFeatureLayer, IFeatureSelection, IDisplayTable, IDisplayRelationshipClass, ILayerGeneralProperties, IGeoDataset, ILegendInfo
     {
         private RelQueryTable m_join;
         private ISelectionSet m_selection;
@@ -224,6 +224,12 @@ namespace ESRI.ArcGIS.Carto
         {
             m_join = relClass == null ? null : new RelQueryTable((MemoryRelationshipClass)relClass, JoinType);
         }
+
+        // The layer's legend is its renderer's.
+        public ILegendGroup this[int Index] { get { return ((ILegendInfo)Renderer)[Index]; } }
+        public int LegendGroupCount { get { return (Renderer as ILegendInfo)?.LegendGroupCount ?? 0; } }
+        public ILegendItem LegendItem { get { return (Renderer as ILegendInfo)?.LegendItem; } }
+        public bool SymbolsAreGraduated { get { return (Renderer as ILegendInfo)?.SymbolsAreGraduated ?? false; } set { } }
     }
 
     public class FeatureLayerClass : FeatureLayer { }
@@ -237,8 +243,10 @@ namespace ESRI.ArcGIS.Carto
     public class StandaloneTable : IStandaloneTable, IDisplayTable, IDisplayRelationshipClass
     {
         private RelQueryTable m_join;
+        private string m_name;
 
-        public string Name { get; set; }
+        // Named after its table until given a name.
+        public string Name { get { return m_name ?? (Table as IDataset)?.Name; } set { m_name = value; } }
         public ITable Table { get; set; }
         public ITable DisplayTable { get { return m_join ?? Table; } }
 
@@ -334,22 +342,22 @@ namespace ESRI.ArcGIS.Carto
         {
             m_layers.Insert(0, Layer);
             ItemAdded?.Invoke(Layer);
-            ContentsChanged?.Invoke();
         }
 
         public void DeleteLayer(ILayer Layer)
         {
             if (!m_layers.Remove(Layer)) return;
             ItemDeleted?.Invoke(Layer);
-            ContentsChanged?.Invoke();
         }
 
         public void MoveLayer(ILayer Layer, int toIndex)
         {
             if (!m_layers.Remove(Layer)) return;
             m_layers.Insert(Math.Max(0, Math.Min(toIndex, m_layers.Count)), Layer);
-            ContentsChanged?.Invoke();
         }
+
+        // Raised when the document's contents are brought up to date, not by each layer change.
+        internal void RaiseContentsChanged() { ContentsChanged?.Invoke(); }
 
         public void ClearSelection()
         {
