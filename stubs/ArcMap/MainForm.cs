@@ -25,7 +25,7 @@ namespace HostStandIn
 
         readonly App app;
         readonly MenuStrip menu = new MenuStrip();
-        readonly ToolStripPanel toolbars = new ToolStripPanel { Dock = DockStyle.Top };
+        readonly FlowLayoutPanel toolbars = new FlowLayoutPanel { Dock = DockStyle.Top, AutoSize = true, FlowDirection = FlowDirection.TopDown };
         readonly TreeView toc = new TreeView { Dock = DockStyle.Fill };
         readonly MapView view = new MapView { Dock = DockStyle.Fill, BackColor = Color.White };
         readonly Timer idle = new Timer { Interval = 400 };
@@ -90,7 +90,7 @@ namespace HostStandIn
                 CommandBar bar;
                 try { bar = Doc.Bars.Bars.FirstOrDefault(b => b.Def != null && b.Def.GetType() == t) ?? Doc.Bars.Create(app.GetCommand(t), t.GUID != Guid.Empty ? t.GUID.ToString("B") : t.FullName); }
                 catch (Exception ex) { Console.Error.WriteLine("Command bar " + t.FullName + ": " + (ex.InnerException ?? ex).Message); continue; }
-                if (bar.Def is IToolBarDef) { toolbars.Join(bar.Strip); bar.Dock(esriDockFlags.esriDockShow); }
+                if (bar.Def is IToolBarDef) { bar.Strip.LayoutStyle = ToolStripLayoutStyle.Flow; bar.Strip.Width = Width - 24; toolbars.Controls.Add(bar.Strip); bar.Dock(esriDockFlags.esriDockShow); }
                 else if (bar.Def is IRootLevelMenu) menu.Items.Add(bar.MenuItem);
             }
             // A root-level menu stands on the menu bar by itself, registered in MxCommandBars or not.
