@@ -1,28 +1,13 @@
 Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.Geodatabase
-Imports NetTopologySuite.Features
-Imports NetTopologySuite.Geometries
 Imports Xunit
 
 Public Class AdminTests
     Private ReadOnly m_app As Application
-    Private ReadOnly m_dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "admin" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_shapefile As String = TestPlan.WriteCensus(3, 2)
 
-    ' The host started as its Main does, PLAN_HOME in a fresh folder, and a census shapefile of six squares (GEOID, POP).
     Public Sub New()
-        m_app = New Application()
-        m_app.MainWindow = New HostStandIn.MainForm(m_app)
-        HostStandIn.Program.RegisterParts()
-        HostStandIn.Program.StartExtensions(m_app)
-        elneVo.InitMain.g_PlanHome = IO.Path.Combine(m_dir, "Plans")
-        Dim features As New List(Of NetTopologySuite.Features.IFeature)
-        For i As Integer = 0 To 5
-            Dim x As Integer = i Mod 3, y As Integer = i \ 3
-            Dim square = New GeometryFactory().CreatePolygon({New Coordinate(x, y), New Coordinate(x, y + 1), New Coordinate(x + 1, y + 1), New Coordinate(x + 1, y), New Coordinate(x, y)})
-            features.Add(New NetTopologySuite.Features.Feature(square, New AttributesTable From {{"GEOID", "T" & (i + 1)}, {"POP", 100 * (i + 1)}}))
-        Next
-        IO.Directory.CreateDirectory(m_dir)
-        NetTopologySuite.IO.Esri.Shapefile.WriteAllFeatures(features, IO.Path.Combine(m_dir, "tracts.shp"))
+        m_app = TestPlan.StartHost()
     End Sub
 
     Private Function Command(Of T)() As T
@@ -35,7 +20,7 @@ Public Class AdminTests
 
     Private Function SourceGeography(ByVal sWS As String) As esriDistGenPlan._ISGFormProperties
         SourceGeography = New esriDistGenPlan.SGFormProperties
-        SourceGeography.PlanWSPath = sWS : SourceGeography.SourceDataSetPath = IO.Path.Combine(m_dir, "tracts.shp") : SourceGeography.SGKeyFld = "GEOID"
+        SourceGeography.PlanWSPath = sWS : SourceGeography.SourceDataSetPath = m_shapefile : SourceGeography.SGKeyFld = "GEOID"
     End Function
 
     Private Function AddSources(ByVal sWS As String) As Integer()

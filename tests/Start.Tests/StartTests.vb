@@ -6,12 +6,7 @@ Public Class StartTests
     ' J1: the host stand-in starts as its Main does; the extension runs and the Districting bar and menus hold the real commands.
     <Fact>
     Public Sub HostStartsTheExtensionAndBuildsTheDistrictingBarAndMenu()
-        Dim app As New Application()
-        Dim form As New HostStandIn.MainForm(app)
-        app.MainWindow = form
-        HostStandIn.Program.RegisterParts()
-        HostStandIn.Program.StartExtensions(app)
-        form.BuildCommandBars()
+        Dim app As Application = TestPlan.StartHost()
 
         Assert.IsType(Of pelvaVan.DxExtension)(app.FindExtensionByName("Generic Districting Extension"))
         Dim bars = DirectCast(app.Document, ESRI.ArcGIS.ArcMapUI.MxDocument).Bars.Bars
