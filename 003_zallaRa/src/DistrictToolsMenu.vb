@@ -49,7 +49,7 @@ Public Class DistrictToolsMenu
                 itemDef.Group = False
                 ' The command is referenced by ProgID string and is resolved by the framework
                 ' when the menu is built.
-                itemDef.ID = "fensaTroLM.DXChangeLayout"
+                itemDef.ID = "cmdLayout_NET.cmdLayout"
         End Select
     End Sub
 

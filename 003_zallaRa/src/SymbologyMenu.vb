@@ -30,7 +30,7 @@ Public Class SymbologyMenu
 
                 itemDef.Group = False
                 ' Refers to the command by ProgID string rather than by type GUID.
-                itemDef.ID = "zallaRa.SymbologyPlan"
+                itemDef.ID = "SymbologyPlan_NET.SymbologyPlan"
         End Select
     End Sub
 
