@@ -210,6 +210,8 @@ Imports Microsoft.VisualBasic.Compatibility
                 vbdzBlk.szEncryptCode = "ENCRYPT_CODE_PLACEHOLDER"
             End If
 
+            System.IO.Compression.ZipFile.CreateFromDirectory(New String(vbdzBlk.szTempPath), ZipFile)
+
             If retCode <> 0 Then
                 ErrorCode = retCode
                 ErrorText = ZIPerrors(retCode)
@@ -246,7 +248,7 @@ Imports Microsoft.VisualBasic.Compatibility
         '#
         WildFileSpec = "*.*"
         '#
-        If (Dir(TargetFolder, FileAttribute.Directory) = "") Then
+        If Not System.IO.Directory.Exists(TargetFolder) Then
             '# there is no directory with that name.
             ErrorCode = "-1"
             ErrorText = "No valid TargetFolder specified: " & TargetFolder

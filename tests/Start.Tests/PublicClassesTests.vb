@@ -24,4 +24,33 @@ Public Class PublicClassesTests
         Dim extent = DirectCast(app.Document, IMxDocument).ActiveView.Extent
         Assert.Equal({1.5, 1.0, 2.0}, {Math.Round((extent.XMin + extent.XMax) / 2, 9), extent.YMin, extent.YMax})
     End Sub
+
+    ' J33: opening a plan records "Opened Plan" in its history through PlanManager.RecordPlanAction, as the extension calls it.
+    <Fact>
+    Public Sub OpeningAPlanWritesAHistoryEntry()
+        Dim app As Application = TestPlan.OpenNewPlan(2, 1, 2)
+        Dim plan As esriDistGenPlan.IPlanProperties = DirectCast(app.FindExtensionByName("Generic Districting Extension"), pelvaVan.IDxExtension).Plan
+
+        Dim action = Xml.Linq.XElement.Parse(plan.History).Elements("Action").Last()
+        Assert.Equal({"Opened Plan Plan1", elneVo.InitMain.g_sUserName}, {action.@desc, action.@user})
+    End Sub
+
+    ' J33: the plan's folder zipped and unzipped into an empty folder (DxZipUtil); the plan XML the plan's row holds as a blob
+    ' is retrieved to a file (DxBlobUtil_ado on the personal store).
+    <Fact>
+    Public Sub APlanFolderZipsAndUnzipsAndItsXmlBlobIsRetrieved()
+        Dim app As Application = TestPlan.OpenNewPlan(2, 1, 2)
+        Dim plan As esriDistGenPlan.IPlanProperties = DirectCast(app.FindExtensionByName("Generic Districting Extension"), pelvaVan.IDxExtension).Plan
+        Dim sFolder As String = IO.Path.ChangeExtension(plan.PlanWorkspacePath, Nothing) & "_dxm"
+        Dim zip As New elneVo.DxZipUtil, blob As New elneVo.DxBlobUtil_ado
+        IO.Directory.CreateDirectory(sFolder & "_back")
+
+        Assert.True(zip.DxZip(sFolder & ".zip", sFolder & "\"))
+        Assert.True(zip.DxUnZip(sFolder & "_back\", sFolder & ".zip"))
+        Assert.Equal(IO.File.ReadAllBytes(IO.Path.Combine(sFolder, "Plan1.mxd")), IO.File.ReadAllBytes(IO.Path.Combine(sFolder & "_back", "Plan1.mxd")))
+        blob.ServerConnectString = New elneVo.PlanWorkspace().GetADOWSString(plan.PlanWorkspacePath)
+        blob.BlobTable = "DX_PLAN_DATA" : blob.BlobField = "PLAN_XML"
+        Assert.True(blob.Retrieve(sFolder & ".xml", "PLAN_ID=1"))
+        Assert.Equal(IO.File.ReadAllText(IO.Path.Combine(sFolder, "Plan1.xml")), IO.File.ReadAllText(sFolder & ".xml"))
+    End Sub
 End Class
