@@ -29,8 +29,6 @@ Public Class DxData
     End Function
     Public Function GetStatVarsXml(ByRef SA_ID As Integer) As String
 
-        MsgBox("GetStatVarsXml")
-
         Return WriteXmlStatVars.WriteXmlStatsNode()
 
     End Function

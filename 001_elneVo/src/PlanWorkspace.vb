@@ -308,6 +308,7 @@ ErrorHandler:
             If value.PlanWorkspacePath <> "" Then
                 g_conDxUser.ConnectString = g_DxAdmin.GetDxUserConnectString
                 g_conDxUser.Connect()
+                g_conDxData.ConnectString = g_DxAdmin.GetDxDataConnectString
             End If
 
             m_pActivePlan = value

@@ -18,7 +18,7 @@ Module WriteXmlStatVars
         sFields = sFields & "type,"
         sFields = sFields & "status,"
         sFields = sFields & "description,"
-        sFields = sFields & "sqlpart,"
+        sFields = sFields & "sqlpart"
 
         sSQL = "select " & sFields & " from dx_vars"
         g_conDxData.Connect()
@@ -26,15 +26,15 @@ Module WriteXmlStatVars
 
         PrintLine(FileNum, SPC(12), "<varsets>")
         For i As Integer = 0 To dt.Rows.Count - 1
-            var = dt.Rows(i).Item("dxvar").Value
+            var = dt.Rows(i).Item("dxvar")
             ' Each attribute goes on its own line inside the open tag. The following "></var>"
             ' ends that tag and closes the element.
             PrintLine(FileNum, SPC(18), "<var ")
             PrintLine(FileNum, SPC(21), GetAttributeString("name", var))
-            PrintLine(FileNum, SPC(21), GetAttributeString("type", dt.Rows(i).Item("dxtype").Value))
-            PrintLine(FileNum, SPC(21), GetAttributeString("status", dt.Rows(i).Item("status").Value))
-            PrintLine(FileNum, SPC(21), GetAttributeString("description", dt.Rows(i).Item("Description").Value))
-            PrintLine(FileNum, SPC(21), GetAttributeString("sqlpart", dt.Rows(i).Item("sqlpart").Value))
+            PrintLine(FileNum, SPC(21), GetAttributeString("type", dt.Rows(i).Item("type")))
+            PrintLine(FileNum, SPC(21), GetAttributeString("status", dt.Rows(i).Item("status")))
+            PrintLine(FileNum, SPC(21), GetAttributeString("description", dt.Rows(i).Item("Description")))
+            PrintLine(FileNum, SPC(21), GetAttributeString("sqlpart", dt.Rows(i).Item("sqlpart")))
 
             PrintLine(FileNum, SPC(18), "></var>")
         Next i

@@ -53,4 +53,16 @@ Public Class PublicClassesTests
         Assert.True(blob.Retrieve(sFolder & ".xml", "PLAN_ID=1"))
         Assert.Equal(IO.File.ReadAllText(IO.Path.Combine(sFolder, "Plan1.xml")), IO.File.ReadAllText(sFolder & ".xml"))
     End Sub
+
+    ' J34: the statistics-variables catalogue XML (DxData.GetStatVarsXml) is written from the open plan's store, one var per DX_VARS row.
+    <Fact>
+    Public Sub StatisticsVariablesCatalogueIsWrittenFromThePersonalStore()
+        TestPlan.OpenNewPlan(2, 1, 2)
+        elneVo.InitMain.g_LogHome = IO.Path.GetDirectoryName(elneVo.InitMain.g_PlanHome)
+
+        Dim sXml As String = New elneVo.DxData().GetStatVarsXml(1)
+        Dim vars = Xml.Linq.XElement.Parse(sXml).Elements("var")
+        Assert.Equal({"POP", "POP_DEV"}, vars.Select(Function(v) v.@name))
+        Assert.Equal(Xml.Linq.XElement.Parse(sXml).ToString(), Xml.Linq.XElement.Load(IO.Path.Combine(elneVo.InitMain.g_LogHome, "xmlstats.xml")).ToString())
+    End Sub
 End Class
