@@ -4,10 +4,11 @@ Imports Xunit
 
 Public Class AdminTests
     Private ReadOnly m_app As Application
-    Private ReadOnly m_shapefile As String = TestPlan.WriteCensus(3, 2)
+    Private ReadOnly m_shapefile As String
 
     Public Sub New()
         m_app = TestPlan.StartHost()
+        m_shapefile = TestPlan.WriteCensus(3, 2)
     End Sub
 
     Private Function Command(Of T)() As T
