@@ -26,6 +26,23 @@ namespace ESRI.ArcGIS.CatalogUI
         public IGxObjectFilter ObjectFilter { get; set; }
         public IGxObject FinalLocation { get; private set; }
 
-        public bool DoModalSave(int parentWindow) { throw new NotImplementedException(); }
+        // The system's save dialog; the chosen folder becomes FinalLocation and the file name Name.
+        public bool DoModalSave(int parentWindow)
+        {
+            using (var d = new System.Windows.Forms.SaveFileDialog { Title = Title, FileName = Name })
+            {
+                if (ObjectFilter is GxFilterShapefilesClass) d.Filter = "Shapefiles (*.shp)|*.shp";
+                if (d.ShowDialog() != System.Windows.Forms.DialogResult.OK) return false;
+                Name = System.IO.Path.GetFileName(d.FileName);
+                FinalLocation = new GxFolder(System.IO.Path.GetDirectoryName(d.FileName));
+                return true;
+            }
+        }
+    }
+
+    internal class GxFolder : IGxObject
+    {
+        public GxFolder(string path) { FullName = path; }
+        public string FullName { get; private set; }
     }
 }

@@ -154,6 +154,9 @@ namespace ESRI.ArcGIS.Geodatabase
                     if (f is Field fd && fd.GeometryType != esriGeometryType.esriGeometryNull) shapeType = fd.GeometryType;
                 }
             }
+            // A polygon feature class of a personal geodatabase carries its shape's length and area.
+            if (ProgID == AccessProgID && !string.IsNullOrEmpty(shapeField) && shapeType == esriGeometryType.esriGeometryPolygon && fields.FindField("SHAPE_Area") < 0)
+                cols.Add("\"SHAPE_Length\" DOUBLE, \"SHAPE_Area\" DOUBLE");
             Exec("CREATE TABLE " + Sql.Q(name) + " (" + string.Join(", ", cols) + ")");
             if (!string.IsNullOrEmpty(shapeField))
                 Exec("INSERT OR REPLACE INTO GDB_ShapeInfo (TableName, ShapeField, ShapeType) VALUES (@p0, @p1, @p2)", name, FieldName(shapeField), (int)shapeType);
@@ -436,6 +439,7 @@ namespace ESRI.ArcGIS.Geodatabase
 
         internal virtual int InsertValues(object[] values)
         {
+            ShapeMeasures(values);
             var cols = new List<string>();
             var args = new List<object>();
             for (int i = 0; i < values.Length; i++)
@@ -450,8 +454,19 @@ namespace ESRI.ArcGIS.Geodatabase
             return Convert.ToInt32(Ws.Scalar("SELECT last_insert_rowid()"));
         }
 
+        // SHAPE_Length and SHAPE_Area follow the shape, where the feature class has them.
+        internal void ShapeMeasures(object[] values)
+        {
+            int area = Ws.ProgID == Geodatabase.Workspace.AccessProgID ? FindField("SHAPE_Area") : -1;
+            if (area < 0 || ShapeIndex < 0 || FindField("SHAPE_Length") < 0) return;
+            var g = values[ShapeIndex] is IGeometry shape && !shape.IsEmpty ? Nts.ToNts(shape) : null;
+            values[area] = g == null ? 0.0 : g.Area;
+            values[FindField("SHAPE_Length")] = g == null ? 0.0 : g.Length;
+        }
+
         internal virtual void UpdateValues(int oid, object[] values)
         {
+            ShapeMeasures(values);
             var sets = new List<string>();
             var args = new List<object> { oid };
             for (int i = 0; i < values.Length; i++)
