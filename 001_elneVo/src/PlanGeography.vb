@@ -258,7 +258,7 @@ Public Class PlanGeography
         m_pStepProg.Step()
         'this is done twice (here and in PlanGen) to allow for plan type projects
 
-        sql = "update " & m_PlanTable & " p set prop_id = dist_id "
+        sql = "update " & m_PlanTable & " p set prop_id = dist_id, prop_name = dist_name "
         g_conDxUser.Execute(sql)
         sql = "update " & m_PlanTable & " p set lock_status = 'UNLOCKED' where lock_status is null "
         g_conDxUser.Execute(sql)
@@ -375,10 +375,8 @@ Public Class PlanGeography
 
             ' insert all parents of the top level of the new assignment
             ' Put these in the appropriate level based on the current coverage being processed
-            sql = "insert into " & m_PlanTable & " values("
-            ' The values are positional, so the plan table columns must be in the order sg_id,
-            ' dist_id, prop_id, lock_status, as in InsertChildFeatures.
-            sql = sql & sg_p_id_par & ", " & candidate_id & ", " & candidate_id & ", 'N'" & ")"
+            sql = "insert into " & m_PlanTable & " ( sg_id, dist_id, prop_id, lock_status, dist_name, prop_name ) select "
+            sql = sql & sg_p_id_par & ", " & candidate_id & ", " & candidate_id & ", 'N', max(dist_name), max(dist_name) from " & m_PlanTable & " where dist_id = " & candidate_id
             sum_inserts = g_conDxUser.Execute(sql)
 
             ' delete all children of the current insertion
@@ -398,7 +396,6 @@ Public Class PlanGeography
 EndProcessing:
     End Function
     Public Function InsertChildFeatures(ByRef sum_level As Short, ByRef sg_p_id As Integer) As Integer
-        MsgBox("insert chile called")
         ' Needs to be called when a PA is changed for a feature on a layer.
         ' You need the sum_level in addition to the sg_id since we don't know
         ' which SUM_level widget changed
@@ -415,8 +412,8 @@ EndProcessing:
 
             ' Insert all children of this parent
             sql = "insert into " & m_PlanTable & _
-            " ( sg_id, dist_id, prop_id, lock_status )" & _
-            " select x.sg_id, p.dist_id, p.prop_id, 'N'" & _
+            " ( sg_id, dist_id, prop_id, lock_status, dist_name, prop_name )" & _
+            " select x.sg_id, p.dist_id, p.prop_id, 'N', p.dist_name, p.prop_name" & _
             " from " & m_DxSgPcXrefTable & " x, " & m_PlanTable & " p" & _
             " where p.sg_id = x.sg_p_id and p.sg_id = " & sg_p_id
             Call Write2Log(sql)
@@ -457,12 +454,12 @@ EndProcessing:
         ' different plans below each parent. Only parents with exactly one plan are inserted, and
         ' min(dist_id) is then that plan. Example: a county whose blocks are all in 101 gets 101;
         ' one with blocks in 101 and 102 is skipped.
-        sql = "insert into " & m_PlanTable & " ( sg_id, dist_id ) "
+        sql = "insert into " & m_PlanTable & " ( sg_id, dist_id, dist_name ) "
         sql = sql & "select "
-        sql = sql & "  sg_id, min(dist_id) as dist_id "
+        sql = sql & "  sg_id, min(dist_id) as dist_id, min(dist_name) "
         sql = sql & "from ( "
         sql = sql & "   select "
-        sql = sql & "     l" & v_sum_level & ".sg_id , p.dist_id "
+        sql = sql & "     l" & v_sum_level & ".sg_id , p.dist_id, p.dist_name "
         sql = sql & "   From "
         sql = sql & m_DxSgPcXrefTable & " l1, "
         sql = sql & m_DxSgPcXrefTable & " l2, "
@@ -479,7 +476,7 @@ EndProcessing:
         sql = sql & "     l4.sum_level = 4 and "
         sql = sql & "     l" & v_join_level & ".sg_id = p.sg_id "
         sql = sql & "  Group By "
-        sql = sql & "     l" & v_sum_level & ".sg_id , p.dist_id "
+        sql = sql & "     l" & v_sum_level & ".sg_id , p.dist_id, p.dist_name "
         sql = sql & "  ) "
         sql = sql & "group By "
         sql = sql & "  sg_id "
@@ -573,14 +570,14 @@ EndProcessing:
 
         Call Write2Log("InsertSumLevel features for level=" & from_level)
 
-        sql_insf = "l" & to_level & ".sg_id, p.dist_id, p.dist_id, 'N' "
+        sql_insf = "l" & to_level & ".sg_id, p.dist_id, p.dist_id, 'N', p.dist_name, p.dist_name "
 
         ' sql_minus starts with the last condition of the insert's WHERE clause, so it must be
         ' appended after the chain joins. MINUS drops descendants already present with identical
         ' values at to_level.
         sql_minus = "l" & from_level & ".sg_id = p.sg_id"
         sql_minus = sql_minus & " minus select "
-        sql_minus = sql_minus & " p.sg_id, p.dist_id, p.dist_id, 'N' "
+        sql_minus = sql_minus & " p.sg_id, p.dist_id, p.dist_id, 'N', p.dist_name, p.dist_name "
         sql_minus = sql_minus & " from "
         sql_minus = sql_minus & m_DxSgPcXrefTable & " x, "
         sql_minus = sql_minus & m_PlanTable & " p"
@@ -589,7 +586,7 @@ EndProcessing:
         sql_minus = sql_minus & " x.sum_level = " & to_level
 
 
-        sql_ins = "insert into " & m_PlanTable
+        sql_ins = "insert into " & m_PlanTable & " ( sg_id, dist_id, prop_id, lock_status, dist_name, prop_name )"
         sql_ins = sql_ins & " select "
         sql_ins = sql_ins & sql_insf
         sql_ins = sql_ins & " from "

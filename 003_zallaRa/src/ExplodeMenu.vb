@@ -44,13 +44,13 @@ Public Class ExplodeMenu
         Select Case pos
             Case 0
                 itemDef.Group = False
-                itemDef.ID = "esriDistUI.ExplodeTract"
+                itemDef.ID = "ExplodeTract_NET.ExplodeTract"
             Case 1
                 itemDef.Group = False
-                itemDef.ID = "esriDistUI.ExplodeBlockGroup"
+                itemDef.ID = "ExplodeBlockGroup_NET.ExplodeBlockGroup"
             Case 2
                 itemDef.Group = False
-                itemDef.ID = "esriDistUI.ExplodeBlock"
+                itemDef.ID = "ExplodeBlock_NET.ExplodeBlock"
 
         End Select
     End Sub

@@ -16,8 +16,8 @@ Public Class PlanGeographyMenu
 
     Private ReadOnly Property ItemCount() As Integer Implements ESRI.ArcGIS.SystemUI.IMenuDef.ItemCount
         Get
-            ' This must equal the number of cases in GetItemInfo (0 to 3).
-            Return 4
+            ' This must equal the number of cases in GetItemInfo (0 to 8).
+            Return 9
         End Get
     End Property
 
@@ -46,6 +46,21 @@ Public Class PlanGeographyMenu
             Case 3 ' Create Shapefile
                 itemDef.Group = False
                 itemDef.ID = GetType(CreateShapefile).GUID.ToString("b")
+            Case 4 ' Explode tool, Explode Selection, Explode All, UnExplode Selection tool, UnExplode
+                itemDef.Group = True
+                itemDef.ID = "Explode_NET.Explode"
+            Case 5
+                itemDef.Group = False
+                itemDef.ID = "ExplodeSelection_NET.ExplodeSelection"
+            Case 6
+                itemDef.Group = False
+                itemDef.ID = "ExplodeMenu_NET.ExplodeMenu"
+            Case 7
+                itemDef.Group = False
+                itemDef.ID = "UnExplodeSelection_NET.UnExplodeSelection"
+            Case 8
+                itemDef.Group = False
+                itemDef.ID = "UnExplode_NET.UnExplode"
 
         End Select
     End Sub

@@ -20,10 +20,12 @@ namespace DAO
             return cn;
         }
 
-        // Jet -> SQLite: & joins, "text" literals, #m/d/yyyy# dates, True/False, / as real division, no trailing ';'. Nz is a registered function; IIf and [a].[b] SQLite knows.
+        // Jet -> SQLite (and the server's MINUS): & joins, "text" literals, #m/d/yyyy# dates, True/False, / as real division, no trailing ';'. Nz is a registered function; IIf and [a].[b] SQLite knows.
         public static string Translate(string sql)
         {
             sql = (sql ?? "").Trim().TrimEnd(';', ' ', '\r', '\n', '\t');
+            // The server dialect the plan-geography SQL is written in: "update T p set" aliases the table without AS.
+            sql = System.Text.RegularExpressions.Regex.Replace(sql, @"^update\s+(\w+)\s+(?!set\b)(\w+)\s+set\b", "update $1 AS $2 set", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
             var sb = new StringBuilder(sql.Length + 16);
             for (int i = 0; i < sql.Length; i++)
             {
@@ -67,6 +69,7 @@ namespace DAO
                     bool qualified = (i > 0 && sql[i - 1] == '.') || (j < sql.Length && sql[j] == '.');
                     if (!qualified && w.Equals("True", StringComparison.OrdinalIgnoreCase)) sb.Append('1');
                     else if (!qualified && w.Equals("False", StringComparison.OrdinalIgnoreCase)) sb.Append('0');
+                    else if (!qualified && w.Equals("minus", StringComparison.OrdinalIgnoreCase)) sb.Append("EXCEPT");
                     else sb.Append(w);
                     i = j - 1;
                 }

@@ -110,8 +110,20 @@ Namespace Global.esriDistGenPF
             Dim pTable As ESRI.ArcGIS.Geodatabase.ITable = pWS.OpenTable("DX_SG")
             pSG.SGNameID = NextID(pTable, "SG_NAME_ID")
             InsertRow(pTable, New String() {"SG_NAME_ID", "SG_NAME", "SG_TABLE_NAME", "SG_COLNAME"}, New Object() {pSG.SGNameID, pSG.SGName, pSG.SGName, pSG.SGKeyFld})
+            If pInFC.FindField("SUM_LEVEL") >= 0 And pInFC.FindField("SG_P_ID") >= 0 Then AddParentChildXref(pWS, pSG.SGFeatureClass)
             Return True
         End Function
+
+        ''' <summary>
+        ''' A census of nested levels (SG_ID, its parent SG_P_ID, SUM_LEVEL 1 county to 4 block) gives DX_SGPC_XREF, the parent/child cross-reference the plan geography reads.
+        ''' </summary>
+        Private Sub AddParentChildXref(ByVal pWS As ESRI.ArcGIS.Geodatabase.IFeatureWorkspace, ByVal pFC As ESRI.ArcGIS.Geodatabase.IFeatureClass)
+            If Not CType(pWS, ESRI.ArcGIS.Geodatabase.IWorkspace2).NameExists(ESRI.ArcGIS.Geodatabase.esriDatasetType.esriDTTable, "DX_SGPC_XREF") Then pWS.CreateTable("DX_SGPC_XREF", NewFields(New Object() {"SG_ID", 1, 4, "SG_P_ID", 1, 4, "SUM_LEVEL", 1, 4}), Nothing, Nothing, "")
+            Dim pXref As ESRI.ArcGIS.Geodatabase.ITable = pWS.OpenTable("DX_SGPC_XREF")
+            For Each pRow As ESRI.ArcGIS.Geodatabase.IRow In ReadRows(pFC)
+                InsertRow(pXref, New String() {"SG_ID", "SG_P_ID", "SUM_LEVEL"}, New Object() {pRow.Value(pFC.FindField("SG_ID")), pRow.Value(pFC.FindField("SG_P_ID")), pRow.Value(pFC.FindField("SUM_LEVEL"))})
+            Next
+        End Sub
 
         Sub ICommand_OnCreate(ByVal hook As Object) Implements ESRI.ArcGIS.SystemUI.ICommand.OnCreate
             m_pApp = hook

@@ -160,6 +160,12 @@ Namespace Global.esriDistGenPF
             pPlan.SGKeyFldType = pKey.Type
             pPlan.SGKeyFldWidth = pKey.Length
             Dim pTable As ESRI.ArcGIS.Geodatabase.ITable = pWS.CreateTable(pPlan.PlanTable, NewFields(New Object() {pKey.Name, pKey.Type, pKey.Length, "DIST_ID", 1, 4, "DIST_NAME", 4, 50, "PROP_ID", 1, 4, "PROP_NAME", 4, 50, "LOCK_STATUS", 4, 10}), Nothing, Nothing, "")
+            ' A census of nested levels starts the plan at its top level; its cross-reference lies in this workspace's own schema.
+            Dim nLevel As Integer = pSource.FindField("SUM_LEVEL")
+            If nLevel >= 0 Then
+                pPlan.MaxLevel = ReadRows(pSource).Min(Function(r) CInt(r.Value(nLevel)))
+                pPlan.State = "main"
+            End If
             Dim pEdit As ESRI.ArcGIS.Geodatabase.IWorkspaceEdit = pWS
             pEdit.StartEditing(False)
             Dim pCursor As ESRI.ArcGIS.Geodatabase.ICursor = pTable.Insert(True)
@@ -167,6 +173,7 @@ Namespace Global.esriDistGenPF
             Dim pFCursor As ESRI.ArcGIS.Geodatabase.IFeatureCursor = pSource.Search(Nothing, False)
             Dim pFeat As ESRI.ArcGIS.Geodatabase.IFeature = pFCursor.NextFeature
             Do Until pFeat Is Nothing
+                If nLevel >= 0 AndAlso CInt(pFeat.Value(nLevel)) <> pPlan.MaxLevel Then pFeat = pFCursor.NextFeature : Continue Do
                 pBuf.Value(0) = pFeat.Value(pSource.FindField(pPlan.SGKeyFld))
                 pBuf.Value(1) = 0
                 pBuf.Value(2) = "Unassigned"
