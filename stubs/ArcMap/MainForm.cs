@@ -50,6 +50,10 @@ namespace HostStandIn
             file.DropDownItems.Add("Open...", null, (s, e) => OpenDocument());
             file.DropDownItems.Add("Exit", null, (s, e) => Close());
             menu.Items.Add(file);
+            var views = new ToolStripMenuItem("View");
+            views.DropDownItems.Add("Data View", null, (s, e) => Doc.ActiveView = (IActiveView)Doc.FocusMap);
+            views.DropDownItems.Add("Layout View", null, (s, e) => Doc.ActiveView = (IActiveView)Doc.PageLayout);
+            menu.Items.Add(views);
 
             toc.NodeMouseClick += (s, e) => { if (e.Button == MouseButtons.Right) ContextMenu(toc.PointToScreen(e.Location)); };
             toc.MouseUp += (s, e) => { if (e.Button == MouseButtons.Right && toc.GetNodeAt(e.Location) == null) ContextMenu(toc.PointToScreen(e.Location)); };
@@ -178,6 +182,7 @@ namespace HostStandIn
         Bitmap layers;
         ScreenDisplay display;
         Map map;
+        PageLayout layout;
 
         public MapView() { DoubleBuffered = true; TabStop = true; }
         protected override void OnMouseDown(MouseEventArgs e) { Focus(); base.OnMouseDown(e); }
@@ -204,6 +209,14 @@ namespace HostStandIn
                 display = m == null ? null : m.ScreenDisplay as ScreenDisplay;
                 if (map != null) { display.Invalidated += Invalidated; map.ContentsChanged += Redraw; }
             }
+            // The page layout, while it is the active view; its refreshes draw the view again.
+            var l = doc == null ? null : doc.ActiveView as PageLayout;
+            if (l != layout)
+            {
+                if (layout != null) ((ScreenDisplay)layout.ScreenDisplay).Invalidated -= Invalidated;
+                layout = l;
+                if (layout != null) ((ScreenDisplay)layout.ScreenDisplay).Invalidated += Invalidated;
+            }
             if (display != null) display.SetDeviceFrame(ClientSize.Width, ClientSize.Height);
             return display;
         }
@@ -225,7 +238,7 @@ namespace HostStandIn
                 using (var g = Graphics.FromImage(layers))
                 {
                     g.Clear(BackColor);
-                    DrawMap(g);
+                    if (layout != null) DrawLayout(g); else DrawMap(g);
                 }
             }
             e.Graphics.DrawImage(layers, 0, 0);
@@ -251,6 +264,56 @@ namespace HostStandIn
                 foreach (var l in all) Try(l, DrawSelection);
             }
             finally { display.FinishDrawing(); }
+        }
+
+        // The page fitted in the window and its elements: the map frame's map, text, table rows and pictures in their envelopes.
+        void DrawLayout(Graphics g)
+        {
+            float pw = layout.Page.Orientation == 2 ? 11f : 8.5f, ph = layout.Page.Orientation == 2 ? 8.5f : 11f;
+            float s = Math.Min((ClientSize.Width - 20) / pw, (ClientSize.Height - 20) / ph), ox = (ClientSize.Width - pw * s) / 2, oy = (ClientSize.Height - ph * s) / 2;
+            Func<ESRI.ArcGIS.Geometry.IEnvelope, Rectangle> box = e => Rectangle.Round(new RectangleF(ox + (float)e.XMin * s, oy + (ph - (float)e.YMax) * s, (float)e.Width * s, (float)e.Height * s));
+            g.Clear(Color.Gray);
+            g.FillRectangle(Brushes.White, ox, oy, pw * s, ph * s);
+            foreach (var element in layout.Elements)
+            {
+                if (element.Geometry == null || element.Geometry.IsEmpty) continue;
+                var r = box(element.Geometry.Envelope);
+                if (r.Width < 1 || r.Height < 1) continue;
+                if (element is MapFrame frame && frame.Map == map && display != null)
+                    using (var bitmap = new Bitmap(r.Width, r.Height))
+                    {
+                        using (var bg = Graphics.FromImage(bitmap)) { bg.Clear(Color.White); display.SetDeviceFrame(r.Width, r.Height); DrawMap(bg); }
+                        display.SetDeviceFrame(ClientSize.Width, ClientSize.Height);
+                        g.DrawImage(bitmap, r);
+                        g.DrawRectangle(Pens.Black, r);
+                    }
+                else if (element is ITextElement text)
+                {
+                    var f = text.Symbol == null || text.Symbol.Font == null ? new stdole.StdFont() : text.Symbol.Font;
+                    using (var font = new Font(f.Name, (float)f.Size * s / 72, f.Bold ? FontStyle.Bold : FontStyle.Regular, GraphicsUnit.Pixel))
+                    using (var format = new StringFormat { Alignment = StringAlignment.Center, LineAlignment = StringAlignment.Center })
+                        g.DrawString(text.Text, font, Brushes.Black, r, format);
+                }
+                else if (element is ITableFrame table && table.Table != null) DrawTable(g, table, r, s);
+                else if (element is BmpPictureElement picture && picture.Picture != null) g.DrawImage(picture.Picture.Image, r);
+            }
+        }
+
+        // The table's field names, then its rows, from the frame's first column and row on, in columns across the frame.
+        static void DrawTable(Graphics g, ITableFrame frame, Rectangle r, float scale)
+        {
+            var fields = frame.Table.Fields;
+            var lines = new List<string[]> { Enumerable.Range(frame.StartCol, Math.Max(0, fields.FieldCount - frame.StartCol)).Select(i => fields[i].Name).ToArray() };
+            var cursor = frame.Table.Search(null, false);
+            int n = 0;
+            for (var row = cursor.NextRow(); row != null; row = cursor.NextRow())
+                if (n++ >= frame.StartRow) lines.Add(Enumerable.Range(frame.StartCol, lines[0].Length).Select(i => Convert.ToString(row[i])).ToArray());
+            float h = Math.Min(r.Height / (float)lines.Count, 10 * scale / 72 * 1.6f), w = r.Width / (float)Math.Max(1, lines[0].Length);
+            g.DrawRectangle(Pens.Black, r);
+            using (var font = new Font("Arial", h / 1.6f, GraphicsUnit.Pixel))
+                for (int y = 0; y < lines.Count; y++)
+                    for (int x = 0; x < lines[y].Length; x++)
+                        g.DrawString(lines[y][x], font, Brushes.Black, new RectangleF(r.X + x * w, r.Y + y * h, w, h));
         }
 
         static IEnumerable<IGeoFeatureLayer> FeatureLayers(IEnumerable<ILayer> layers)

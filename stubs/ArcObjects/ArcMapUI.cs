@@ -102,7 +102,7 @@ namespace ESRI.ArcGIS.ArcMapUI
             maps.Items.Clear();
             maps.Items.Add(map);
             focusMap = map;
-            pageLayout = new Carto.PageLayout();
+            pageLayout = new Carto.PageLayout(map);
             activeView = map;
             UpdateContents();
         }

@@ -483,14 +483,40 @@ namespace ESRI.ArcGIS.Carto
         IPage Page { get; }
     }
 
-    public class PageLayout : IPageLayout, IGraphicsContainer
+    // A data frame on the page, showing its map.
+    public class MapFrame : IElement, IElementProperties
+    {
+        public IGeometry Geometry { get; set; }
+        public string Name { get; set; }
+        public string Type { get; set; } = "Data Frame";
+        public IMap Map { get; set; }
+    }
+
+    public class PageLayout : IPageLayout, IGraphicsContainer, IActiveView
     {
         private readonly List<IElement> m_elements = new List<IElement>();
         private int m_next;
 
         public event Action FocusMapChanged;
 
+        // A new page holds a data frame for the document's map, in inches on a letter page.
+        public PageLayout(IMap map)
+        {
+            var frame = new Envelope();
+            frame.PutCoords(0.5, 0.5, 8.0, 10.5);
+            m_elements.Add(new MapFrame { Map = map, Name = map.Name, Geometry = frame });
+        }
+
         public IPage Page { get; } = new Page();
+        public IEnvelope Extent { get; set; }
+        public IScreenDisplay ScreenDisplay { get; } = new ScreenDisplay();
+
+        // Host side: the page's elements, bottom to top.
+        public IEnumerable<IElement> Elements { get { return m_elements; } }
+
+        public void Refresh() { ((ScreenDisplay)ScreenDisplay).Invalidate(true); }
+
+        public void PartialRefresh(esriViewDrawPhase phase, object Data, IEnvelope envelope) { Refresh(); }
 
         public void AddElement(IElement Element, int zorder) { m_elements.Add(Element); }
 
