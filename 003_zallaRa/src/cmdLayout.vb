@@ -400,7 +400,7 @@ Public Class cmdLayout
 #End Region
 
     ''' <summary>
-    ''' Reads Chart.bmp from the user's temp folder. This class never writes that file, so it has to
+    ''' Reads chart.bmp from the user's temp folder. This class never writes that file, so it has to
     ''' be created before the layout command runs.
     ''' </summary>
     Private Function GetChartImage() As IElement
@@ -412,7 +412,7 @@ Public Class cmdLayout
         Dim filename As String
         pOlePic = New BmpPictureElement
 
-        filename = System.IO.Path.GetTempPath() & "Chart.bmp"
+        filename = System.IO.Path.GetTempPath() & "chart.bmp"
 
         pOlePic.ImportPicture(CType(pRasterPic.LoadPicture(filename), stdole.IPictureDisp))
 
