@@ -62,7 +62,7 @@ Public Class PublicClassesTests
 
         Dim sXml As String = New elneVo.DxData().GetStatVarsXml(1)
         Dim vars = Xml.Linq.XElement.Parse(sXml).Elements("var")
-        Assert.Equal({"POP", "POP_DEV"}, vars.Select(Function(v) v.@name))
+        Assert.Equal({"POP", "POP_DEV", "SHAPE_Length", "SHAPE_Area"}, vars.Select(Function(v) v.@name))
         Assert.Equal(Xml.Linq.XElement.Parse(sXml).ToString(), Xml.Linq.XElement.Load(IO.Path.Combine(elneVo.InitMain.g_LogHome, "xmlstats.xml")).ToString())
     End Sub
 End Class
