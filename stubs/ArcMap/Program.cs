@@ -1,4 +1,4 @@
-// Stands in for the host program: loads the parts beside it, registers their classes, starts their extensions, opens the document named on the command line.
+// Stands in for the host program: loads the parts beside it, registers its own commands and their classes, starts their extensions, opens the document named on the command line.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -55,6 +55,7 @@ namespace HostStandIn
         // As registration does: each public class is entered in the class registry, then its ComRegisterFunction runs with its key.
         public static void RegisterParts()
         {
+            ComClasses.Register(typeof(ESRI.ArcGIS.ArcMapUI.ZoomToSelectedCommand));
             foreach (Assembly a in LoadParts())
                 foreach (Type t in TypesOf(a).Where(t => t.IsClass && t.IsPublic && !t.IsAbstract && t.GetConstructor(Type.EmptyTypes) != null))
                 {

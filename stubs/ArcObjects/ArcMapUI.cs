@@ -138,4 +138,49 @@ namespace ESRI.ArcGIS.ArcMapUI
             get { var v = doc.ActiveView; return v == null || v.ScreenDisplay == null ? null : v.ScreenDisplay.DisplayTransformation; }
         }
     }
+
+    // The host's own command: zooms the active view to the extent of the features selected in the focus map's layers.
+    [System.Runtime.InteropServices.ProgId("esriArcMapUI.ZoomToSelectedCommand")]
+    public class ZoomToSelectedCommand : ESRI.ArcGIS.SystemUI.ICommand
+    {
+        IApplication app;
+        IMxDocument Doc { get { return app == null ? null : app.Document as IMxDocument; } }
+
+        public int Bitmap { get { return 0; } }
+        public string Caption { get { return "Zoom To Selected Features"; } }
+        public string Category { get { return "Selection"; } }
+        public bool Checked { get { return false; } }
+        public bool Enabled { get { return Selected().Any(); } }
+        public int HelpContextID { get { return 0; } }
+        public string HelpFile { get { return ""; } }
+        public string Message { get { return "Zoom to the selected features"; } }
+        public string Name { get { return "ZoomToSelectedCommand"; } }
+        public string Tooltip { get { return "Zoom To Selected Features"; } }
+        public void OnCreate(object hook) { app = hook as IApplication; }
+
+        public void OnClick()
+        {
+            var env = new ESRI.ArcGIS.Geometry.Envelope();
+            foreach (var e in Selected().Where(e => e != null && !e.IsEmpty))
+                if (env.IsEmpty) env.PutCoords(e.XMin, e.YMin, e.XMax, e.YMax);
+                else env.PutCoords(Math.Min(env.XMin, e.XMin), Math.Min(env.YMin, e.YMin), Math.Max(env.XMax, e.XMax), Math.Max(env.YMax, e.YMax));
+            if (env.IsEmpty) return;
+            Doc.ActiveView.Extent = env;
+            Doc.ActiveView.Refresh();
+        }
+
+        // The extents of the selected features of the focus map's feature layers.
+        IEnumerable<ESRI.ArcGIS.Geometry.IEnvelope> Selected()
+        {
+            var map = Doc == null ? null : Doc.FocusMap;
+            for (int i = 0; map != null && i < map.LayerCount; i++)
+            {
+                var set = map.Layer(i) is IFeatureSelection sel ? sel.SelectionSet : null;
+                if (set == null || set.Count == 0) continue;
+                ICursor cursor = null;
+                set.Search(null, false, ref cursor);
+                for (var f = cursor.NextRow() as IFeature; f != null; f = cursor.NextRow() as IFeature) yield return f.Extent;
+            }
+        }
+    }
 }

@@ -12,7 +12,7 @@ Public Class StartTests
         Dim bars = DirectCast(app.Document, ESRI.ArcGIS.ArcMapUI.MxDocument).Bars.Bars
         Dim toolbar = bars.Single(Function(b) TypeOf b.Def Is zallaRa.DxToolbar)
         Assert.Equal({GetType(zallaRa.DistrictingMenu), GetType(zallaRa.DistrictComboBox), GetType(evraRen.SelectionToolMenu),
-                      GetType(zallaRa.LockPlanGeography), GetType(zallaRa.DistZoomUnassign), GetType(zallaRa.Undo), GetType(zallaRa.Redo),
+                      GetType(zallaRa.LockPlanGeography), GetType(ESRI.ArcGIS.ArcMapUI.ZoomToSelectedCommand), GetType(zallaRa.DistZoomUnassign), GetType(zallaRa.Undo), GetType(zallaRa.Redo),
                       GetType(zallaRa.cmdReport), GetType(zallaRa.cmdLayout), GetType(esriDistGenDW.cmdChart), GetType(esriDistGenDW.cmdStatistics)},
                      toolbar.Items.Select(Function(i) i.Command.GetType()))
         Dim menu = bars.Single(Function(b) TypeOf b.Def Is zallaRa.DistrictingMenu)
