@@ -16,7 +16,7 @@ Module Utilities
         Dim asPaths() As String
         Dim lId, lUbnd As Short
         Dim aNames() As String
-        asPaths = Split(sFilePath, "\")
+        asPaths = Split(Replace(sFilePath, "/", "\"), "\")
         lUbnd = UBound(asPaths)
         For lId = 0 To lUbnd
             If lId < lUbnd Then
