@@ -42,11 +42,14 @@ Public Class LockZoomCloseTests
 
         Dim sDoc As String = app.Templates.Item(app.Templates.Count - 1)
         app.OpenDocument(sDoc)
-        Assert.True(DirectCast(app.FindExtensionByName("Generic Districting Extension"), pelvaVan.IDxExtension).IsValid)
+        Assert.True(Extension(app).IsValid)
         Assert.Equal("T1 0 LOCKED|T2 1 UNLOCKED|T3 1 UNLOCKED", Units(app))
+        Dim plan As esriDistGenPlan.IPlanProperties = New esriDistGenPlan.Plan
+        plan.PlanWorkspacePath = DirectCast(Extension(app).Plan, esriDistGenPlan.IPlanProperties).PlanWorkspacePath : plan.PlanName = "Plan1"
+        Assert.True(New elneVo.PlanWorkspace().LoadPlanXML(plan))
+        Assert.Equal({"DX_PLAN_1", "2"}, {plan.PlanTable, CStr(plan.NumDistricts)})
         Dim xml As New Xml.XmlDocument
         xml.Load(IO.Path.ChangeExtension(sDoc, ".xml"))
-        Assert.Equal("Plan1", xml.SelectSingleNode("//PlanName").InnerText.Trim())
         Assert.Equal({"0 100", "1 500"}, xml.SelectNodes("//DistStats/rowset/row").Cast(Of Xml.XmlNode).Select(Function(r) r.ChildNodes(0).InnerText.Trim() & " " & r.ChildNodes(2).InnerText.Trim()))
     End Sub
 
@@ -57,7 +60,7 @@ Public Class LockZoomCloseTests
         Dim app As Application = OpenForEditing(3, 1, 2)
         AssignUnits(app, 2)
         Assert.Equal("T1 2 UNLOCKED|T2 2 UNLOCKED|T3 2 UNLOCKED", Units(app))
-        Dim edit As pelvaVan.IDxEdit = app.FindExtensionByName("Generic Districting Extension")
+        Dim edit As pelvaVan.IDxEdit = Extension(app)
         edit.SaveEdits(False)
         edit.EditState = pelvaVan.esriDxEditState.esriDxStateNotEditing
         app.OpenDocument(app.Templates.Item(app.Templates.Count - 1))
@@ -101,15 +104,19 @@ Public Class LockZoomCloseTests
     Private Shared Sub AssignUnits(ByVal app As Application, ByVal iDistrict As Integer)
         SelectUnits(app, iDistrict, 0.1, 0.1, 2.9, 0.9)
         ' Assign rebuilds the target district's feature; without one it stops in a message box.
-        Dim ext As pelvaVan.IDxExtension = app.FindExtensionByName("Generic Districting Extension")
+        Dim ext As pelvaVan.IDxExtension = Extension(app)
         Dim pQF As IQueryFilter = New QueryFilter With {.WhereClause = "DIST_ID = " & iDistrict}
         Assert.True(DirectCast(ext.Workspace, IFeatureWorkspace).OpenFeatureClass(DirectCast(ext.Plan, esriDistGenPlan.IPlanProperties).PlanGeogTable).FeatureCount(pQF) = 1, "no plan geography feature for district " & iDistrict)
         DirectCast(app.GetCommand(GetType(esriDistGenUM.Assign)), ICommand).OnClick()
     End Sub
 
+    Private Shared Function Extension(ByVal app As Application) As pelvaVan.IDxExtension
+        Return app.FindExtensionByName("Generic Districting Extension")
+    End Function
+
     ' The plan table as "key DIST_ID LOCK_STATUS" per unit, in key order.
     Private Shared Function Units(ByVal app As Application) As String
-        Dim ext As pelvaVan.IDxExtension = app.FindExtensionByName("Generic Districting Extension")
+        Dim ext As pelvaVan.IDxExtension = Extension(app)
         Dim pTable As ITable = DirectCast(ext.Workspace, IFeatureWorkspace).OpenTable(DirectCast(ext.Plan, esriDistGenPlan.IPlanProperties).PlanTable)
         Dim rows As New List(Of String)
         Dim pCursor As ICursor = pTable.Search(Nothing, False)
