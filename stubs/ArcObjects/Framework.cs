@@ -482,8 +482,6 @@ namespace ESRI.ArcGIS.Framework
                 c.OnClick();
             }
             catch (Exception ex) { MessageBox.Show(ex.Message, Safe(() => c.Caption) ?? "Command"); }
-            // Under Mono a dialog ended by hiding it leaves the other windows disabled; the host's window is enabled again.
-            if (app.MainWindow != null && !app.MainWindow.Enabled) app.MainWindow.Enabled = true;
         }
 
         static string Safe(Func<string> f) { try { var s = f(); return string.IsNullOrEmpty(s) ? null : s; } catch { return null; } }
