@@ -1321,11 +1321,11 @@ Imports System.Environment
         sListTable = m_pPlanProps.PlanTable
 
         Dim sExpresssion As String
-        ' This builds a VBScript label function that returns LOCK_STATUS only when it is "Y", so
+        ' This builds a VBScript label function that returns LOCK_STATUS only when it is "LOCKED", so
         ' unlocked features get no label. Field names are qualified with the plan table name,
         ' which is how joined fields are addressed.
         sExpresssion = "Function FindLabel ( [" & sListTable & ".LOCK_STATUS] )" & vbCrLf & _
-                "If [" & sListTable & ".LOCK_STATUS] = " & Chr(34) & "Y" & Chr(34) & " Then" & vbCrLf & _
+                "If [" & sListTable & ".LOCK_STATUS] = " & Chr(34) & "LOCKED" & Chr(34) & " Then" & vbCrLf & _
                 "FindLabel = [" & sListTable & ".LOCK_STATUS]" & vbCrLf & "End If" & vbCrLf & "End Function"
 
         Dim pLabelRenderer As ILabelRenderer

@@ -113,6 +113,8 @@ Partial Class frmPropPage
     '
     'msGrid
     '
+    Me.msGrid.AllowUserToAddRows = False
+    Me.msGrid.ReadOnly = True
     Me.msGrid.Location = New System.Drawing.Point(12, 74)
     Me.msGrid.Name = "msGrid"
     Me.msGrid.Size = New System.Drawing.Size(281, 185)

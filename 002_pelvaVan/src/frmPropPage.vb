@@ -490,7 +490,7 @@ L0:
             nameForm = New frmDistrictName
 
             nameForm.ColDistNames = pCNames
-            nameForm.CurrRow = msGrid.CurrentCell.RowIndex
+            nameForm.CurrRow = msGrid.CurrentCell.RowIndex - 1
             nameForm.DistrictName = msGrid.CurrentCell.Value
             nameForm.ShowDialog()
             If nameForm.ChangeName = True Then

@@ -52,6 +52,7 @@ namespace HostStandIn
             menu.Items.Add(file);
 
             toc.NodeMouseClick += (s, e) => { if (e.Button == MouseButtons.Right) ContextMenu(toc.PointToScreen(e.Location)); };
+            toc.NodeMouseDoubleClick += (s, e) => { if (e.Node.Tag is IGeoFeatureLayer) using (var d = new LayerProperties(app, (IGeoFeatureLayer)e.Node.Tag)) d.ShowDialog(this); };
             toc.MouseUp += (s, e) => { if (e.Button == MouseButtons.Right && toc.GetNodeAt(e.Location) == null) ContextMenu(toc.PointToScreen(e.Location)); };
             view.MouseDown += (s, e) => Tool(t => t.OnMouseDown(Button(e), Shift(), e.X, e.Y));
             view.MouseMove += (s, e) => Tool(t => t.OnMouseMove(Button(e), Shift(), e.X, e.Y));
@@ -70,7 +71,7 @@ namespace HostStandIn
             KeyDown += (s, e) => { if (view.Focused) Tool(t => t.OnKeyDown((int)e.KeyCode, Shift())); };
             KeyUp += (s, e) => { if (view.Focused) Tool(t => t.OnKeyUp((int)e.KeyCode, Shift())); };
 
-            idle.Tick += (s, e) => UpdateBars();
+            idle.Tick += (s, e) => { UpdateBars(); EnableWindows(); };
             idle.Start();
             FormClosing += (s, e) =>
             {
@@ -113,6 +114,14 @@ namespace HostStandIn
         void UpdateBars()
         {
             foreach (var b in Doc.Bars.Bars.Where(b => b.Def is IToolBarDef && b.Strip.Visible)) b.UpdateItems();
+        }
+
+        // Under Mono a dialog ended by hiding it leaves the other windows disabled: the dialog showing last, or with none all windows, are enabled again.
+        static void EnableWindows()
+        {
+            var forms = System.Windows.Forms.Application.OpenForms.Cast<Form>().ToList();
+            var dialog = forms.LastOrDefault(f => f.Modal && f.Visible);
+            foreach (var f in forms.Where(f => !f.Enabled && (dialog == null || f == dialog))) f.Enabled = true;
         }
 
         void ContextMenu(Point screen)
@@ -162,7 +171,7 @@ namespace HostStandIn
             {
                 var map = maps[i];
                 var node = toc.Nodes.Add(map.Name);
-                for (int j = 0; j < map.LayerCount; j++) node.Nodes.Add(map.Layer(j).Name);
+                for (int j = 0; j < map.LayerCount; j++) node.Nodes.Add(map.Layer(j).Name).Tag = map.Layer(j);
                 node.Expand();
             }
             toc.EndUpdate();
