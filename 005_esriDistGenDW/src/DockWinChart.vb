@@ -71,8 +71,7 @@ Public Class DockWinChart
     End If
     m_pMXDoc = m_pApp.Document
 
-    ' The extension is looked up once; later calls reuse the cached references.
-    If m_pDxProperties Is Nothing Then
+    ' The extension is looked up on each call, so the chart listens to the statistics of the plan open now.
 
       'Make sure the Distric extension is available
       m_pDxProperties = Utilities.GetPlanProperties(m_pApp)
@@ -85,12 +84,11 @@ Public Class DockWinChart
 
         'Get the plan stats object
         If Not m_pDxExtension Is Nothing Then
-          If m_pStatsEvents Is Nothing Then m_pStatsEvents = m_pDxExtension.PlanStatistics
+          If Not m_pDxExtension.PlanStatistics Is Nothing Then m_pStatsEvents = m_pDxExtension.PlanStatistics
         End If
       Else
         Exit Sub
       End If
-    End If
 
     If m_pStatsEvents Is Nothing Then
       MsgBox("statsevents is nothing and exit sub")
