@@ -21,7 +21,7 @@ Public Class ChartControl
     ''' <summary>
     ''' The image path is this name appended to TemporaryImagePath with no separator in between.
     ''' </summary>
-    Private Const __CHART_IMAGE_FILENAME As String = "Chart.bmp"
+    Private Const __CHART_IMAGE_FILENAME As String = "chart.bmp"
 
     Private m_ChartBorderStyle As BorderStyle
     Private m_ChartTitle As String
@@ -242,7 +242,7 @@ Public Class ChartControl
             End If
 
             SetBarSeriesProperties(m_SeriesProps)
-            ' Before ExportToFile overwrites Chart.bmp, the picture box is switched to a copy of
+            ' Before ExportToFile overwrites chart.bmp, the picture box is switched to a copy of
             ' the previous image, so the file being rewritten is not the one on display. On the
             ' first build no earlier image exists and this step is skipped.
             If File.Exists(m_TemporaryImagePath + __CHART_IMAGE_FILENAME) Then

@@ -31,6 +31,8 @@ Public Class StatisticsChartTests
         Dim win = app.DockableWindows.Single(Function(w) TypeOf w.Def Is esriDistGenDW.DockWinChart)
         Assert.True(win.IsVisible())
         Assert.True(SamePicture(ChartPicture(win), DrawnChart(app, "bar:horizontal")))
+        ' The layout reads the chart from the temporary folder's chart.bmp.
+        Assert.True(SamePicture(ChartPicture(win), New Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(IO.Path.GetTempPath() & "chart.bmp")))))
     End Sub
 
     ' A changed plan table and the statistics refresh the code does: the sums of all three tabs and the chart follow.
@@ -74,7 +76,7 @@ Public Class StatisticsChartTests
 
         ' Opened as the chart control opens it, with a graph set as its first chart's.
         Dim graph As IDataGraphT = FirstChart(app, "bar:horizontal")
-        Dim dlg = New esriDistGenDW.frmChartProperties(control, "bar:horizontal", "Current Statistics", "ValueField", ChartTable(app), IO.Path.GetTempPath() & "Chart.bmp")
+        Dim dlg = New esriDistGenDW.frmChartProperties(control, "bar:horizontal", "Current Statistics", "ValueField", ChartTable(app), IO.Path.GetTempPath() & "chart.bmp")
         dlg.DataGraphT = graph : dlg.SeriesProps = graph.AddSeries("bar:horizontal") : dlg.BarSeriesProperties = dlg.SeriesProps
         dlg.SeriesProps.ColorPalette = "Classic" : dlg.BarSeriesProperties.BarSize = 90
         dlg.Show()
