@@ -899,8 +899,8 @@ Public Class frmChartProperties
         End If
     End Sub
     Private Sub SetSelectedNodeType(ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
-        ' m_ChartType is updated only on a mouse click. SetChartProperties takes the series type
-        ' from SelectedNode instead.
+        ' A mouse click shows the node's panel here; SetChartProperties takes the chart type from
+        ' SelectedNode, however the node was selected.
         m_ChartType = GetChartTypeFromSeriesType(e.Node.Tag.ToString)
         ShowCustomProperties(e.Node.Tag.ToString)
     End Sub
@@ -1027,6 +1027,7 @@ Public Class frmChartProperties
         ' The series type comes from the node selected now, not the one given to the constructor.
         ' That value replaces m_SeriesType for SetSeriesProperties as well.
         m_SeriesType = Me.tvChartTypes.SelectedNode.Tag
+        m_ChartType = GetChartTypeFromSeriesType(m_SeriesType)
         m_SeriesProps = m_DataGraphT.AddSeries(m_SeriesType)
         m_SeriesProps.SourceData = m_Table
         ' RowCount with no filter counts every row, and that count is the histogram bin count.
@@ -1056,7 +1057,7 @@ Public Class frmChartProperties
         SetSeriesProperties(m_SeriesProps, numDistrict)
     End Sub
     Private Sub btnApply_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnApply.Click
-        ' BuildChart2 receives m_ChartType, which follows the last node clicked, and the property
+        ' BuildChart2 receives m_ChartType, which follows the selected node, and the property
         ' objects just written. Only one of those objects is non-Nothing.
         SetChartProperties()
 

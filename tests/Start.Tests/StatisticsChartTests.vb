@@ -65,11 +65,13 @@ Public Class StatisticsChartTests
         Assert.Equal({"District 3|900"}, Rows(win, "lvAssignmentStat"))
     End Sub
 
-    ' The chart properties dialog: the chart type the user clicks and applies is the chart drawn; back to Horizontal Bar, the first chart again.
+    ' The chart properties dialog: the chart type chosen in its tree and applied is the chart drawn, also when the window
+    ' redraws it later; back to Horizontal Bar, the first chart again.
     <Fact>
     Public Sub ChartPropertiesChoiceChangesTheChart()
         Dim app As Application = TestPlan.OpenNewPlan(6, 1, 3)
-        DirectCast(app.GetCommand(GetType(esriDistGenDW.cmdChart)), ICommand).OnClick()
+        Dim cmd As ICommand = app.GetCommand(GetType(esriDistGenDW.cmdChart))
+        cmd.OnClick()
         Dim win = app.DockableWindows.Single(Function(w) TypeOf w.Def Is esriDistGenDW.DockWinChart)
         Dim before As New Bitmap(ChartPicture(win))
         Dim control As esriDistGenDW.ChartControl = win.Window.Controls.Find("ccChartView", True).Single()
@@ -82,22 +84,19 @@ Public Class StatisticsChartTests
         dlg.Show()
         Dim tree As TreeView = dlg.Controls.Find("tvChartTypes", True).Single()
         Dim apply As Button = dlg.Controls.Find("btnApply", True).Single()
+        Dim choose = Sub(sText As String) tree.SelectedNode = tree.Nodes.Cast(Of TreeNode).SelectMany(Function(n) {n}.Concat(n.Nodes.Cast(Of TreeNode))).Single(Function(n) n.Text = sText)
 
-        ClickNode(tree, "Pie") : apply.PerformClick()
+        choose("Pie") : apply.PerformClick()
         Assert.Equal(9S, control.ChartType)
-        Assert.False(SamePicture(ChartPicture(win), before))
+        Dim pie As New Bitmap(ChartPicture(win))
+        Assert.False(SamePicture(pie, before))
+        cmd.OnClick() : cmd.OnClick()
+        Assert.True(SamePicture(ChartPicture(win), pie))
 
-        ClickNode(tree, "Horizontal Bar") : apply.PerformClick()
+        choose("Horizontal Bar") : apply.PerformClick()
         dlg.Close()
         Assert.Equal(0S, control.ChartType)
         Assert.True(SamePicture(ChartPicture(win), before))
-    End Sub
-
-    ' A mouse click on the tree node with that text.
-    Private Shared Sub ClickNode(ByVal tree As TreeView, ByVal sText As String)
-        Dim node As TreeNode = tree.Nodes.Cast(Of TreeNode).SelectMany(Function(n) {n}.Concat(n.Nodes.Cast(Of TreeNode))).Single(Function(n) n.Text = sText)
-        tree.SelectedNode = node
-        GetType(TreeView).GetMethod("OnNodeMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tree, {New TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0)})
     End Sub
 
     Private Shared Function Rows(ByVal win As DockableWindow, ByVal sList As String) As String()
