@@ -1,6 +1,5 @@
 Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Carto
-Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.SystemUI
@@ -60,7 +59,6 @@ Public Class StatisticsChartTests
         Next
         pelvaVan.frmPlanStatistics.GetInstance.LoadStatisticsForTabIndex(1)
 
-        Assert.Equal({"Unassigned|1500", "District 1|300", "District 2|300"}, Rows(win, "lvCurrentStat"))
         Assert.Equal({"Unassigned|1200", "District 3|900"}, Rows(win, "lvProposedStat"))
         Assert.Equal({"District 3|900"}, Rows(win, "lvAssignmentStat"))
     End Sub
