@@ -548,6 +548,7 @@ namespace ESRI.ArcGIS.Geodatabase
         private readonly GdbTable m_source;
         private readonly GdbTable m_origin;
         private readonly string m_from;
+        private readonly string m_originAlias;
 
         internal RelQueryTable(MemoryRelationshipClass rel, esriJoinType joinType) : base(rel.Destination.Ws, rel.Destination.Name, false)
         {
@@ -565,9 +566,12 @@ namespace ESRI.ArcGIS.Geodatabase
                     FieldList.AddField(f);
                 }
             string origin = Sql.Q(m_origin.Name);
-            if (m_origin.Ws != Ws) origin = Ws.Attach(m_origin.Ws) + "." + origin + " AS " + origin;
+            // A table already in the join (joined to itself) is named there by the relationship.
+            m_originAlias = m_source.FromSql.Contains(origin) ? Sql.Q(rel.Name) : origin;
+            if (m_origin.Ws != Ws) origin = Ws.Attach(m_origin.Ws) + "." + origin;
+            if (m_origin.Ws != Ws || m_originAlias != Sql.Q(m_origin.Name)) origin += " AS " + m_originAlias;
             m_from = m_source.FromSql + (joinType == esriJoinType.esriLeftInnerJoin ? " INNER JOIN " : " LEFT JOIN ") + origin +
-                     " ON " + m_source.ColumnSql(m_source.FindField(rel.OriginForeignKey)) + " = " + m_origin.ColumnSql(m_origin.FindField(rel.OriginPrimaryKey));
+                     " ON " + m_source.ColumnSql(m_source.FindField(rel.OriginForeignKey)) + " = " + OriginColumnSql(m_origin.FindField(rel.OriginPrimaryKey));
         }
 
         public ITable SourceTable { get { return m_source; } }
@@ -579,8 +583,10 @@ namespace ESRI.ArcGIS.Geodatabase
         internal override string ColumnSql(int index)
         {
             int n = m_source.FieldList.FieldCount;
-            return index < n ? m_source.ColumnSql(index) : m_origin.ColumnSql(index - n);
+            return index < n ? m_source.ColumnSql(index) : OriginColumnSql(index - n);
         }
+
+        private string OriginColumnSql(int index) { return m_originAlias == Sql.Q(m_origin.Name) ? m_origin.ColumnSql(index) : m_originAlias + "." + Sql.Q(m_origin.FieldList[index].Name); }
 
         // Edits of a joined row go to the destination table's own fields.
         internal override void UpdateValues(int oid, object[] values) { m_source.UpdateValues(oid, values.Take(m_source.FieldList.FieldCount).ToArray()); }
