@@ -15,8 +15,8 @@ Public Class SelectionToolMenu
 
     Private ReadOnly Property ItemCount() As Integer Implements ESRI.ArcGIS.SystemUI.IMenuDef.ItemCount
         Get
-            ' This must equal the number of cases in GetItemInfo (0 to 3).
-            Return 4
+            ' This must equal the number of cases in GetItemInfo (0 to 4).
+            Return 5
         End Get
     End Property
 
@@ -40,6 +40,9 @@ Public Class SelectionToolMenu
             Case 3 ' Polygon Selection
                 itemDef.Group = False
                 itemDef.ID = GetType(SelectPolygon).GUID.ToString("b")
+            Case 4 ' Select by Location, named by its ProgId
+                itemDef.Group = True
+                itemDef.ID = "SelectLocation_NET.SelectLocation"
         End Select
     End Sub
 
