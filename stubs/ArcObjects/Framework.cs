@@ -475,6 +475,7 @@ namespace ESRI.ArcGIS.Framework
 
         void Click(ICommand c)
         {
+            var enabled = System.Windows.Forms.Application.OpenForms.Cast<Form>().Where(f => f.Enabled).ToList();
             try
             {
                 if (!c.Enabled) return;
@@ -482,6 +483,8 @@ namespace ESRI.ArcGIS.Framework
                 c.OnClick();
             }
             catch (Exception ex) { MessageBox.Show(ex.Message, Safe(() => c.Caption) ?? "Command"); }
+            // Mono leaves the other windows disabled when a modal dialog is hidden rather than closed.
+            foreach (var f in enabled) f.Enabled = true;
         }
 
         static string Safe(Func<string> f) { try { var s = f(); return string.IsNullOrEmpty(s) ? null : s; } catch { return null; } }
