@@ -99,7 +99,7 @@ namespace ESRI.ArcGIS.Geometry
     public interface IZAware { bool ZAware { get; set; } }
     public interface IMAware { bool MAware { get; set; } }
 
-    public class Point : IPoint, IClone
+    public class Point : IPoint, IClone, IRelationalOperator
     {
         public double X { get; set; } = double.NaN;
         public double Y { get; set; } = double.NaN;
@@ -117,6 +117,11 @@ namespace ESRI.ArcGIS.Geometry
         }
 
         public IClone Clone() { return new Point { X = X, Y = Y, SpatialReference = SpatialReference }; }
+
+        public bool Contains(IGeometry other) { return Nts.ToNts(this).Contains(Nts.ToNts(other)); }
+        public bool Disjoint(IGeometry other) { return Nts.ToNts(this).Disjoint(Nts.ToNts(other)); }
+        public bool Overlaps(IGeometry other) { return Nts.ToNts(this).Overlaps(Nts.ToNts(other)); }
+        public bool Within(IGeometry other) { return Nts.ToNts(this).Within(Nts.ToNts(other)); }
     }
 
     public class PointClass : Point { }
