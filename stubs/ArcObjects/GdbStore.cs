@@ -391,8 +391,9 @@ namespace ESRI.ArcGIS.Geodatabase
                 var g = Nts.ToNts(shape);
                 switch (spatial.SpatialRel)
                 {
-                    case esriSpatialRelEnum.esriSpatialRelContains: return prepared.Within(g);
-                    case esriSpatialRelEnum.esriSpatialRelWithin: return prepared.Contains(g);
+                    // The relation reads from the filter's geometry to the feature's: Within with a point finds the polygons holding it.
+                    case esriSpatialRelEnum.esriSpatialRelContains: return prepared.Contains(g);
+                    case esriSpatialRelEnum.esriSpatialRelWithin: return prepared.Within(g);
                     default: return prepared.Intersects(g);
                 }
             });
