@@ -50,6 +50,12 @@ Namespace Global.esriDistGenPF
                 End If
                 pFeat = pFCursor.NextFeature
             Loop
+            ' Every district 0..NumDistricts keeps a feature (empty when it has no units): assignment and undo look each one up.
+            Dim sPrefix As String = If(Len(pPlanProps.DistrictCaption) = 2, pPlanProps.DistrictCaption, Left(pPlanProps.DistrictCaption, 1))
+            For nID As Integer = 0 To pPlanProps.NumDistricts
+                If Not colBags.ContainsKey(nID) Then colBags(nID) = New ESRI.ArcGIS.Geometry.GeometryBag
+                If Not colNames.ContainsKey(nID) Then colNames(nID) = If(nID = 0, "Unassigned", sPrefix & nID)
+            Next
 
             CType(pPlanGeog, ESRI.ArcGIS.Geodatabase.ITable).DeleteSearchedRows(Nothing)
             For Each nID As Integer In colBags.Keys
