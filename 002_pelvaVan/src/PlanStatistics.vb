@@ -1074,12 +1074,11 @@ PROC_ERR:
                 Dim nCounter As Integer
                 Dim sWhere As String
 
-                ' The district is taken from the first history row only and then written to
-                ' every unit of the transaction. SetTrans_PlanTables writes the same TO_ID for
-                ' every row of one commit. If the transaction has no rows, nDistID stays 0 and
-                ' sDistName stays Nothing, and the where clause below matches nothing.
-                If Not pRow Is Nothing Then
+                ' Each district the history rows name (FROM_ID for undo, TO_ID for redo) is written to
+                ' its own units, once per district. If the transaction has no rows, nothing changes.
+                Do Until pRow Is Nothing
                     nDistID = CInt(pRow.Value(nIDFld))
+                    sDistName = Nothing
 
                     ' The name is looked up by district number. If no district matches,
                     ' sDistName stays Nothing.
@@ -1089,14 +1088,15 @@ PROC_ERR:
                             Exit For
                         End If
                     Next nCounter
-                End If
 
-                ' For example, key "GEOID" and transaction 4 give "GEOID IN (SELECT GEOID FROM
-                ' DX_TRANSACTIONS WHERE TRANS_ID = 4)".
-                sWhere = m_pActivePlan.SGKeyFld & " IN (SELECT " & m_pActivePlan.SGKeyFld & " FROM " & m_TransactionTable & " WHERE TRANS_ID = " & nTransID & ")"
-                ' Both DIST and PROP fields receive the restored district, so the current and
-                ' proposed assignments agree afterwards.
-                SetTransTable(sWhere, pPlanTable, nDistID, sDistName)
+                    ' For example, key "GEOID", transaction 4 and undo to district 2 give "GEOID IN
+                    ' (SELECT GEOID FROM DX_TRANSACTIONS WHERE TRANS_ID = 4 AND FROM_ID = 2)".
+                    sWhere = m_pActivePlan.SGKeyFld & " IN (SELECT " & m_pActivePlan.SGKeyFld & " FROM " & m_TransactionTable & " WHERE TRANS_ID = " & nTransID & " AND " & sIDField & " = " & nDistID & ")"
+                    ' Both DIST and PROP fields receive the restored district, so the current and
+                    ' proposed assignments agree afterwards.
+                    If Not colSGIDs.Contains(nDistID) Then SetTransTable(sWhere, pPlanTable, nDistID, sDistName) : colSGIDs.Add(nDistID)
+                    pRow = pCursor.NextRow
+                Loop
 
                 pWSEdit.StopEditOperation()
                 pWSEdit.StopEditing(True)
