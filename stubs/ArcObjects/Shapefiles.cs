@@ -42,6 +42,12 @@ namespace ESRI.ArcGIS.Geodatabase
             }
         }
 
+        static NetTopologySuite.Geometries.Geometry Empty(ShapeType type)
+        {
+            return type == ShapeType.Point ? (NetTopologySuite.Geometries.Geometry)NetTopologySuite.Geometries.Point.Empty
+                : type == ShapeType.PolyLine ? (NetTopologySuite.Geometries.Geometry)NetTopologySuite.Geometries.MultiLineString.Empty : NetTopologySuite.Geometries.MultiPolygon.Empty;
+        }
+
         public static void Write(GdbTable table, string file)
         {
             var fields = new List<DbfField>();
@@ -69,7 +75,8 @@ namespace ESRI.ArcGIS.Geodatabase
                 foreach (var row in table.Rows(null))
                 {
                     var shape = row.Shape;
-                    writer.Geometry = shape == null || shape.IsEmpty ? null : Nts.ToNts(shape);
+                    // A feature without a shape is written with an empty one of the file's type (a null shape record).
+                    writer.Geometry = shape == null || shape.IsEmpty ? Empty(type) : Nts.ToNts(shape);
                     for (int i = 0; i < columns.Count; i++)
                     {
                         object v = row.Values[columns[i]];

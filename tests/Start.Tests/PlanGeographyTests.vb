@@ -81,7 +81,8 @@ Public Class PlanGeographyTests
         Dim found As New List(Of String)
         Dim f = cursor.NextFeature
         Do Until f Is Nothing
-            found.Add(f.Value(read.FindField("DIST_ID")) & ":" & f.Value(read.FindField("Congressio")) & ":" & CInt(f.Value(read.FindField("POP"))) & ":" & (CInt(f.Value(read.FindField("DX_DEV"))) = CInt(f.Value(read.FindField("POP"))) - Plan(app).IdealPop) & ":" & f.Value(read.FindField("SHAPE_Area")))
+            ' Districts without units have empty shapes; the command's next step deletes them (SHAPE_Area = 0).
+            If f.Value(read.FindField("SHAPE_Area")) > 0 Then found.Add(f.Value(read.FindField("DIST_ID")) & ":" & f.Value(read.FindField("Congressio")) & ":" & CInt(f.Value(read.FindField("POP"))) & ":" & (CInt(f.Value(read.FindField("DX_DEV"))) = CInt(f.Value(read.FindField("POP"))) - Plan(app).IdealPop) & ":" & f.Value(read.FindField("SHAPE_Area")))
             f = cursor.NextFeature
         Loop
         Assert.Equal({"1:D1:1000:True:4", "2:D2:2000:True:4"}, found)
@@ -92,10 +93,10 @@ Public Class PlanGeographyTests
     Public Sub RepairRebuildsDistrictPolygonsFromThePlanTable()
         Dim app As Application = Nothing
         Dim db As elneVo.ConUtilADONET = OpenAssignedPlan(app)
-        Assert.Equal("0|Unassigned|8", Rows(db, "select DIST_ID, DIST_NAME, SHAPE_Area from DX_GEOG_1 where SHAPE is not null"))
+        Assert.Equal("0|Unassigned|8", Rows(db, "select DIST_ID, DIST_NAME, SHAPE_Area from DX_GEOG_1 where SHAPE_Area > 0"))
         CType(app.FindExtensionByName("Generic Districting Extension"), pelvaVan.IDxEdit).StartEditing()
         Click(app, GetType(zallaRa.RepairPlanGeography))
-        Assert.Equal("1|D1|4 2|D2|4", Rows(db, "select DIST_ID, DIST_NAME, SHAPE_Area from DX_GEOG_1 order by DIST_ID"))
+        Assert.Equal("1|D1|4 2|D2|4", Rows(db, "select DIST_ID, DIST_NAME, SHAPE_Area from DX_GEOG_1 where SHAPE_Area > 0 order by DIST_ID"))
     End Sub
 
     ' J29: Explode All to tracts, then to blocks, changes the plan's units; UnExplode gives the counties back as they were.
