@@ -96,9 +96,11 @@ Public Class PublishTests
         Dim user = "planner" & Guid.NewGuid().ToString("N").Substring(0, 6)
         Dim groupId = m_portal.Post("/community/createGroup", "token", m_portal.SignIn(user), "title", "Council")("group")("id").ToString()
         Dim unexpected As New List(Of String)
+        ' Windows already open (other tests' dockable windows) are not this publish's.
+        Dim before As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form))
         Dim timer As New Timer With {.Interval = 300}
         AddHandler timer.Tick, Sub()
-                                   For Each form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Tag Is Nothing).ToList()
+                                   For Each form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Tag Is Nothing AndAlso Not before.Contains(f)).ToList()
                                        form.Tag = "seen"
                                        Dim c = Function(name As String) form.Controls.Find(name, True).Single()
                                        If form.Text = "Sign In" Then
