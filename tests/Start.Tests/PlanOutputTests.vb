@@ -42,11 +42,15 @@ Public Class PlanOutputTests
         Return String.Join(" ", units.Select(Function(u) u.Key & "=" & u.Value)) & " | " & String.Join(" ", spans.Select(Function(d) d.Key & ":" & d.Value))
     End Function
 
-    ' Runs a command while a timer drives the modal windows it opens, each once, by its caption; any other is noted and closed.
+    ' Runs a command while a timer drives the modal windows it opens, each once, by its caption, a second after it
+    ' shows (Mono's file dialog takes no click while it is still filling itself); any other is noted and closed.
     Private Sub Run(ByVal command As Type, ByVal windows As Dictionary(Of String, Action(Of Form)))
         Dim timer As New Timer With {.Interval = 200}
         AddHandler timer.Tick, Sub()
                                    For Each form In System.Windows.Forms.Application.OpenForms.Cast(Of Form).Where(Function(w) w.Modal AndAlso w.Tag Is Nothing).ToList()
+                                       form.Tag = Now.AddSeconds(1)
+                                   Next
+                                   For Each form In System.Windows.Forms.Application.OpenForms.Cast(Of Form).Where(Function(w) w.Modal AndAlso TypeOf w.Tag Is Date AndAlso Now > CDate(w.Tag)).ToList()
                                        form.Tag = "seen"
                                        Dim handler As Action(Of Form) = Nothing
                                        If windows.TryGetValue(form.Text, handler) Then form.BeginInvoke(Sub() handler(form)) Else m_unexpected.Add(form.Text) : form.Close()
