@@ -156,13 +156,13 @@ namespace PublishToArcGISOnline
                 // itself is the POST body.
                 URL += "/addItem?f=json&token=" + Token;
                 //build the url parameters
-                string Parameters = "&name=" + Name;
-                Parameters += "&title=" + Title;
-                Parameters += "&description=" + Description;
-                Parameters += "&tags=" + Tags;
+                string Parameters = "&name=" + Uri.EscapeDataString(Name);
+                Parameters += "&title=" + Uri.EscapeDataString(Title);
+                Parameters += "&description=" + Uri.EscapeDataString(Description);
+                Parameters += "&tags=" + Uri.EscapeDataString(Tags);
                 Parameters += "&overwrite=" + (overwrite ? "true"
                                                          : "false");
-                Parameters += "&accessinformation=" + credits;
+                Parameters += "&accessinformation=" + Uri.EscapeDataString(credits);
                 Parameters += "&groups=" + groups;
                 Parameters += "&type=" + type;
                 Parameters += "&typeKeywords=" + typeKeywords;

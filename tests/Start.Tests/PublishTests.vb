@@ -55,7 +55,7 @@ Public Class PublishTests
         m_portal = portal
     End Sub
 
-    ' J30: Publish Plan signs in, packages the plan geography and adds it to the folder typed, with its tags, shared to the group checked.
+    ' J30: Publish Plan signs in, packages the plan geography and adds it to the folder typed, with its title, summary and tags as typed, shared to the group checked.
     <Fact>
     Public Sub PublishPlanPutsThePackageInTheChosenFolderWithTagsSharedToTheGroup()
         If Environment.GetEnvironmentVariable("TEMP") Is Nothing Then Environment.SetEnvironmentVariable("TEMP", Path.GetTempPath())
@@ -107,6 +107,7 @@ Public Class PublishTests
                                            c("txtUsername").Text = user : c("txtPassword").Text = "pw"
                                            DirectCast(c("btnSignIn"), Button).PerformClick()
                                        ElseIf form.Text = "Publish Plan" Then
+                                           c("txtTitle").Text = "Roads & Rivers #1" : c("txtSummary").Text = "A+B = 100%"
                                            c("txtTags").Text = "districts, 2020" : c("cboFolder").Text = "Plans"
                                            DirectCast(c("lstGroups"), CheckedListBox).SetItemChecked(0, True)
                                            DirectCast(c("btnPublish"), Button).PerformClick()
@@ -127,9 +128,10 @@ Public Class PublishTests
         Dim token = m_portal.SignIn(user)
         m_content.RetrieveFolders(user, token)
         Dim folderId = m_content.UserFolders.Single(Function(f) f.Name = "Plans").Id
-        Dim itemId = m_portal.Post($"/content/users/{user}/{folderId}", "token", token)("items").Single()("id").ToString()
+        Dim stored = m_portal.Post($"/content/users/{user}/{folderId}", "token", token)("items").Single()
+        Dim itemId = stored("id").ToString()
         Dim item = m_content.GetItem(token, itemId)
-        Assert.Equal({"North.lpk", "North", "districts, 2020"}, {item.Name, item.Title, item.Tags})
+        Assert.Equal({"North.lpk", "Roads & Rivers #1", "districts, 2020", "A+B = 100%"}, {item.Name, item.Title, item.Tags, stored("description").ToString()})
         Assert.Equal(groupId, m_content.GetItemGroups(itemId, folderId, user, token))
         ' The package is a zip; its directory names the layer file and the shapefile.
         Dim package = File.ReadAllText(Path.Combine(m_portal.Files, itemId, "North.lpk"), Text.Encoding.GetEncoding(28591))
