@@ -1,4 +1,4 @@
-// Stands in for the host program's main window: menus, toolbars, table of contents and map view.
+// Stands in for the host program's main window: menus (Tools > Customize among them), toolbars, table of contents and map view.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -54,6 +54,9 @@ namespace HostStandIn
             views.DropDownItems.Add("Data View", null, (s, e) => Doc.ActiveView = (IActiveView)Doc.FocusMap);
             views.DropDownItems.Add("Layout View", null, (s, e) => Doc.ActiveView = (IActiveView)Doc.PageLayout);
             menu.Items.Add(views);
+            var tools = new ToolStripMenuItem("Tools");
+            tools.DropDownItems.Add("Customize...", null, (s, e) => { using (var d = new Customize(app, Doc.Bars.Bars.Where(b => b.Def is IToolBarDef && b.IsVisible()).ToList())) d.ShowDialog(this); });
+            menu.Items.Add(tools);
 
             toc.NodeMouseClick += (s, e) => { if (e.Button == MouseButtons.Right) ContextMenu(toc.PointToScreen(e.Location)); };
             toc.NodeMouseDoubleClick += (s, e) => { if (e.Node.Tag is IGeoFeatureLayer) using (var d = new LayerProperties(app, (IGeoFeatureLayer)e.Node.Tag)) d.ShowDialog(this); };

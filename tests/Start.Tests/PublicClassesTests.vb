@@ -4,23 +4,36 @@ Imports ESRI.ArcGIS.SystemUI
 Imports Xunit
 
 Public Class PublicClassesTests
-    ' J31: the Locator tool's dialog, given a unit's key, zooms the map to that unit (T5, the square (1,1)-(2,2)), widened to the window.
+    ' J31: the Locator tool's dialog refuses a key that is not in the plan (T99) and, given a unit's key, zooms the map to that
+    ' unit (T5, the square (1,1)-(2,2)), widened to the window.
     <Fact>
-    Public Sub LocatorToolZoomsToTheUnitWhoseKeyIsTyped()
+    Public Sub LocatorToolRefusesAMissingKeyAndZoomsToTheUnitWhoseKeyIsTyped()
         Dim app As Application = TestPlan.OpenNewPlan(3, 2, 2)
         Dim locate As ICommand = app.GetCommand(GetType(zallaRa.Locate))
         Assert.True(locate.Enabled)
+        Dim refused As String = Nothing
+        Dim closeBox As EventHandler = Sub()
+                                           Dim box As Form = System.Windows.Forms.Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
+                                           If box Is Nothing Then Return
+                                           refused = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                           box.Close()
+                                       End Sub
         Dim drive As EventHandler = Sub()
                                         Dim dialog As Form = System.Windows.Forms.Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(f) f.Text = "Locator Tool")
                                         If dialog Is Nothing Then Return
                                         RemoveHandler System.Windows.Forms.Application.Idle, drive
-                                        dialog.Controls.Find("txtUnit", True)(0).Text = "T5"
-                                        DirectCast(dialog.Controls.Find("cmdLocate", True)(0), Button).PerformClick()
+                                        AddHandler System.Windows.Forms.Application.Idle, closeBox
+                                        For Each sKey In {"T99", "T5"}
+                                            dialog.Controls.Find("txtUnit", True)(0).Text = sKey
+                                            DirectCast(dialog.Controls.Find("cmdLocate", True)(0), Button).PerformClick()
+                                        Next
+                                        RemoveHandler System.Windows.Forms.Application.Idle, closeBox
                                         dialog.Close()
                                     End Sub
         AddHandler System.Windows.Forms.Application.Idle, drive
         locate.OnClick()
 
+        Assert.Equal("There is no unit T99 in the plan.", refused)
         Dim extent = DirectCast(app.Document, IMxDocument).ActiveView.Extent
         Assert.Equal({1.5, 1.0, 2.0}, {Math.Round((extent.XMin + extent.XMax) / 2, 9), extent.YMin, extent.YMax})
     End Sub
