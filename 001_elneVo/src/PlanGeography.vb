@@ -376,7 +376,7 @@ Public Class PlanGeography
             ' insert all parents of the top level of the new assignment
             ' Put these in the appropriate level based on the current coverage being processed
             sql = "insert into " & m_PlanTable & " ( sg_id, dist_id, prop_id, lock_status, dist_name, prop_name ) select "
-            sql = sql & sg_p_id_par & ", " & candidate_id & ", " & candidate_id & ", 'N', max(dist_name), max(dist_name) from " & m_PlanTable & " where dist_id = " & candidate_id
+            sql = sql & sg_p_id_par & ", " & candidate_id & ", " & candidate_id & ", 'UNLOCKED', max(dist_name), max(dist_name) from " & m_PlanTable & " where dist_id = " & candidate_id
             sum_inserts = g_conDxUser.Execute(sql)
 
             ' delete all children of the current insertion
@@ -413,7 +413,7 @@ EndProcessing:
             ' Insert all children of this parent
             sql = "insert into " & m_PlanTable & _
             " ( sg_id, dist_id, prop_id, lock_status, dist_name, prop_name )" & _
-            " select x.sg_id, p.dist_id, p.prop_id, 'N', p.dist_name, p.prop_name" & _
+            " select x.sg_id, p.dist_id, p.prop_id, 'UNLOCKED', p.dist_name, p.prop_name" & _
             " from " & m_DxSgPcXrefTable & " x, " & m_PlanTable & " p" & _
             " where p.sg_id = x.sg_p_id and p.sg_id = " & sg_p_id
             Call Write2Log(sql)
@@ -570,14 +570,14 @@ EndProcessing:
 
         Call Write2Log("InsertSumLevel features for level=" & from_level)
 
-        sql_insf = "l" & to_level & ".sg_id, p.dist_id, p.dist_id, 'N', p.dist_name, p.dist_name "
+        sql_insf = "l" & to_level & ".sg_id, p.dist_id, p.dist_id, 'UNLOCKED', p.dist_name, p.dist_name "
 
         ' sql_minus starts with the last condition of the insert's WHERE clause, so it must be
         ' appended after the chain joins. MINUS drops descendants already present with identical
         ' values at to_level.
         sql_minus = "l" & from_level & ".sg_id = p.sg_id"
         sql_minus = sql_minus & " minus select "
-        sql_minus = sql_minus & " p.sg_id, p.dist_id, p.dist_id, 'N', p.dist_name, p.dist_name "
+        sql_minus = sql_minus & " p.sg_id, p.dist_id, p.dist_id, 'UNLOCKED', p.dist_name, p.dist_name "
         sql_minus = sql_minus & " from "
         sql_minus = sql_minus & m_DxSgPcXrefTable & " x, "
         sql_minus = sql_minus & m_PlanTable & " p"

@@ -63,6 +63,14 @@ Public Class PlanGeographyTests
         DirectCast(app.GetCommand(t), ESRI.ArcGIS.SystemUI.ICommand).OnClick()
     End Sub
 
+    ' J4: Add Source Attributes on a nested census totals the level a new plan starts at (the counties, 1000 + 2000), so the ideal is half of that.
+    <Fact>
+    Public Sub NestedCensusTotalsAreThoseOfTheLevelAPlanStartsAt()
+        Dim app As Application = Nothing
+        OpenAssignedPlan(app)
+        Assert.Equal({3000.0, 1500.0}, {Plan(app).TotalPop, Plan(app).IdealPop})
+    End Sub
+
     ' J27: the plan geography goes to a shapefile with the statistics of each district; a statistics field name over ten characters is cut to ten.
     <Fact>
     Public Sub CreateShapefileWritesDistrictsWithTheirStatistics()
@@ -99,16 +107,16 @@ Public Class PlanGeographyTests
         Assert.Equal("1|D1|4 2|D2|4", Rows(db, "select DIST_ID, DIST_NAME, SHAPE_Area from DX_GEOG_1 where SHAPE_Area > 0 order by DIST_ID"))
     End Sub
 
-    ' J29: Explode All to tracts, then to blocks, changes the plan's units; UnExplode gives the counties back as they were.
+    ' J29: Explode All to tracts, then to blocks, changes the plan's units, unlocked as the lock tool, renderer and selection take them; UnExplode gives the counties back as they were.
     <Fact>
     Public Sub ExplodeAllThenUnExplodeRestoresThePlanTable()
         Dim app As Application = Nothing
         Dim db As elneVo.ConUtilADONET = OpenAssignedPlan(app)
         Dim before As String = Rows(db, "select * from DX_PLAN_1 order by SG_ID")
         Click(app, GetType(zallaRa.ExplodeTract))
-        Assert.Equal("11|1|D1 12|1|D1 21|2|D2 22|2|D2", Rows(db, "select SG_ID, DIST_ID, DIST_NAME from DX_PLAN_1 order by SG_ID"))
+        Assert.Equal("11|1|D1|UNLOCKED 12|1|D1|UNLOCKED 21|2|D2|UNLOCKED 22|2|D2|UNLOCKED", Rows(db, "select SG_ID, DIST_ID, DIST_NAME, LOCK_STATUS from DX_PLAN_1 order by SG_ID"))
         Click(app, GetType(zallaRa.ExplodeBlock))
-        Assert.Equal("1111 1112 1211 1212 2111 2112 2211 2212", Rows(db, "select SG_ID from DX_PLAN_1 order by SG_ID"))
+        Assert.Equal("1111 1112 1211 1212 2111 2112 2211 2212", Rows(db, "select SG_ID from DX_PLAN_1 where LOCK_STATUS = 'UNLOCKED' order by SG_ID"))
         ' UnExplode's OnClick asks first, then calls this.
         Call New elneVo.PlanGeography().InsertMaxPlanLevel()
         Assert.Equal(before, Rows(db, "select * from DX_PLAN_1 order by SG_ID"))
@@ -120,8 +128,8 @@ Public Class PlanGeographyTests
         Dim app As Application = Nothing
         Dim db As elneVo.ConUtilADONET = OpenAssignedPlan(app)
         Call New elneVo.PlanGeography().InsertChildFeatures(1, 2)
-        Assert.Equal("1|1 21|2 22|2", Rows(db, "select SG_ID, DIST_ID from DX_PLAN_1 order by SG_ID"))
+        Assert.Equal("1|1|UNLOCKED 21|2|UNLOCKED 22|2|UNLOCKED", Rows(db, "select SG_ID, DIST_ID, LOCK_STATUS from DX_PLAN_1 order by SG_ID"))
         Call New elneVo.PlanGeography().InsertParentFeature(22)
-        Assert.Equal("1|1|D1 2|2|D2", Rows(db, "select SG_ID, DIST_ID, DIST_NAME from DX_PLAN_1 order by SG_ID"))
+        Assert.Equal("1|1|D1|UNLOCKED 2|2|D2|UNLOCKED", Rows(db, "select SG_ID, DIST_ID, DIST_NAME, LOCK_STATUS from DX_PLAN_1 order by SG_ID"))
     End Sub
 End Class
