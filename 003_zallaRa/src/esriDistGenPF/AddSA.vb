@@ -136,7 +136,11 @@ Namespace Global.esriDistGenPF
                 MsgBox("The table " & pSA.SAName & " lacks the key, universe or target field.", MsgBoxStyle.Exclamation, "Add Source Attributes")
                 Return False
             End If
+            ' A census of nested levels is totalled at its top level, where a new plan starts.
+            Dim nLevel As Integer = pSA.SATable.FindField("SUM_LEVEL")
+            Dim nTop As Integer = If(nLevel < 0, 0, ReadRows(pSA.SATable).Min(Function(r) CInt(r.Value(nLevel))))
             For Each pRow As ESRI.ArcGIS.Geodatabase.IRow In ReadRows(pSA.SATable)
+                If nLevel >= 0 AndAlso CInt(pRow.Value(nLevel)) <> nTop Then Continue For
                 pSA.nSumUnivFldVal = pSA.nSumUnivFldVal + Val(CStr(pRow.Value(nUniv)))
                 pSA.nSumOptFldVal = pSA.nSumOptFldVal + Val(CStr(pRow.Value(nOpt)))
             Next
