@@ -99,6 +99,8 @@ namespace ESRI.ArcGIS.ArcMapUI
             Title = title;
             RelativePaths = false;
             var map = new Map { Name = "Layers" };
+            // The table of contents lists a layer as soon as it is added to the map (and drops it when removed).
+            map.LayersChanged += () => ContentsUpdated?.Invoke(this, EventArgs.Empty);
             maps.Items.Clear();
             maps.Items.Add(map);
             focusMap = map;

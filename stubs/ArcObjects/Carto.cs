@@ -325,6 +325,8 @@ namespace ESRI.ArcGIS.Carto
         public event Action<object> ItemAdded;
         public event Action<object> ItemDeleted;
         public event Action SelectionChanged;
+        // Host side: raised after a layer is added, moved or removed, once the map's own events have run.
+        public event Action LayersChanged;
 
         public string Name { get; set; } = "Layers";
         public ISpatialReference SpatialReference { get; set; }
@@ -342,18 +344,21 @@ namespace ESRI.ArcGIS.Carto
         {
             m_layers.Insert(0, Layer);
             ItemAdded?.Invoke(Layer);
+            LayersChanged?.Invoke();
         }
 
         public void DeleteLayer(ILayer Layer)
         {
             if (!m_layers.Remove(Layer)) return;
             ItemDeleted?.Invoke(Layer);
+            LayersChanged?.Invoke();
         }
 
         public void MoveLayer(ILayer Layer, int toIndex)
         {
             if (!m_layers.Remove(Layer)) return;
             m_layers.Insert(Math.Max(0, Math.Min(toIndex, m_layers.Count)), Layer);
+            LayersChanged?.Invoke();
         }
 
         // Raised when the document's contents are brought up to date, not by each layer change.

@@ -317,6 +317,8 @@ namespace ESRI.ArcGIS.Geodatabase
                 while (reader.Read())
                 {
                     string name = reader.GetString(1), type = reader.IsDBNull(2) ? "" : reader.GetString(2).ToUpperInvariant();
+                    // A saved query's computed column (a sum) has no declared type: its values give it, as the host types a query's fields.
+                    if (type == "") type = Convert.ToString(Ws.Scalar("SELECT typeof(" + Sql.Q(name) + ") FROM " + Sql.Q(Name) + " WHERE " + Sql.Q(name) + " IS NOT NULL LIMIT 1")).ToUpperInvariant().Replace("REAL", "DOUBLE");
                     var field = FieldOf(name, type);
                     if (Convert.ToInt64(reader.GetValue(5)) == 1 && type == "INTEGER") { field.Type = esriFieldType.esriFieldTypeOID; OidColumn = name; }
                     if (shapeField == null && name.Equals("SHAPE", StringComparison.OrdinalIgnoreCase) && type == "BLOB") { shapeField = name; GeometryType = esriGeometryType.esriGeometryPolygon; }

@@ -435,10 +435,15 @@ namespace ESRI.ArcGIS.Geodatabase
         {
             var input = (GdbTable)((IName)InputDatasetName).Open();
             var ws = (Workspace)((IName)((IDatasetName)OutputFClassName).WorkspaceName).Open();
-            var output = (ITable)ws.CreateFeatureClass(((IDatasetName)OutputFClassName).Name, OutputFields, null, null, esriFeatureType.esriFTSimple, null, ConfigKey);
-            var cursor = output.Insert(true);
-            foreach (var row in input.Rows(InputQueryFilter)) cursor.InsertRow(row);
-            cursor.Flush();
+            var output = (GdbTable)ws.CreateFeatureClass(((IDatasetName)OutputFClassName).Name, OutputFields, null, null, esriFeatureType.esriFTSimple, null, ConfigKey);
+            // Field by field in order: an output name may be cut (a shapefile's SHAPE_Length is SHAPE_Leng).
+            foreach (var row in input.Rows(InputQueryFilter))
+            {
+                var values = new object[output.FieldList.FieldCount];
+                Array.Copy(row.Values, values, row.Values.Length);
+                output.InsertValues(values);
+            }
+            ws.Changed(output);
         }
     }
 

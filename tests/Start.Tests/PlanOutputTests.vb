@@ -153,6 +153,27 @@ Public Class PlanOutputTests
         Assert.Equal("T1=2 T2=0 T3=1 T4=1 | 0:1-2 1:2-4 2:0-1", Districts())
     End Sub
 
+    ' J27: Create Shapefile (saved, then added to the map) writes each district's length and numeric statistics, and the
+    ' host lists its layer in the table of contents.
+    <Fact>
+    Public Sub CreateShapefileWritesNumbersAndListsItsLayer()
+        Assign(1, 1, 2, 0)
+        Dim sFile As String = IO.Path.ChangeExtension(TempFile(), ".shp"), sName As String = IO.Path.GetFileNameWithoutExtension(sFile)
+        Run(GetType(zallaRa.CreateShapefile), New Dictionary(Of String, Action(Of Form)) From {
+            {"Create Shapefile", Sub(form) If form.Controls.OfType(Of ComboBox).Any() Then FileDialog(sFile)(form) Else Click("Yes")(form)}})
+        Dim Below As Func(Of Control, IEnumerable(Of Control)) = Nothing
+        Below = Function(c) c.Controls.Cast(Of Control).SelectMany(Function(x) Below(x).Concat({x}))
+        Assert.Contains(sName, Below(m_app.MainWindow).OfType(Of TreeView).Single().Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        Dim shp As IFeatureClass = DirectCast(New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory().OpenFromFile(IO.Path.GetDirectoryName(sFile), 0), IFeatureWorkspace).OpenFeatureClass(sName)
+        Assert.Equal({"Double", "Integer", "Integer"}, {"SHAPE_Leng", "POP", "DX_DEV"}.Select(Function(n) shp.Fields.Field(shp.FindField(n)).Type.ToString().Replace("esriFieldType", "")))
+        Dim rows As New List(Of String), cursor As IFeatureCursor = shp.Search(Nothing, False), f As IFeature = cursor.NextFeature
+        Do Until f Is Nothing
+            rows.Add(String.Join(":", {"DIST_ID", "SHAPE_Leng", "POP", "DX_DEV"}.Select(Function(n) f.Value(shp.FindField(n)))))
+            f = cursor.NextFeature
+        Loop
+        Assert.Equal({"1:6:300:-200", "2:4:300:-200", "0:4:400:-100"}, rows)
+    End Sub
+
     ' An exported plan, imported after the districts changed, gives back the same assignments and polygons; the report follows.
     <Fact>
     Public Sub ExportThenImportGivesBackTheSameDistricts()
