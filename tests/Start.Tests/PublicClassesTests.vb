@@ -54,15 +54,20 @@ Public Class PublicClassesTests
         Assert.Equal(IO.File.ReadAllText(IO.Path.Combine(sFolder, "Plan1.xml")), IO.File.ReadAllText(sFolder & ".xml"))
     End Sub
 
-    ' J34: the statistics-variables catalogue XML (DxData.GetStatVarsXml) is written from the open plan's store, one var per DX_VARS row.
+    ' J34: the statistics-variables catalogue XML (DxData.GetStatVarsXml) is written from the open plan's store, one var per DX_VARS row,
+    ' into LOG_HOME as aidist.ini ships it (Logs, beside the assemblies, where the host is started).
     <Fact>
     Public Sub StatisticsVariablesCatalogueIsWrittenFromThePersonalStore()
         TestPlan.OpenNewPlan(2, 1, 2)
-        elneVo.InitMain.g_LogHome = IO.Path.GetDirectoryName(elneVo.InitMain.g_PlanHome)
-
-        Dim sXml As String = New elneVo.DxData().GetStatVarsXml(1)
-        Dim vars = Xml.Linq.XElement.Parse(sXml).Elements("var")
-        Assert.Equal({"POP", "POP_DEV", "SHAPE_Length", "SHAPE_Area"}, vars.Select(Function(v) v.@name))
-        Assert.Equal(Xml.Linq.XElement.Parse(sXml).ToString(), Xml.Linq.XElement.Load(IO.Path.Combine(elneVo.InitMain.g_LogHome, "xmlstats.xml")).ToString())
+        Dim sStart As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = IO.Path.GetDirectoryName(GetType(elneVo.DxData).Assembly.Location)
+        Try
+            Dim sXml As String = New elneVo.DxData().GetStatVarsXml(1)
+            Dim vars = Xml.Linq.XElement.Parse(sXml).Elements("var")
+            Assert.Equal({"POP", "POP_DEV", "SHAPE_Length", "SHAPE_Area"}, vars.Select(Function(v) v.@name))
+            Assert.Equal(Xml.Linq.XElement.Parse(sXml).ToString(), Xml.Linq.XElement.Load(IO.Path.Combine("Logs", "xmlstats.xml")).ToString())
+        Finally
+            Environment.CurrentDirectory = sStart
+        End Try
     End Sub
 End Class
