@@ -301,12 +301,11 @@ CleanUp:
 
     Private Sub frmAttQuery_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
 
-        ' Drops the references to the application and layers once the form is gone.
+        ' Drops the references to the application and plan layer once the form is gone; cmdClose_Click,
+        ' which Mono runs after this, still reads the source layer and plan properties.
         m_pApp = Nothing
         m_pDxExtension = Nothing
         m_pPlanGeog = Nothing
-        m_pSourceGeog = Nothing
-        m_pPlanProp = Nothing
     End Sub
     Private Sub lstFields_DoubleClick(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles lstFields.DoubleClick
 

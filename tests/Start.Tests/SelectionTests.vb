@@ -133,6 +133,26 @@ Public Class SelectionTests
         Assert.Equal({"D1=2300"}, Tab("lvAssignmentStat"))
     End Sub
 
+    ' J11: Select by Attributes' Close button (the dialog's Cancel button) removes the census join and closes the dialog.
+    <Fact>
+    Public Sub SelectByAttributesCloseRemovesTheJoinAndClosesTheDialog()
+        Dim app = EditPlan()
+        Dim layer As IDisplayTable = Plan(app).SourceGeography
+        Dim iFields As Integer = layer.DisplayTable.Fields.FieldCount, iJoined As Integer
+        Dim drive As EventHandler = Sub()
+                                        Dim dialog As Form = System.Windows.Forms.Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(f) f.Text = "Select Source Geography by Attribute")
+                                        If dialog Is Nothing Then Return
+                                        RemoveHandler System.Windows.Forms.Application.Idle, drive
+                                        iJoined = layer.DisplayTable.Fields.FieldCount
+                                        DirectCast(dialog.Controls.Find("cmdClose", True)(0), Button).PerformClick()
+                                    End Sub
+        AddHandler System.Windows.Forms.Application.Idle, drive
+        DirectCast(app.GetCommand(GetType(evraRen.SelectAttribute)), ICommand).OnClick()
+
+        Assert.True(iJoined > iFields)
+        Assert.Equal(iFields, layer.DisplayTable.Fields.FieldCount)
+    End Sub
+
     ' J11: Select by Location selects the units related to the selected features of another layer.
     <Fact>
     Public Sub SelectByLocationSelectsTheUnitsRelatedToAnotherLayersSelection()
