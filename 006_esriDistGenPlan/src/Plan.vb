@@ -105,9 +105,9 @@ Public Class Plan
     Private m_nFillType As Integer
 
     ''' <summary>
-    ''' Gives the listed fields a known starting value. DateCreated starts at today. Every other
-    ''' field listed here starts empty or zero. Fields not listed keep the type default, so their
-    ''' strings stay Nothing until they are set.
+    ''' Gives the listed fields a known starting value. DateCreated starts at today, the current
+    ''' district's name "Unassigned" (district 0). Every other field listed here starts empty or
+    ''' zero. Fields not listed keep the type default, so their strings stay Nothing until they are set.
     ''' </summary>
     Private Sub Class_Initialize_Renamed()
         ' Each plan starts with its own empty district collection, so DeleteAll and AddDistrict in
@@ -128,6 +128,7 @@ Public Class Plan
         m_sCensusGeogName = ""
         m_iCensusAttrID = 0
         m_sCensusAttrName = ""
+        m_sCurrDistName = "Unassigned"
         m_datDateCreated = Today
         m_sUserName = ""
         m_sUserOrg = ""

@@ -104,6 +104,16 @@ Public Class EditTests
         Assert.Equal("D2", DirectCast(m_ext.Plan, esriDistGenPlan.IPlanProperties).CurrentDistrictName)
     End Sub
 
+    ' J9: before any district is picked the current district is Unassigned, by name too: a selection previews and assigns as one.
+    <Fact>
+    Public Sub BeforeAnyDistrictIsPickedASelectionPreviewsAndAssignsAsUnassigned()
+        Click(Of zallaRa.StartEditing)()
+        SelectUnits("T1", "T2")
+        Assert.Equal({"Unassigned=21000"}, Populations("lvProposedStat"))
+        Click(Of esriDistGenUM.Assign)()
+        Assert.Equal({"Unassigned=21000"}, Populations("lvCurrentStat"))
+    End Sub
+
     ' J10: Start Editing backs up the plan table, Save Edits keeps the edits, Stop Editing ends the session and drops the backup.
     <Fact>
     Public Sub StartSaveStopEditingKeepTheSavedAssignment()
