@@ -48,6 +48,7 @@ namespace HostStandIn
 
             var file = new ToolStripMenuItem("File");
             file.DropDownItems.Add("Open...", null, (s, e) => OpenDocument());
+            file.DropDownItems.Add("Add Data...", null, (s, e) => AddData());
             file.DropDownItems.Add("Exit", null, (s, e) => Close());
             menu.Items.Add(file);
             var views = new ToolStripMenuItem("View");
@@ -141,6 +142,23 @@ namespace HostStandIn
                 {
                     try { app.OpenDocument(d.FileName); }
                     catch (Exception ex) { MessageBox.Show(this, ex.Message, "Open Document"); }
+                }
+        }
+
+        // A shapefile added to the focus map as a feature layer named after the file.
+        void AddData()
+        {
+            using (var d = new OpenFileDialog { Filter = "Shapefiles (*.shp)|*.shp" })
+                if (d.ShowDialog(this) == DialogResult.OK)
+                {
+                    try
+                    {
+                        var ws = (IFeatureWorkspace)new ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory().OpenFromFile(System.IO.Path.GetDirectoryName(d.FileName), 0);
+                        string name = System.IO.Path.GetFileNameWithoutExtension(d.FileName);
+                        Doc.FocusMap.AddLayer(new FeatureLayer { FeatureClass = ws.OpenFeatureClass(name), Name = name });
+                        Doc.UpdateContents();
+                    }
+                    catch (Exception ex) { MessageBox.Show(this, ex.Message, "Add Data"); }
                 }
         }
 

@@ -153,13 +153,20 @@ Public Class SelectionTests
         Assert.Equal(iFields, layer.DisplayTable.Fields.FieldCount)
     End Sub
 
-    ' J11: Select by Location selects the units related to the selected features of another layer.
+    ' J11: Select by Location selects the units related to the selected features of another layer, a shapefile of two
+    ' polygons added to the map as the host's Add Data adds one.
     <Fact>
     Public Sub SelectByLocationSelectsTheUnitsRelatedToAnotherLayersSelection()
         Dim app = EditPlan()
-        Dim reference As New FeatureLayer With {.FeatureClass = Plan(app).SourceGeography.FeatureClass, .Name = "Reference"}
+        Dim sDir As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
+        ' Two boxes: one over the centres of T1, T2, T5 and T6, one over those of T11 and T12.
+        Dim boxes = {New NetTopologySuite.Geometries.Envelope(0.2, 1.8, 0.2, 1.8), New NetTopologySuite.Geometries.Envelope(2.2, 3.8, 2.2, 2.8)}
+        NetTopologySuite.IO.Esri.Shapefile.WriteAllFeatures(boxes.Select(Function(b) New NetTopologySuite.Features.Feature(New NetTopologySuite.Geometries.GeometryFactory().ToGeometry(b),
+            New NetTopologySuite.Features.AttributesTable From {{"NAME", "Box"}})), IO.Path.Combine(sDir, "Reference.shp"))
+        Dim ws As IFeatureWorkspace = New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory().OpenFromFile(sDir, 0)
+        Dim reference As New FeatureLayer With {.FeatureClass = ws.OpenFeatureClass("Reference"), .Name = "Reference"}
         DirectCast(app.Document, IMxDocument).FocusMap.AddLayer(reference)
-        reference.SelectFeatures(New QueryFilter With {.WhereClause = "GEOID = 'T6'"}, esriSelectionResultEnum.esriSelectionResultNew, False)
+        reference.SelectFeatures(New QueryFilter, esriSelectionResultEnum.esriSelectionResultNew, False)
         Using form As Form = Activator.CreateInstance(GetType(evraRen.SelectLocation).Assembly.GetType("evraRen.frmSpatQuery"), True)
             CallByName(form, "SetApplication", CallType.Method, app, app.FindExtensionByName("Generic Districting Extension"))
             form.Show()
@@ -169,8 +176,8 @@ Public Class SelectionTests
             form.Close()
         End Using
 
-        Assert.Equal({"T6"}, Selected(app))
-        Assert.Equal({"D1=600"}, Tab("lvAssignmentStat"))
+        Assert.Equal({"T1", "T2", "T5", "T6", "T11", "T12"}, Selected(app))
+        Assert.Equal({"D1=3700"}, Tab("lvAssignmentStat"))
     End Sub
 
     ' Locked units are left out of a selection.
