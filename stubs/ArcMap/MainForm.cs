@@ -55,6 +55,10 @@ namespace HostStandIn
             views.DropDownItems.Add("Data View", null, (s, e) => Doc.ActiveView = (IActiveView)Doc.FocusMap);
             views.DropDownItems.Add("Layout View", null, (s, e) => Doc.ActiveView = (IActiveView)Doc.PageLayout);
             menu.Items.Add(views);
+            // Selects every feature of the layer picked in the table of contents, as a reference for Select by Location.
+            var selection = new ToolStripMenuItem("Selection");
+            selection.DropDownItems.Add("Select All", null, (s, e) => { if (toc.SelectedNode?.Tag is IFeatureSelection l) { l.SelectFeatures(null, esriSelectionResultEnum.esriSelectionResultNew, false); view.Redraw(); } });
+            menu.Items.Add(selection);
 
             toc.NodeMouseClick += (s, e) => { if (e.Button == MouseButtons.Right) ContextMenu(toc.PointToScreen(e.Location)); };
             toc.NodeMouseDoubleClick += (s, e) => { if (e.Node.Tag is IGeoFeatureLayer) using (var d = new LayerProperties(app, (IGeoFeatureLayer)e.Node.Tag)) d.ShowDialog(this); };
