@@ -48,12 +48,17 @@ namespace HostStandIn
 
             var file = new ToolStripMenuItem("File");
             file.DropDownItems.Add("Open...", null, (s, e) => OpenDocument());
+            file.DropDownItems.Add("Add Data...", null, (s, e) => AddData());
             file.DropDownItems.Add("Exit", null, (s, e) => Close());
             menu.Items.Add(file);
             var views = new ToolStripMenuItem("View");
             views.DropDownItems.Add("Data View", null, (s, e) => Doc.ActiveView = (IActiveView)Doc.FocusMap);
             views.DropDownItems.Add("Layout View", null, (s, e) => Doc.ActiveView = (IActiveView)Doc.PageLayout);
             menu.Items.Add(views);
+            // Selects every feature of the layer picked in the table of contents, as a reference for Select by Location.
+            var selection = new ToolStripMenuItem("Selection");
+            selection.DropDownItems.Add("Select All", null, (s, e) => { if (toc.SelectedNode?.Tag is IFeatureSelection l) { l.SelectFeatures(null, esriSelectionResultEnum.esriSelectionResultNew, false); view.Redraw(); } });
+            menu.Items.Add(selection);
             var tools = new ToolStripMenuItem("Tools");
             tools.DropDownItems.Add("Customize...", null, (s, e) => { using (var d = new Customize(app, Doc.Bars.Bars.Where(b => b.Def is IToolBarDef && b.IsVisible()).ToList())) d.ShowDialog(this); });
             menu.Items.Add(tools);
@@ -144,6 +149,22 @@ namespace HostStandIn
                 {
                     try { app.OpenDocument(d.FileName); }
                     catch (Exception ex) { MessageBox.Show(this, ex.Message, "Open Document"); }
+                }
+        }
+
+        // A shapefile added to the focus map as a feature layer named after the file.
+        void AddData()
+        {
+            using (var d = new OpenFileDialog { Filter = "Shapefiles (*.shp)|*.shp" })
+                if (d.ShowDialog(this) == DialogResult.OK)
+                {
+                    try
+                    {
+                        var ws = (IFeatureWorkspace)new ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory().OpenFromFile(System.IO.Path.GetDirectoryName(d.FileName), 0);
+                        string name = System.IO.Path.GetFileNameWithoutExtension(d.FileName);
+                        Doc.FocusMap.AddLayer(new FeatureLayer { FeatureClass = ws.OpenFeatureClass(name), Name = name });
+                    }
+                    catch (Exception ex) { MessageBox.Show(this, ex.Message, "Add Data"); }
                 }
         }
 
