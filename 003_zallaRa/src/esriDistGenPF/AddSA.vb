@@ -137,9 +137,10 @@ Namespace Global.esriDistGenPF
                 Return False
             End If
             ' A census of nested levels is totalled at its top level, where a new plan starts.
+            Dim pRows As List(Of ESRI.ArcGIS.Geodatabase.IRow) = ReadRows(pSA.SATable)
             Dim nLevel As Integer = pSA.SATable.FindField("SUM_LEVEL")
-            Dim nTop As Integer = If(nLevel < 0, 0, ReadRows(pSA.SATable).Min(Function(r) CInt(r.Value(nLevel))))
-            For Each pRow As ESRI.ArcGIS.Geodatabase.IRow In ReadRows(pSA.SATable)
+            Dim nTop As Integer = If(nLevel < 0, 0, pRows.Min(Function(r) CInt(r.Value(nLevel))))
+            For Each pRow As ESRI.ArcGIS.Geodatabase.IRow In pRows
                 If nLevel >= 0 AndAlso CInt(pRow.Value(nLevel)) <> nTop Then Continue For
                 pSA.nSumUnivFldVal = pSA.nSumUnivFldVal + Val(CStr(pRow.Value(nUniv)))
                 pSA.nSumOptFldVal = pSA.nSumOptFldVal + Val(CStr(pRow.Value(nOpt)))
