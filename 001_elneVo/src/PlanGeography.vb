@@ -413,7 +413,7 @@ EndProcessing:
             ' Insert all children of this parent
             sql = "insert into " & m_PlanTable & _
             " ( sg_id, dist_id, prop_id, lock_status, dist_name, prop_name )" & _
-            " select x.sg_id, p.dist_id, p.prop_id, 'UNLOCKED', p.dist_name, p.prop_name" & _
+            " select x.sg_id, p.dist_id, p.dist_id, 'UNLOCKED', p.dist_name, p.dist_name" & _
             " from " & m_DxSgPcXrefTable & " x, " & m_PlanTable & " p" & _
             " where p.sg_id = x.sg_p_id and p.sg_id = " & sg_p_id
             Call Write2Log(sql)

@@ -4,6 +4,11 @@
 Friend Class frmLocatorTool
 	Inherits System.Windows.Forms.Form
 
+	' Locate shows this one instance on every click and calls Close once ShowDialog returns: it is kept, hidden.
+	Public Shadows Sub Close()
+		Me.Hide()
+	End Sub
+
 	Private Sub cmdLocate_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdLocate.Click
 		Dim pApp As ESRI.ArcGIS.Framework.IApplication
 		Dim pMxDoc As ESRI.ArcGIS.ArcMapUI.IMxDocument

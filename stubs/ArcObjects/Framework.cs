@@ -533,25 +533,32 @@ namespace ESRI.ArcGIS.Framework
     {
         public IDockableWindowDef Def { get; private set; }
         public Form Window { get; private set; }
+        readonly Control child;
 
         internal DockableWindow(IDockableWindowDef def, Form owner)
         {
             Def = def;
             Window = new Form { Text = def.Caption, FormBorderStyle = FormBorderStyle.SizableToolWindow, ShowInTaskbar = false, Size = new Size(360, 420), StartPosition = FormStartPosition.Manual };
             if (owner != null) { Window.Owner = owner; Window.Location = new Point(owner.Right - 380, owner.Top + 120); }
-            Control child = def.ChildHWND == 0 ? null : Control.FromHandle(new IntPtr(def.ChildHWND));
-            if (child != null)
+            child = def.ChildHWND == 0 ? null : Control.FromHandle(new IntPtr(def.ChildHWND));
+            Window.FormClosing += (s, e) => { if (e.CloseReason == CloseReason.UserClosing) { e.Cancel = true; Window.Hide(); } };
+        }
+
+        public bool IsVisible() { return Window.Visible; }
+
+        // The child goes into the window when it is first shown: put in a window not yet shown, its handles are let go,
+        // and a tab it selects meanwhile opens with the page it had drawn over the selected one.
+        public void Show(bool Show)
+        {
+            if (Show && child != null && child.Parent != Window)
             {
                 var f = child as Form;
                 if (f != null) { f.TopLevel = false; f.FormBorderStyle = FormBorderStyle.None; f.Visible = true; }
                 child.Dock = DockStyle.Fill;
                 Window.Controls.Add(child);
             }
-            Window.FormClosing += (s, e) => { if (e.CloseReason == CloseReason.UserClosing) { e.Cancel = true; Window.Hide(); } };
+            if (Show) Window.Show(); else Window.Hide();
         }
-
-        public bool IsVisible() { return Window.Visible; }
-        public void Show(bool Show) { if (Show) Window.Show(); else Window.Hide(); }
     }
 
     public class MouseCursor : IMouseCursor

@@ -122,13 +122,14 @@ Public Class PlanGeographyTests
         Assert.Equal(before, Rows(db, "select * from DX_PLAN_1 order by SG_ID"))
     End Sub
 
-    ' J29: a unit exploded into its children (the Explode tools) is merged back into its parent (the UnExplode Selection tool).
+    ' J29: a unit exploded into its children (the Explode tools), while under a preview, gives children proposed as they stand; merged back into its parent (the UnExplode Selection tool).
     <Fact>
     Public Sub ExplodedUnitMergesBackIntoItsParent()
         Dim app As Application = Nothing
         Dim db As elneVo.ConUtilADONET = OpenAssignedPlan(app)
+        db.Execute("update DX_PLAN_1 set PROP_ID = 1, PROP_NAME = 'D1' where SG_ID = 2")
         Call New elneVo.PlanGeography().InsertChildFeatures(1, 2)
-        Assert.Equal("1|1|UNLOCKED 21|2|UNLOCKED 22|2|UNLOCKED", Rows(db, "select SG_ID, DIST_ID, LOCK_STATUS from DX_PLAN_1 order by SG_ID"))
+        Assert.Equal("1|1|1|D1|UNLOCKED 21|2|2|D2|UNLOCKED 22|2|2|D2|UNLOCKED", Rows(db, "select SG_ID, DIST_ID, PROP_ID, PROP_NAME, LOCK_STATUS from DX_PLAN_1 order by SG_ID"))
         Call New elneVo.PlanGeography().InsertParentFeature(22)
         Assert.Equal("1|1|D1|UNLOCKED 2|2|D2|UNLOCKED", Rows(db, "select SG_ID, DIST_ID, DIST_NAME, LOCK_STATUS from DX_PLAN_1 order by SG_ID"))
     End Sub

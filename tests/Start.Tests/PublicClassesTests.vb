@@ -4,8 +4,8 @@ Imports ESRI.ArcGIS.SystemUI
 Imports Xunit
 
 Public Class PublicClassesTests
-    ' J31: the Locator tool's dialog refuses a key that is not in the plan (T99) and, given a unit's key, zooms the map to that
-    ' unit (T5, the square (1,1)-(2,2)), widened to the window.
+    ' J31: the Locator tool's dialog refuses a key that is not in the plan (T99) and, opened again, given a unit's key, zooms the
+    ' map to that unit (T5, the square (1,1)-(2,2)), widened to the window.
     <Fact>
     Public Sub LocatorToolRefusesAMissingKeyAndZoomsToTheUnitWhoseKeyIsTyped()
         Dim app As Application = TestPlan.OpenNewPlan(3, 2, 2)
@@ -18,20 +18,26 @@ Public Class PublicClassesTests
                                            refused = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
                                            box.Close()
                                        End Sub
+        Dim keys As New Queue(Of String)({"T99", "T5"})
+        Dim shown As Form = Nothing
         Dim drive As EventHandler = Sub()
-                                        Dim dialog As Form = System.Windows.Forms.Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(f) f.Text = "Locator Tool")
+                                        Dim dialog As Form = System.Windows.Forms.Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(f) f.Text = "Locator Tool" AndAlso f.Visible)
                                         If dialog Is Nothing Then Return
                                         RemoveHandler System.Windows.Forms.Application.Idle, drive
                                         AddHandler System.Windows.Forms.Application.Idle, closeBox
-                                        For Each sKey In {"T99", "T5"}
-                                            dialog.Controls.Find("txtUnit", True)(0).Text = sKey
-                                            DirectCast(dialog.Controls.Find("cmdLocate", True)(0), Button).PerformClick()
-                                        Next
+                                        shown = dialog
+                                        dialog.Controls.Find("txtUnit", True)(0).Text = keys.Dequeue()
+                                        DirectCast(dialog.Controls.Find("cmdLocate", True)(0), Button).PerformClick()
                                         RemoveHandler System.Windows.Forms.Application.Idle, closeBox
                                         dialog.Close()
                                     End Sub
-        AddHandler System.Windows.Forms.Application.Idle, drive
-        locate.OnClick()
+        ' Each click shows the one dialog again: T99 on the first, T5 on the second.
+        For i As Integer = 1 To 2
+            AddHandler System.Windows.Forms.Application.Idle, drive
+            locate.OnClick()
+        Next
+        ' The kept dialog is let go here: Mono would finalize it later against the host window its ShowDialog made owner.
+        shown.Dispose()
 
         Assert.Equal("There is no unit T99 in the plan.", refused)
         Dim extent = DirectCast(app.Document, IMxDocument).ActiveView.Extent

@@ -38,6 +38,7 @@ Public Class StatisticsChartTests
     <Fact>
     Public Sub StatisticsAndChartFollowThePlanTable()
         Dim app As Application = TestPlan.OpenNewPlan(6, 1, 3)
+        DirectCast(app.GetCommand(GetType(esriDistGenDW.cmdStatistics)), ICommand).OnClick()
         DirectCast(app.GetCommand(GetType(esriDistGenDW.cmdChart)), ICommand).OnClick()
         Dim ext As pelvaVan.IDxExtension = app.FindExtensionByName("Generic Districting Extension")
         Dim win = app.DockableWindows.Single(Function(w) TypeOf w.Def Is esriDistGenDW.DockWinStatistics)
