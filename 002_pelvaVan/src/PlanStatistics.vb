@@ -1078,23 +1078,26 @@ PROC_ERR:
                 ' its own units, once per district. If the transaction has no rows, nothing changes.
                 Do Until pRow Is Nothing
                     nDistID = CInt(pRow.Value(nIDFld))
-                    sDistName = Nothing
+                    If Not colSGIDs.Contains(nDistID) Then
+                        colSGIDs.Add(nDistID)
+                        sDistName = Nothing
 
-                    ' The name is looked up by district number. If no district matches,
-                    ' sDistName stays Nothing.
-                    For nCounter = 0 To pDistricts.DistrictCount - 1
-                        If pDistricts.District(nCounter).DistrictNumber = nDistID Then
-                            sDistName = pDistricts.District(nCounter).Name
-                            Exit For
-                        End If
-                    Next nCounter
+                        ' The name is looked up by district number. If no district matches,
+                        ' sDistName stays Nothing.
+                        For nCounter = 0 To pDistricts.DistrictCount - 1
+                            If pDistricts.District(nCounter).DistrictNumber = nDistID Then
+                                sDistName = pDistricts.District(nCounter).Name
+                                Exit For
+                            End If
+                        Next nCounter
 
-                    ' For example, key "GEOID", transaction 4 and undo to district 2 give "GEOID IN
-                    ' (SELECT GEOID FROM DX_TRANSACTIONS WHERE TRANS_ID = 4 AND FROM_ID = 2)".
-                    sWhere = m_pActivePlan.SGKeyFld & " IN (SELECT " & m_pActivePlan.SGKeyFld & " FROM " & m_TransactionTable & " WHERE TRANS_ID = " & nTransID & " AND " & sIDField & " = " & nDistID & ")"
-                    ' Both DIST and PROP fields receive the restored district, so the current and
-                    ' proposed assignments agree afterwards.
-                    If Not colSGIDs.Contains(nDistID) Then SetTransTable(sWhere, pPlanTable, nDistID, sDistName) : colSGIDs.Add(nDistID)
+                        ' For example, key "GEOID", transaction 4 and undo to district 2 give "GEOID IN
+                        ' (SELECT GEOID FROM DX_TRANSACTIONS WHERE TRANS_ID = 4 AND FROM_ID = 2)".
+                        sWhere = m_pActivePlan.SGKeyFld & " IN (SELECT " & m_pActivePlan.SGKeyFld & " FROM " & m_TransactionTable & " WHERE TRANS_ID = " & nTransID & " AND " & sIDField & " = " & nDistID & ")"
+                        ' Both DIST and PROP fields receive the restored district, so the current and
+                        ' proposed assignments agree afterwards.
+                        SetTransTable(sWhere, pPlanTable, nDistID, sDistName)
+                    End If
                     pRow = pCursor.NextRow
                 Loop
 
