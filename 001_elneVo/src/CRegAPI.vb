@@ -55,6 +55,8 @@ Friend Class CRegAPI
 	
 	'Full Access Flag (&H3F)
 	Private Const KEY_ALL_ACCESS As Integer = &H3F
+	'Read Access Flag
+	Private Const KEY_READ As Integer = &H20019
 	
 	'Open/Create Options: (REG_OPTION_VOLATILE)
 	Private Const REG_OPTION_NON_VOLATILE As Short = 0
@@ -141,7 +143,7 @@ Friend Class CRegAPI
 		' "" here, so the default is returned.
 		RtnVal = QueryValue(MakeKey(appname, Section), key)
 		
-		If RtnVal = "" Then
+		If RtnVal Is Nothing OrElse RtnVal.Equals("") Then
 			RtnVal = default_Renamed
 		End If
 		
@@ -205,7 +207,7 @@ Friend Class CRegAPI
 		Dim vResult As Object
 		
 		' If the open fails, lKeyValue stays 0 and the query below fails, so Nothing is returned.
-		lResult = RegOpenKeyEx(Root, sKeyName, 0, KEY_ALL_ACCESS, lKeyValue)
+		lResult = RegOpenKeyEx(Root, sKeyName, 0, KEY_READ, lKeyValue)
 		
 		' Get the key's content.
 		lResult = QueryValueEx(lKeyValue, sValueName, vResult)
@@ -277,15 +279,16 @@ Friend Class CRegAPI
 			' last index.
 			Do
 				'Get the length of the name (value name)...
-				cbValueName = cbMaxValueName
+				cbValueName = cbMaxValueName + 1
 				
 				cbData = cbMaxValueData
 				lType = 0
 				
-				value2 = Space(cbMaxValueName)
+				value2 = Space(cbMaxValueName + 1)
+				Dim bData(cbMaxValueData) As Byte
 				' This first pass reads the name and type; cbData comes back as the data size used
 				' to size the string buffer.
-				lRetVal = RegEnumValueNull(lhKey, dwIndex, value2, cbValueName, 0, lType, 0, cbData)
+				lRetVal = RegEnumValueNull(lhKey, dwIndex, value2, cbValueName, 0, lType, bData(0), cbData)
 				
 				If lRetVal <> ERROR_NONE Then Exit Do
 				
@@ -302,11 +305,11 @@ Friend Class CRegAPI
 						' Create a buffer
 						
 						vData = Space(cbData)
-						cbValueName = cbMaxValueName
+						cbValueName = cbMaxValueName + 1
 						
 						' The same index is read again, now with a string buffer of the reported
 						' size.
-						lRetVal = RegEnumValueString(lhKey, dwIndex, CStr(0), cbValueName, 0, lType, vData, cbData)
+						lRetVal = RegEnumValueString(lhKey, dwIndex, value2, cbValueName, 0, lType, vData, cbData)
 						
 						If lRetVal = ERROR_NONE Then
 							' cbData counts the terminating null, so "abc" gives cbData 4 and Left
@@ -318,7 +321,7 @@ Friend Class CRegAPI
 						
 						
 					Case REG_DWORD
-						cbValueName = cbMaxValueName
+						cbValueName = cbMaxValueName + 1
 						cbData = cbMaxValueData
 						
 						lRetVal = RegEnumValueLong(lhKey, dwIndex, value2, cbValueName, 0, lType, Value3, cbData)
@@ -336,6 +339,7 @@ Friend Class CRegAPI
 			' Only reached when at least one value exists; otherwise the function returns Nothing.
 			GetAllSettings_Renamed = VB6.CopyArray(vaResults)
 		End If
+		RegCloseKey(lhKey)
 	End Function
 	
 	' // GetAllKeys function:
@@ -392,8 +396,8 @@ Friend Class CRegAPI
 		
 		If lSubKeys <> 0 Then
 			For dwIndex = 0 To lSubKeys - 1
-				sKeyName = Space(cbMaxSubKeyLen)
-				lszKeyName = cbMaxSubKeyLen
+				sKeyName = Space(cbMaxSubKeyLen + 1)
+				lszKeyName = cbMaxSubKeyLen + 1
 				
 				' Only direct subkeys are enumerated; deeper levels are not visited.
 				RtnVal = RegEnumKeyEx(lKeyValue, dwIndex, sKeyName, lszKeyName, 0, sClassName, Len(sClassName), dTime)
@@ -403,6 +407,7 @@ Friend Class CRegAPI
 			
 			GetAllKeys = VB6.CopyArray(hRtnKeys)
 		End If
+		RegCloseKey(lKeyValue)
 		
 	End Function
 	
@@ -450,7 +455,7 @@ Friend Class CRegAPI
 		If Len(sSubKey) = 0 Then
 			OpenKey = Root
 		Else
-			lresult = RegOpenKeyEx(Root, sSubKey, 0, KEY_ALL_ACCESS, lKeyValue)
+			lresult = RegOpenKeyEx(Root, sSubKey, 0, KEY_READ, lKeyValue)
 			If lresult = ERROR_NONE Then
 				OpenKey = lKeyValue
 			End If
