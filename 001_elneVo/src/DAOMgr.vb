@@ -45,6 +45,7 @@ Imports System.Runtime.InteropServices
         Catch ex As Exception
             MsgBox("Error in UpdateQuery. Error number: " & CStr(Err.Number) & _
                 " Description: " & Err.Description, MsgBoxStyle.Information, "Update Query")
+            Throw
         End Try
     End Sub
     '
@@ -85,7 +86,7 @@ Imports System.Runtime.InteropServices
 
         ' On failure a message is shown, False is returned and the previous database reference is
         ' kept.
-        m_pDAODB = DAODBEngine_definst.OpenDatabase(m_sDBFileName)
+        m_pDAODB = DAODBEngine_definst.OpenDatabase(m_sDBFileName, False, False, ";PWD=" & m_sPassWord)
         OpenDB = True
         Exit Function
 

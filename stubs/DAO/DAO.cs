@@ -7,10 +7,14 @@ namespace DAO
 {
     public enum RecordsetTypeEnum { dbOpenSnapshot = 4 }
     public enum RecordsetOptionEnum { dbFailOnError = 128 }
+    public enum DataTypeEnum { dbLong = 4, dbDouble = 7, dbText = 10, dbLongBinary = 11, dbMemo = 12 }
 
     public class DBEngine
     {
         public Database OpenDatabase(string name) { return new Database(JetSql.Open(name)); }
+
+        // SQLite keeps no password: the connect string (";PWD=...") is not checked.
+        public Database OpenDatabase(string name, object options, object readOnly, object connect) { return OpenDatabase(name); }
     }
 
     public class DBEngineClass : DBEngine { }
@@ -116,6 +120,7 @@ namespace DAO
     public class Recordset
     {
         internal readonly List<object[]> Rows = new List<object[]>();
+        internal readonly List<Type> Types = new List<Type>();
         internal int Pos;
         readonly Fields m_fields;
 
@@ -125,7 +130,7 @@ namespace DAO
             using (var cmd = new SqliteCommand(sql, cn))
             using (var r = cmd.ExecuteReader())
             {
-                for (int i = 0; i < r.FieldCount; i++) names.Add(r.GetName(i));
+                for (int i = 0; i < r.FieldCount; i++) { names.Add(r.GetName(i)); Types.Add(r.GetFieldType(i)); }
                 while (r.Read())
                 {
                     var row = new object[r.FieldCount];
@@ -170,6 +175,18 @@ namespace DAO
         internal Field(Recordset rs, int index, string name) { m_rs = rs; m_index = index; Name = name; }
 
         public string Name { get; private set; }
+
+        // SQLite has no memo type: long text is dbText.
+        public DataTypeEnum Type
+        {
+            get
+            {
+                Type t = m_rs.Types[m_index];
+                if (t == typeof(string)) return DataTypeEnum.dbText;
+                if (t == typeof(byte[])) return DataTypeEnum.dbLongBinary;
+                return t == typeof(long) || t == typeof(int) ? DataTypeEnum.dbLong : DataTypeEnum.dbDouble;
+            }
+        }
 
         public object Value
         {
