@@ -8,6 +8,7 @@ Public Class DxBlobUtil_ado
         Public WriteOnly Property ServerConnectString() As String
             Set(ByVal value As String)
                 m_ServerConnectString = value
+                If Not m_adoConnection Is Nothing Then m_adoConnection.Close()
                 m_adoConnection = New Oledb.OleDbConnection(m_ServerConnectString)
                 m_adoConnection.Open()
             End Set
@@ -89,7 +90,7 @@ Public Class DxBlobUtil_ado
             'wont be editing the key or the status throgh this interface 
             row.BeginEdit()
 
-            row(1) = bytFileData
+            row(0) = bytFileData
             row.EndEdit()
             adaSelect.Update(tblSelect)
 
@@ -133,7 +134,11 @@ Public Class DxBlobUtil_ado
                 Dim lengthb() As Byte
                 Dim LengthArraybBytes As Integer
 
-                lengthb = row(0)
+                If IsDBNull(row(0)) Then
+                    lengthb = New Byte() {}
+                Else
+                    lengthb = row(0)
+                End If
                 LengthArraybBytes = lengthb.Length
 
                 If LengthArraybBytes = 0 Then
@@ -194,8 +199,12 @@ Public Class DxBlobUtil_ado
                 Dim lengthb() As Byte
                 Dim LengthArraybBytes As Integer
 
-                lengthb = row(0)
-                LengthArraybBytes = lengthb.GetUpperBound(0)
+                If IsDBNull(row(0)) Then
+                    lengthb = New Byte() {}
+                Else
+                    lengthb = row(0)
+                End If
+                LengthArraybBytes = lengthb.Length
 
                 If LengthArraybBytes = 0 Then
                     MsgBox("XLOB is zero length for " & WhereClause, MsgBoxStyle.OkOnly Or MsgBoxStyle.Information, "esriDistDBM - DxBlobUtil")
@@ -214,8 +223,8 @@ Public Class DxBlobUtil_ado
                 lOut = FreeFile()
 
                 ' Open the file, copy content to byte array
-                FileOpen(lOut, FileName, OpenMode.Output)
-                PrintLine(lOut, bytFileData)
+                FileOpen(lOut, FileName, OpenMode.Binary, OpenAccess.Write)
+                FilePut(lOut, bytFileData)
                 FileClose(lOut)
 
                 bytFileData = Nothing
