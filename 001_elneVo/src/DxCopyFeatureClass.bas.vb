@@ -94,6 +94,12 @@ Module DxCopyFeatureClass
 ErrHandler:
         MsgBox("Error in CopyFeatureClass Function. " & Err.Number & " " & Err.Description, MsgBoxStyle.Information, "esriDistDBM")
         CopyFeatureClass = False
+        If Not pWorkspaceEdit Is Nothing Then
+            If pWorkspaceEdit.IsBeingEdited() Then
+                pWorkspaceEdit.AbortEditOperation()
+                pWorkspaceEdit.StopEditing(False)
+            End If
+        End If
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
 CleanUp:

@@ -12,7 +12,7 @@ using Mono.Data.Sqlite;
 namespace ESRI.ArcGIS.Geodatabase
 {
     // A personal geodatabase: one SQLite file; feature classes are listed with their shape field and type in GDB_ShapeInfo.
-    public class Workspace : IWorkspace, IWorkspace2, IFeatureWorkspace, IFeatureWorkspaceManage, IWorkspaceEdit, IDataset
+    public class Workspace : IWorkspace, IWorkspace2, IFeatureWorkspace, IFeatureWorkspaceManage, IWorkspaceEdit, IWorkspaceEdit2, IDataset
     {
         internal const string AccessProgID = "esriDataSourcesGDB.AccessWorkspaceFactory.1";
         private static readonly Dictionary<string, Workspace> s_open = new Dictionary<string, Workspace>();
@@ -209,11 +209,18 @@ namespace ESRI.ArcGIS.Geodatabase
             if (m_edit == null) return;
             if (saveEdits) m_edit.Commit(); else m_edit.Rollback();
             m_edit = null;
+            IsInEditOperation = false;
         }
 
-        public void StartEditOperation() { if (m_edit != null) Exec("SAVEPOINT edit_operation"); }
+        public void StartEditOperation() { if (m_edit != null) { Exec("SAVEPOINT edit_operation"); IsInEditOperation = true; } }
 
-        public void StopEditOperation() { if (m_edit != null) Exec("RELEASE SAVEPOINT edit_operation"); }
+        public void StopEditOperation() { if (IsInEditOperation) Exec("RELEASE SAVEPOINT edit_operation"); IsInEditOperation = false; }
+
+        public void AbortEditOperation() { if (IsInEditOperation) Exec("ROLLBACK TO SAVEPOINT edit_operation; RELEASE SAVEPOINT edit_operation"); IsInEditOperation = false; }
+
+        public bool IsInEditOperation { get; private set; }
+
+        public bool IsBeingEdited() { return m_edit != null; }
 
         public string Name { get { return Path.GetFileName(PathName); } }
         public IName FullName { get { return new WorkspaceName { PathName = PathName, WorkspaceFactoryProgID = ProgID }; } }

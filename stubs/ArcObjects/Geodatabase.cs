@@ -345,6 +345,13 @@ namespace ESRI.ArcGIS.Geodatabase
         void StopEditing(bool saveEdits);
         void StartEditOperation();
         void StopEditOperation();
+        void AbortEditOperation();
+        bool IsBeingEdited();
+    }
+
+    public interface IWorkspaceEdit2
+    {
+        bool IsInEditOperation { get; }
     }
 
     public interface ISQLPrivilege
