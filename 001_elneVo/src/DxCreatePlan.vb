@@ -23,8 +23,8 @@ Module DxCreatePlan
 
     ''' <summary>
     ''' The version must be set before the name is built from it, and the ID before any table names.
-    ''' The plan table must exist before InitPlanTable fills it. Returns False only when the plan
-    ''' name is already taken.
+    ''' The plan table must exist before InitPlanTable fills it. Returns False when the plan name is
+    ''' already taken or the plan_data row is not written.
     ''' </summary>
     Public Function CreateDxPlan(ByRef PlanObject As IPlanProperties, ByRef conUtil As ConUtilADONET) As Boolean
         Dim retval As Boolean = False
@@ -42,7 +42,9 @@ Module DxCreatePlan
         SetTableNames()
         CreateDxPlanTable()
         CreateDxStatsView()
-        InsertPlanRecord()
+        If Not InsertPlanRecord() Then
+            Return retval
+        End If
         InitPlanTable()
 
         dt = Nothing
@@ -313,7 +315,6 @@ Module DxCreatePlan
         End If
         dt = Nothing
 
-        retval = True
         Return retval
 
     End Function
