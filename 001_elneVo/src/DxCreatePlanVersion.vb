@@ -19,6 +19,7 @@ Module DxCreatePlanVersion
         '   copy plan records
         sql = "insert into " & ToPlanTable & " select * from " & FromPlanTable
         InitMain.g_conDxData.Execute(sql)
+        Return True
 
     End Function
     ''' <summary>
@@ -89,6 +90,7 @@ Module DxCreatePlanVersion
         '   unzip into plan_folder directory
         If Not zipUtil.DxUnZip(plan_folder & "\", zipFile) Then
             MsgBox("Error unzipping plan " & zipFile, MsgBoxStyle.Critical, "esriDistDBM - DxCreatePlanVersion")
+            File.Delete(zipFile)
             Return retval
         End If
 
