@@ -20,20 +20,22 @@ Module DxCreateSAG
 
         ' All six steps share this one connection, which is closed after the last insert.
         InitMain.g_conDxData.Connect()
+        Try
 
         pDxSg = DxSg
         pDxSa = DxSa
 
         PopulateSgObject()
         PopulateSaObject()
-        InsertSgRecord()
-        InsertSaRecord()
+        retval = InsertSgRecord()
+        retval = InsertSaRecord() And retval
         InsertSgXrefRecords()
-        InsertSagXrefRecord()
+        retval = InsertSagXrefRecord() And retval
 
+        Finally
         InitMain.g_conDxData.Disconnect()
+        End Try
 
-        retval = True
         Return retval
 
     End Function
@@ -89,7 +91,7 @@ Module DxCreateSAG
             pDxSg.PcxTable = "DX_CENSUS00_PCX"
             pDxSg.LorxTable = "DX_CENSUS00_LORX"
         Else
-            pDxSAG.TableName = pDxSAG.State & ".CENSUS00"
+            pDxSAG.TableName = pDxSAG.State & ".CENSUS90"
             pDxSAG.ColumnName = pDxSAG.TableName & ".SG_ID"
             pDxSg.XrefTable = "DX_CENSUS90_XREF"
             pDxSg.PcxTable = "DX_CENSUS90_PCX"
@@ -200,9 +202,10 @@ Module DxCreateSAG
             .Item("sa_name_id") = saId
             vals = vals & saId & ","
             .Item("sag_total") = sagTotal
-            vals = vals & sagTotal & ","
+            vals = vals & sagTotal
             .EndEdit()
         End With
+        dt.Rows.Add(dr)
         s = "INSERT INTO dx_sag_xref (" & flds & ") VALUES (" & vals & ")"
         If InitMain.g_conDxData.UpdateDatabase(dt, sql, s, "Insert") = "" Then
             retval = True
@@ -211,7 +214,7 @@ Module DxCreateSAG
         End If
         dt = Nothing
 
-        Return True
+        Return retval
 
     End Function
     ''' <summary>
@@ -244,25 +247,25 @@ Module DxCreateSAG
         With dr
             .BeginEdit()
             .Item("sa_name_id") = pDxSAG.ID
-            vals = vals & "'" & pDxSAG.ID & "'"
+            vals = vals & "'" & pDxSAG.ID & "',"
             .Item("sa_name") = pDxSAG.Name
-            vals = vals & "'" & Replace(pDxSAG.Name, "'", "''") & "'"
+            vals = vals & "'" & Replace(pDxSAG.Name, "'", "''") & "',"
             .Item("sa_type") = pDxSAG.SourceType
-            vals = vals & "'" & Replace(pDxSAG.SourceType, "'", "''") & "'"
+            vals = vals & "'" & Replace(pDxSAG.SourceType, "'", "''") & "',"
             .Item("sa_description") = pDxSAG.Description
-            vals = vals & "'" & Replace(pDxSAG.Description, "'", "''") & "'"
+            vals = vals & "'" & Replace(pDxSAG.Description, "'", "''") & "',"
             .Item("sa_state") = pDxSAG.State
-            vals = vals & "'" & Replace(pDxSAG.State, "'", "''") & "'"
+            vals = vals & "'" & Replace(pDxSAG.State, "'", "''") & "',"
             .Item("sa_year") = pDxSAG.Year
-            vals = vals & "'" & pDxSAG.Year & "'"
+            vals = vals & "'" & pDxSAG.Year & "',"
             .Item("sa_table_name") = pDxSAG.TableName
-            vals = vals & "'" & Replace(pDxSAG.TableName, "'", "''") & "'"
+            vals = vals & "'" & Replace(pDxSAG.TableName, "'", "''") & "',"
             .Item("sa_column_name") = pDxSAG.ColumnName
-            vals = vals & "'" & Replace(pDxSAG.ColumnName, "'", "''") & "'"
+            vals = vals & "'" & Replace(pDxSAG.ColumnName, "'", "''") & "',"
             .Item("sa_univ_column") = pDxSa.UniverseColumn
-            vals = vals & "'" & Replace(pDxSa.UniverseColumn, "'", "''") & "'"
+            vals = vals & "'" & Replace(pDxSa.UniverseColumn, "'", "''") & "',"
             .Item("sa_varsets_table") = pDxSa.VarSetsTable
-            vals = vals & "'" & Replace(pDxSa.VarSetsTable, "'", "''") & "'"
+            vals = vals & "'" & Replace(pDxSa.VarSetsTable, "'", "''") & "',"
             .Item("sa_vardefs_table") = pDxSa.VarDefsTable
             vals = vals & "'" & Replace(pDxSa.VarDefsTable, "'", "''") & "'"
             .EndEdit()
@@ -274,7 +277,6 @@ Module DxCreateSAG
         Else
             retval = False
         End If
-        retval = True
         Return retval
 
     End Function
@@ -314,33 +316,33 @@ Module DxCreateSAG
         With dr
             .BeginEdit()
             .Item("sg_name_id") = pDxSAG.ID
-            vals = vals & "'" & pDxSAG.ID & "'"
+            vals = vals & "'" & pDxSAG.ID & "',"
             .Item("sg_name") = pDxSAG.Name
-            vals = vals & "'" & Replace(pDxSAG.Name, "'", "''") & "'"
+            vals = vals & "'" & Replace(pDxSAG.Name, "'", "''") & "',"
             .Item("sg_type") = pDxSAG.SourceType
-            vals = vals & "'" & Replace(pDxSAG.SourceType, "'", "''") & "'"
+            vals = vals & "'" & Replace(pDxSAG.SourceType, "'", "''") & "',"
             .Item("sg_description") = pDxSAG.Description
-            vals = vals & "'" & Replace(pDxSAG.Description, "'", "''") & "'"
+            vals = vals & "'" & Replace(pDxSAG.Description, "'", "''") & "',"
             .Item("sg_state") = pDxSAG.State
-            vals = vals & "'" & Replace(pDxSAG.State, "'", "''") & "'"
+            vals = vals & "'" & Replace(pDxSAG.State, "'", "''") & "',"
             .Item("sg_year") = pDxSAG.Year
-            vals = vals & "'" & pDxSAG.Year & "'"
+            vals = vals & "'" & pDxSAG.Year & "',"
             .Item("sg_table_name") = pDxSAG.TableName
-            vals = vals & "'" & Replace(pDxSAG.TableName, "'", "''") & "'"
+            vals = vals & "'" & Replace(pDxSAG.TableName, "'", "''") & "',"
             .Item("sg_column_name") = pDxSAG.ColumnName
-            vals = vals & "'" & Replace(pDxSAG.ColumnName, "'", "''") & "'"
+            vals = vals & "'" & Replace(pDxSAG.ColumnName, "'", "''") & "',"
             .Item("sg_xref_table") = pDxSg.XrefTable
-            vals = vals & "'" & Replace(pDxSg.XrefTable, "'", "''") & "'"
+            vals = vals & "'" & Replace(pDxSg.XrefTable, "'", "''") & "',"
             .Item("sg_pcx_table") = pDxSg.PcxTable
-            vals = vals & "'" & Replace(pDxSg.PcxTable, "'", "''") & "'"
+            vals = vals & "'" & Replace(pDxSg.PcxTable, "'", "''") & "',"
             .Item("sg_lorx_table") = pDxSg.LorxTable
-            vals = vals & "'" & Replace(pDxSg.LorxTable, "'", "''") & "'"
+            vals = vals & "'" & Replace(pDxSg.LorxTable, "'", "''") & "',"
             .Item("sum_level") = pDxSg.SumLevel
-            vals = vals & "'" & pDxSg.SumLevel & "'"
+            vals = vals & "'" & pDxSg.SumLevel & "',"
             .Item("single_parent") = "N"
-            vals = vals & "'N'"
+            vals = vals & "'N',"
             .Item("parent_id") = pDxSg.ParentSgId
-            vals = vals & "'" & pDxSg.ParentSgId & "'"
+            vals = vals & "'" & pDxSg.ParentSgId & "',"
             .Item("parent_where_clause") = pDxSg.ParentWhereClause
             vals = vals & "'" & Replace(pDxSg.ParentWhereClause, "'", "''") & "'"
             .EndEdit()
