@@ -77,6 +77,7 @@ Public Class DxData
 
         If Not File.Exists(LayerFile) Then
             MsgBox("Error: Layer file " & LayerFile & " does not exist", MsgBoxStyle.Information, "esriDistDBM - DxData")
+            Exit Function
         End If
 
 
