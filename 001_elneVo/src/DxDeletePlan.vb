@@ -44,7 +44,9 @@ Module DxDeletePlan
         pDatasetName.WorkspaceName = pWSName
         pDatasetName.Name = GeogTableName
         pFeatureWorkspaceMgr = pWS
-        pFeatureWorkspaceMgr.DeleteByName(pDatasetName)
+        If CType(pWS, IWorkspace2).NameExists(esriDatasetType.esriDTFeatureClass, GeogTableName) Then
+            pFeatureWorkspaceMgr.DeleteByName(pDatasetName)
+        End If
 
 
         Dim sPlan As String
@@ -63,8 +65,8 @@ Module DxDeletePlan
 
         'Delete physical plan directory
         On Error Resume Next
-        If IO.Directory.Exists(sPath) Then
-            IO.Directory.Delete(sPath)
+        If sPlan <> "" AndAlso IO.Directory.Exists(sPath) Then
+            IO.Directory.Delete(sPath, True)
         End If
 
         Return True
