@@ -78,6 +78,7 @@ Imports ESRI.ArcGIS.Geodatabase
 
         InitStatusBar()
         m_pProgDialog.ShowDialog()
+        Try
 
         ' The range of 3 matches the three Step calls below.
         m_pStepProg.MaxRange = 3
@@ -98,7 +99,9 @@ Imports ESRI.ArcGIS.Geodatabase
         m_pStepProg.Step()
         CreatePCompStatsView()
 
-        m_pProgDialog.HideDialog()
+        Finally
+            m_pProgDialog.HideDialog()
+        End Try
         Dim pPropSet As IPropertySet2 = New PropertySet
         pPropSet.SetProperty("DX_PCOMP_IDS", m_DxPCompIds)
         pPropSet.SetProperty("DX_PCOMP_STATS", m_DxPCompStats)
