@@ -88,7 +88,7 @@ Public Class DxSQLADO
         viewname = "dxstats_" & m_pPlanObj.PlanID
 
         'For MS Access
-        sql = sql & "UPDATE " & viewname & " as " 'For Oracle
+        sql = sql & "create view " & viewname & " as " 'For Oracle
         sql = sql & select_sql 'For Both Oracle and MSAccesss
 
         WriteLog.Write2Log(sql)
@@ -281,7 +281,7 @@ Public Class DxSQLADO
             sqlstr = sqlstr & "FROM " & CensusGeogTableName & " INNER JOIN " & _
                 m_pPlanObj.PlanTable & " ON [" & CensusGeogTableName & "].[" & _
                 CensusGeogKey & "]=[" & m_pPlanObj.PlanTable & "].[" & _
-                CensusGeogKey & "] where " & m_pPlanObj.UniverseFieldName & " > 0"
+                SGKeyFld & "] where " & m_pPlanObj.UniverseFieldName & " > 0"
 
             'group by clause
             sqlstr = sqlstr & " GROUP BY " & _
