@@ -256,16 +256,16 @@ Imports Microsoft.VisualBasic.Compatibility
 
             ' The block was cleared by initUNZIPCmdStruct, so the file, spec and destination are
             ' filled in after it.
-            vbduzBlk.szZIPFile = ZipFile '#1
+            vbduzBlk.szZIPFile = ToFixedChars(ZipFile, 260) '#1
             ' bAppendPaths is True by default, so the folder structure stored in the archive is
             ' recreated under TargetFolder.
             ucs.noDirectoryNamesFlag = Not bAppendPaths
             ucs.overWriteFlag = True
             ucs.bLF2CRLFFlag = bLF2CRLF
-            vbduzBlk.szDestination = TargetFolder  '#3
+            vbduzBlk.szDestination = ToFixedChars(TargetFolder, 260)  '#3
             statusBlk.hMinorStat = 0
             statusBlk.hMajorStat = 0
-            vbduzBlk.szFileSpec = WildFileSpec '#2
+            vbduzBlk.szFileSpec = ToFixedChars(WildFileSpec, 5120) '#2
 
             ' Replaces the UNZIP_FILETOMEM default from initUNZIPCmdStruct.
             ucs.function_Renamed = UnZipFunctions.UNZIP_EXTRACT
@@ -288,6 +288,13 @@ Imports Microsoft.VisualBasic.Compatibility
 
         DxUnZip = bResult
 
+    End Function
+
+    ' Copies the text into a null-padded array of the size the marshaled block declares.
+    Private Function ToFixedChars(ByVal s As String, ByVal size As Integer) As Char()
+        Dim buf(size - 1) As Char
+        If s IsNot Nothing Then s.CopyTo(0, buf, 0, Math.Min(s.Length, size - 1))
+        Return buf
     End Function
 
     Private Sub InitErrorStrings()
@@ -436,12 +443,12 @@ Imports Microsoft.VisualBasic.Compatibility
         statusBlk.hResv1 = 0
         statusBlk.hResv2 = 0
 
-        vbduzBlk.szZIPFile = ""                            '#$10=1
-        vbduzBlk.szFileSpec = ""                           '#$10=2
-        vbduzBlk.szDestination = ""                        '#$10=3
-        vbduzBlk.szReturnString = ""
-        vbduzBlk.szDecryptCode = ""
-        vbduzBlk.szExtProgTitle = "DynaZIP UnZIP Status"
+        vbduzBlk.szZIPFile = ToFixedChars("", 260)         '#$10=1
+        vbduzBlk.szFileSpec = ToFixedChars("", 5120)       '#$10=2
+        vbduzBlk.szDestination = ToFixedChars("", 260)     '#$10=3
+        vbduzBlk.szReturnString = ToFixedChars("", 2048)
+        vbduzBlk.szDecryptCode = ToFixedChars("", 66)
+        vbduzBlk.szExtProgTitle = ToFixedChars("DynaZIP UnZIP Status", 260)
 
 
         '#
@@ -660,7 +667,7 @@ Imports Microsoft.VisualBasic.Compatibility
         Call initUNZIPCmdStruct(ucs)
         ' initUNZIPCmdStruct has just cleared the shared vbduzBlk, so the archive path must be set
         ' after that call, not before.
-        vbduzBlk.szZIPFile = TestFile
+        vbduzBlk.szZIPFile = ToFixedChars(TestFile, 260)
         ' Counting members is enough to make the library open and read the archive's directory.
         ucs.function_Renamed = UnZipFunctions.UNZIP_COUNTALLZIPMEMBERS
         '#
