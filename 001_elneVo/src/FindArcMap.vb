@@ -5,11 +5,12 @@ Module FindArcMap
     ''' </summary>
     Public Function GetArcMapPath() As String
         Try
-            Dim arcMapKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\ESRI\Desktop10.0")
-            Dim arcMapPath As String = CType(arcMapKey.GetValue("InstallDir"), String)
-            Dim fullPath As String = System.IO.Path.Combine(arcMapPath, "bin")
-            fullPath = System.IO.Path.Combine(fullPath, "ArcMap.exe")
-            Return fullPath
+            Using arcMapKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\ESRI\Desktop10.0")
+                Dim arcMapPath As String = CType(arcMapKey.GetValue("InstallDir"), String)
+                Dim fullPath As String = System.IO.Path.Combine(arcMapPath, "bin")
+                fullPath = System.IO.Path.Combine(fullPath, "ArcMap.exe")
+                Return fullPath
+            End Using
         Catch ex As Exception
             MsgBox("Error: Executable does not exist")
             Return "ERROR"
