@@ -176,6 +176,7 @@ Public Class PlanGeography
 
         ' 0) Initialize the Status Bar
         InitStatusBar()
+        Try
         m_pProgDialog.ShowDialog()
         m_pStepProg.MaxRange = 5
         m_pStepProg.StepValue = 1
@@ -263,11 +264,13 @@ Public Class PlanGeography
         sql = "update " & m_PlanTable & " p set lock_status = 'UNLOCKED' where lock_status is null "
         g_conDxUser.Execute(sql)
 
+        Finally
         ' Close the progress Bar
         CloseStatusBar()
+        End Try
 
         ' The ending and starting counts do not tell the whole story.
-        Return sum_deletes - sum_inserts
+        Return sum_inserts - sum_deletes
 
     End Function
     Public Function InsertParentFeature(ByRef v_sg_id As Integer) As Integer
