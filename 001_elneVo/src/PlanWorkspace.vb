@@ -333,6 +333,7 @@ ErrorHandler:
         Dim xpathvarsetsNodes As System.Xml.XmlNodeList
         Dim xpathvarNodeI As Object
         Dim pDAOMgr As DAOMgr
+        Dim bDbOpen As Boolean
         pDAOMgr = New DAOMgr
         Dim sPafUnionSql, sPafAsgnSql, sPafPropSql As String
         Dim sWSPath As String = pPlanProps.PlanWorkspacePath
@@ -389,7 +390,7 @@ ErrorHandler:
         ' Only var nodes with status ON become columns, in document order, each written as
         ' "sqlpart AS name".
         xpathvarsetsNodes = xpathDoc.SelectNodes("vars/var[@status='ON']")
-        ' FROM, WHERE and GROUP BY are added only when at least one var is ON.
+        ' FROM, WHERE and GROUP BY are added whether or not any var is ON.
         If xpathvarsetsNodes.Count > 0 Then
             For Each xpathvarNodeI In xpathvarsetsNodes
                 u = u + 1
@@ -409,6 +410,10 @@ ErrorHandler:
                     End If
                 End If
             Next xpathvarNodeI
+        End If
+            sPafUnionSql = sPafUnionSql.TrimEnd(" "c, ","c) + " "
+            sPafAsgnSql = sPafAsgnSql.TrimEnd(" "c, ","c) + " "
+            sPafPropSql = sPafPropSql.TrimEnd(" "c, ","c) + " "
 
             'where for benefit of show stats only
             sPafUnionSql = sPafUnionSql + "FROM " + sSourceGeogTable + " INNER JOIN " + sPlanTable + " ON [" + sPlanTable + "].[" + sPlanKeyFld + "]=[" + sSourceGeogTable + "].[" + sSourceGeogKeyFld + "] where " + UniverseField + " > 0"
@@ -417,25 +422,27 @@ ErrorHandler:
             sPafAsgnSql = sPafAsgnSql + "FROM (DX_SelectedFeatures_" + CStr(nPlanId) + " INNER JOIN " + sSourceGeogTable + " ON [DX_SelectedFeatures_" + CStr(nPlanId) + "].[" + sPlanKeyFld + "]=[" + sSourceGeogTable + "].[" + sSourceGeogKeyFld + "]) INNER JOIN " + sPlanTable + " ON [" + sSourceGeogTable + "].[" + sSourceGeogKeyFld + "]=[" + sPlanTable + "].[" + sPlanKeyFld + "] where " + UniverseField + " > 0"
             sPafAsgnSql = sPafAsgnSql + " GROUP BY [" + sPlanTable + "].[PROP_ID], [" + sPlanTable + "].[PROP_NAME]; "
 
-            ' The proposed query uses the source key field name on both sides of the join.
-            sPafPropSql = sPafPropSql + "FROM " + sSourceGeogTable + " INNER JOIN " + sPlanTable + " ON [" + sSourceGeogTable + "].[" + sSourceGeogKeyFld + "]=[" + sPlanTable + "].[" + sSourceGeogKeyFld + "] where " + UniverseField + " > 0"
+            ' The proposed query joins the source key field to the plan key field.
+            sPafPropSql = sPafPropSql + "FROM " + sSourceGeogTable + " INNER JOIN " + sPlanTable + " ON [" + sSourceGeogTable + "].[" + sSourceGeogKeyFld + "]=[" + sPlanTable + "].[" + sPlanKeyFld + "] where " + UniverseField + " > 0"
             sPafPropSql = sPafPropSql + " GROUP BY [" + sPlanTable + "].[PROP_ID], [" + sPlanTable + "].[PROP_NAME]; "
 
-        End If
         Dim sWSPath2 As String
         sWSPath2 = pPlanProps.PlanWorkspacePath
 
         'update planwks stats
         pDAOMgr.OpenDB()
+        bDbOpen = True
         Call pDAOMgr.UpdateQuery("DX_STATS_CURR_" + CStr(pPlanProps.PlanID), sPafUnionSql, sPlanTable)
         Call pDAOMgr.UpdateQuery("DX_STATS_ASGN_" + CStr(pPlanProps.PlanID), sPafAsgnSql, sPlanTable)
         Call pDAOMgr.UpdateQuery("DX_STATS_PROP_" + CStr(pPlanProps.PlanID), sPafPropSql, sPlanTable)
+        bDbOpen = False
         Call pDAOMgr.CloseDB()
         ' DoEvents handles pending window messages before returning to the caller.
         System.Windows.Forms.Application.DoEvents()
         GoTo Cleanup
 ErrorHandler:
         MsgBox("Error in UpdateStatsQueries. Error number: " & CStr(Err.Number) & " Description: " & Err.Description, MsgBoxStyle.Information, "Update Statistics")
+        If bDbOpen Then pDAOMgr.CloseDB()
 Cleanup:
         xpathDoc = Nothing
         xpathvarsetsNodes = Nothing
