@@ -12,6 +12,7 @@ Module ReadXMLPlan
     Dim oDom As New XmlDocument
     Dim oNodeList As XmlNodeList
     Dim pPlanObject As IPlanProperties
+    Dim bPopulateFailed As Boolean
 
     Public Function ReadPlanXmlById(ByRef PlanObject As IPlanProperties, ByRef plan_id As Integer) As Boolean
         Dim bRes As Boolean = False
@@ -20,9 +21,8 @@ Module ReadXMLPlan
     End Function
 
     ''' <summary>
-    ''' PlanXML is a file path or URL handed to XmlDocument.Load, not XML text. Returns False only
-    ''' when loading fails; errors while populating are shown in a message box and True is still
-    ''' returned.
+    ''' PlanXML is a file path or URL handed to XmlDocument.Load, not XML text. Returns False when
+    ''' loading or populating fails; errors while populating are also shown in a message box.
     ''' </summary>
     Public Function ReadPlanXML(ByRef PlanObject As IPlanProperties, ByRef PlanXML As String) As Boolean
         Dim bRes As Boolean = False
@@ -38,6 +38,7 @@ Module ReadXMLPlan
             Exit Function
         End Try
         PopulatePlanObject()
+        If bPopulateFailed Then Exit Function
         bRes = True
         ReadPlanXML = bRes
     End Function
@@ -48,6 +49,7 @@ Module ReadXMLPlan
     ''' </summary>
     Private Sub PopulatePlanObject()
         Dim dateCreated As Date
+        bPopulateFailed = False
         Try
             With pPlanObject
                 .PlanID = ConvLng(GetKeyValue("PlanID"))
@@ -131,6 +133,7 @@ Module ReadXMLPlan
                 .History = GetXmlChild("History")
             End With
         Catch e As Exception
+            bPopulateFailed = True
             MsgBox("Error in PopulatePlanObject. Error number: " & Err.Number & " Description: " & Err.Description, vbInformation, "Read Plan XML")
         End Try
     End Sub
