@@ -10,5 +10,6 @@ Public Class ReportManager
     Public Sub ShowReportWin()
         Dim reportForm As New frmReport
         reportForm.ShowDialog()
+        reportForm.Dispose()
     End Sub
 End Class
