@@ -39,6 +39,11 @@ Friend Class SysAnimate32
                                                                            ByVal wMsg As Integer, _
                                                                            ByVal wParam As Integer, _
                                                                            ByVal lParam As String) As Integer
+    Private Declare Function SendMessageInt Lib "user32" Alias "SendMessageA" ( _
+                                                                           ByVal hwnd As Integer, _
+                                                                           ByVal wMsg As Integer, _
+                                                                           ByVal wParam As Integer, _
+                                                                           ByVal lParam As Integer) As Integer
     ''' <summary>
     ''' Message IDs are offsets from WM_USER and are narrowed to Integer when passed to SendMessage.
     ''' </summary>
@@ -58,7 +63,7 @@ Friend Class SysAnimate32
         ' A numeric Id opens an AVI resource by ID from this module's instance. Any other value is
         ' sent as a null-terminated name or path.
         If IsNumeric(Id) Then
-            SendMessage(AnimateHwnd, ACM_OPEN, 0, CInt(Id))
+            SendMessageInt(AnimateHwnd, ACM_OPEN, 0, CInt(Id))
         Else
             SendMessageStr(AnimateHwnd, ACM_OPEN, 0, CStr(Id) & vbNullChar)
         End If
@@ -67,7 +72,7 @@ Friend Class SysAnimate32
     Public Sub pPlay()
         ' wParam -1 repeats without end. In lParam, the low word 0 is the first frame and the high
         ' word &HFFFF means play through the last frame.
-        SendMessage(AnimateHwnd, ACM_PLAY, -1, &HFFFF0000)
+        SendMessageInt(AnimateHwnd, ACM_PLAY, -1, &HFFFF0000)
     End Sub
 
     Public Sub pStop()
