@@ -10,6 +10,7 @@ Module WriteLog
     On Error GoTo Err_Open
     If (Len(g_LogHome) = 0) Then
       'Do Nothing since log file is unavailable
+      Return bRet
     Else
       ' A handle above zero means the log is already open, so it is reused rather than opened
       ' twice.
