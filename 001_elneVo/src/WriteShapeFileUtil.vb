@@ -129,6 +129,7 @@ Class WriteShapeFileUtil
     Do While Not pFBuffer Is Nothing
       ' The id is put in unquoted, giving a numeric comparison such as "<key> = 3".
       pQuery.WhereClause = fdistid & " = " & pFBuffer.Value(nDistID)
+      If Not pTCursor Is Nothing Then Marshal.ReleaseComObject(pTCursor)
       pTCursor = t.Search(pQuery, False)
       pRow = pTCursor.NextRow
       'add attributes to new shape file
