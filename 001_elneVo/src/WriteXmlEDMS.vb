@@ -14,6 +14,7 @@ Module WriteXmlEDMS
     Dim f As Short
     f = FreeFile()
     FileOpen(f, p, OpenMode.Output)
+    Try
 
     Dim t As String = VB6.Format(TimeOfDay, "c")
 
@@ -28,26 +29,26 @@ Module WriteXmlEDMS
     sFields = sFields & ",table_name"
     sFields = sFields & ",state_name"
 
-    sSQL = "select " & sFields & " from dxdata.edms_listing"
+    sSQL = "select " & sFields & " from dxdata.edms_listing order by state_code, edms_type"
     g_conDxData.Connect()
     dt = g_conDxData.ExecuteSql(sSQL)
 
     'Print the stuff that comes before the state element etc
     PrintLine(f, "<edms server=" & q & g_ServerName & q & " time=" & q & t & q & " rootname=" & q & "DxData Layers" & q & ">")
 
-
+    If dt.Rows.Count > 0 Then
     'Initialize the loop and write out the first state, category and layers (if they exist)
-    Dim currState As String = dt.Rows(0)("state_code").Value
-    Dim currType As String = dt.Rows(0)("edms_type").Value
+    Dim currState As String = dt.Rows(0)("state_code")
+    Dim currType As String = dt.Rows(0)("edms_type")
     Dim xyz As String
     Dim category As String
     Dim layer As String
     Dim w As String
 
-    w = GetAttributeString("state_code", currState) & " " & GetAttributeString("name", dt.Rows(0)("state_name").Value)
+    w = GetAttributeString("state_code", currState) & " " & GetAttributeString("name", dt.Rows(0)("state_name"))
 
-    xyz = GetAttributeString("type", dt.Rows(0)("edms_type").Value)
-    category = xyz & " " & GetAttributeString("name", dt.Rows(0)("edms_category").Value)
+    xyz = GetAttributeString("type", dt.Rows(0)("edms_type"))
+    category = xyz & " " & GetAttributeString("name", dt.Rows(0)("edms_category"))
 
     PrintLine(f, SPC(3), "<state " & w & ">")
     PrintLine(f, SPC(6), "<category " & category & ">")
@@ -60,8 +61,8 @@ Module WriteXmlEDMS
     Dim ed As String
     ' Starts again at row 0, so the first row is written as a layer without firing a change.
     For I = 0 To dt.Rows.Count - 1
-      st = dt.Rows(I)("state_code").Value
-      ty = dt.Rows(I)("edms_type").Value
+      st = dt.Rows(I)("state_code")
+      ty = dt.Rows(I)("edms_type")
       ' Case-insensitive, so "ca" and "CA" count as the same state. Rows must arrive grouped, or a
       ' repeated state opens a second element.
       If StrComp(currState, st, CompareMethod.Text) <> 0 Then
@@ -73,10 +74,10 @@ Module WriteXmlEDMS
         PrintLine(f, SPC(3), "</state>")
         PrintLine(f)
 
-        w = GetAttributeString("state_code", currState) & " " & GetAttributeString("name", dt.Rows(I)("state_name").Value)
+        w = GetAttributeString("state_code", currState) & " " & GetAttributeString("name", dt.Rows(I)("state_name"))
 
-        xyz = GetAttributeString("type", dt.Rows(I)("edms_type").Value)
-        category = xyz & " " & GetAttributeString("name", dt.Rows(I)("edms_category").Value)
+        xyz = GetAttributeString("type", dt.Rows(I)("edms_type"))
+        category = xyz & " " & GetAttributeString("name", dt.Rows(I)("edms_category"))
 
         PrintLine(f, SPC(3), "<state " & w & ">")
         PrintLine(f, SPC(6), "<category " & category & ">")
@@ -89,14 +90,14 @@ Module WriteXmlEDMS
         currType = ty
         PrintLine(f, SPC(6), "</category>")
         PrintLine(f)
-        xyz = GetAttributeString("type", dt.Rows(I)("edms_type").Value)
-        category = xyz & " " & GetAttributeString("name", dt.Rows(I)("edms_category").Value)
+        xyz = GetAttributeString("type", dt.Rows(I)("edms_type"))
+        category = xyz & " " & GetAttributeString("name", dt.Rows(I)("edms_category"))
         PrintLine(f, SPC(6), "<category " & category & ">")
       End If
 
       ' Owner "DXDATA" with table "ROADS" gives fclass="DXDATA.ROADS".
-      sch = dt.Rows(I)("Owner").Value & "." & dt.Rows(I)("table_name").Value
-      ed = GetAttributeString("id", dt.Rows(I)("edms_id").Value) & " " & GetAttributeString("name", dt.Rows(I)("edms_name").Value)
+      sch = dt.Rows(I)("Owner") & "." & dt.Rows(I)("table_name")
+      ed = GetAttributeString("id", dt.Rows(I)("edms_id")) & " " & GetAttributeString("name", dt.Rows(I)("edms_name"))
       layer = ed & " " & GetAttributeString("fclass", sch)
 
       PrintLine(f, SPC(9), "<layer " & layer & "> </layer>")
@@ -104,11 +105,14 @@ Module WriteXmlEDMS
     Next
     PrintLine(f, SPC(6), "</category>")
     PrintLine(f, SPC(3), "</state>")
+    End If
     PrintLine(f, "</edms>")
     PrintLine(f)
-    FileClose(f)
-    dt = Nothing
-    g_conDxData.Disconnect()
+    Finally
+      FileClose(f)
+      dt = Nothing
+      g_conDxData.Disconnect()
+    End Try
 
     Dim r As String = Nothing
     f = FreeFile()
@@ -125,6 +129,6 @@ Module WriteXmlEDMS
   End Function
 
   Private Function GetAttributeString(ByRef key As String, ByRef val As String) As String
-    GetAttributeString = key & "=" & q & val & q
+    GetAttributeString = key & "=" & q & System.Security.SecurityElement.Escape(val) & q
   End Function
 End Module
