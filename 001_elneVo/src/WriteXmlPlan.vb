@@ -61,14 +61,15 @@ Module WriteXmlPlan
         PrintLine(f, "<DxDist>")
         PrintLine(f, SPC(3), "<DxPlan time=" & dq & startTime & dq & ">")
         PrintLine(f, SPC(6), "<Properties>")
-        ' Values are inserted as they stand, without escaping, and a space comes before each
-        ' closing tag, so a reader has to trim element text.
+        ' Values are inserted as they stand, without escaping, except the plan name, description,
+        ' user details and comments, which are escaped. A space comes before each closing tag, so a
+        ' reader has to trim element text.
         PrintLine(f, SPC(9), "<PlanID>" & pPlanObject.PlanID & " </PlanID>")
-        PrintLine(f, SPC(9), "<PlanName>" & pPlanObject.PlanName & " </PlanName>")
+        PrintLine(f, SPC(9), "<PlanName>" & System.Security.SecurityElement.Escape(pPlanObject.PlanName) & " </PlanName>")
         PrintLine(f, SPC(9), "<PlanTable>" & pPlanObject.PlanTable & " </PlanTable>")
         PrintLine(f, SPC(9), "<PlanGeogTable>" & pPlanObject.PlanGeogTable & " </PlanGeogTable>")
         PrintLine(f, SPC(9), "<PlanStatsTable>" & pPlanObject.PlanStatsTable & " </PlanStatsTable>")
-        PrintLine(f, SPC(9), "<PlanDescription>" & pPlanObject.PlanDescription & " </PlanDescription>")
+        PrintLine(f, SPC(9), "<PlanDescription>" & System.Security.SecurityElement.Escape(pPlanObject.PlanDescription) & " </PlanDescription>")
         PrintLine(f, SPC(9), "<PlanSeries>" & pPlanObject.PlanSeries & " </PlanSeries>")
         PrintLine(f, SPC(9), "<PlanVersion>" & pPlanObject.PlanVersion & " </PlanVersion>")
         PrintLine(f, SPC(9), "<PlanGroupID>" & pPlanObject.PlanGroupID & " </PlanGroupID>")
@@ -94,12 +95,12 @@ Module WriteXmlPlan
         PrintLine(f, SPC(9), "<DateCreated>" & pPlanObject.DateCreated.ToString(New CultureInfo("en-US")) & " </DateCreated>")
         PrintLine(f, SPC(9), "<CreatedByName>" & pPlanObject.CreatedByName & " </CreatedByName>")
         PrintLine(f, SPC(9), "<CreatedByOrg>" & pPlanObject.CreatedByOrg & " </CreatedByOrg>")
-        PrintLine(f, SPC(9), "<UserName>" & pPlanObject.UserName & " </UserName>")
-        PrintLine(f, SPC(9), "<UserOrg>" & pPlanObject.UserOrg & " </UserOrg>")
-        PrintLine(f, SPC(9), "<UserAddress>" & pPlanObject.UserAddress & " </UserAddress>")
-        PrintLine(f, SPC(9), "<UserPhone>" & pPlanObject.UserPhone & " </UserPhone>")
-        PrintLine(f, SPC(9), "<UserEmail>" & pPlanObject.UserEmail & " </UserEmail>")
-        PrintLine(f, SPC(9), "<UserFax>" & pPlanObject.UserFax & " </UserFax>")
+        PrintLine(f, SPC(9), "<UserName>" & System.Security.SecurityElement.Escape(pPlanObject.UserName) & " </UserName>")
+        PrintLine(f, SPC(9), "<UserOrg>" & System.Security.SecurityElement.Escape(pPlanObject.UserOrg) & " </UserOrg>")
+        PrintLine(f, SPC(9), "<UserAddress>" & System.Security.SecurityElement.Escape(pPlanObject.UserAddress) & " </UserAddress>")
+        PrintLine(f, SPC(9), "<UserPhone>" & System.Security.SecurityElement.Escape(pPlanObject.UserPhone) & " </UserPhone>")
+        PrintLine(f, SPC(9), "<UserEmail>" & System.Security.SecurityElement.Escape(pPlanObject.UserEmail) & " </UserEmail>")
+        PrintLine(f, SPC(9), "<UserFax>" & System.Security.SecurityElement.Escape(pPlanObject.UserFax) & " </UserFax>")
         PrintLine(f, SPC(9), "<Analysis>" & pPlanObject.Analysis & " </Analysis>")
         ' An empty comment becomes a self-closing element. One line is written inline. Several
         ' lines separated by CR LF are each trimmed and written on their own line. A lone LF does
@@ -110,11 +111,11 @@ Module WriteXmlPlan
             Dim cLines, i
             cLines = Split(pPlanObject.Comments, vbCrLf)
             If UBound(cLines) = 0 Then
-                PrintLine(f, SPC(9), "<Comments>" & pPlanObject.Comments & "</Comments>")
+                PrintLine(f, SPC(9), "<Comments>" & System.Security.SecurityElement.Escape(pPlanObject.Comments) & "</Comments>")
             Else
                 PrintLine(f, SPC(9), "<Comments>")
                 For i = 0 To UBound(cLines)
-                    PrintLine(f, SPC(9), Trim(cLines(i)))
+                    PrintLine(f, SPC(9), System.Security.SecurityElement.Escape(Trim(cLines(i))))
                 Next
                 PrintLine(f, SPC(9), "</Comments>")
             End If
@@ -186,6 +187,7 @@ Module WriteXmlPlan
 ' The function returns False only through this path, because the return value is set to True only
 ' after everything above has succeeded.
 EH:
+        FileClose(f)
         MsgBox("Error in WritePlanXML. " & _
                 "Error number: " & Err.Number & _
                 " Description: " & Err.Description, _
@@ -356,7 +358,7 @@ CleanUp:
                     ' The match is on a substring anywhere in the upper-cased field name, so names
                     ' such as POP_PCT or GROUP_P are rounded too. For example, 12.3456 is written
                     ' as 12.35.
-                    If InStr(UCase(pRow.Fields.FIELD(i).Name), "_P") > 0 Then
+                    If InStr(UCase(pRow.Fields.FIELD(i).Name), "_P") > 0 AndAlso IsNumeric(sVal) Then
                         sVal = Math.Round(sVal, 2)
                     End If
                     PrintLine(f, SPC(18), "<val> " & sVal & " </val>")
@@ -374,6 +376,7 @@ CleanUp:
         Exit Sub
 
 EH:
+        If Not pCursor Is Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
         MsgBox("Error in WriteDistStatsGen. " & _
                "Error number: " & Err.Number & _
                " Description: " & Err.Description, _
