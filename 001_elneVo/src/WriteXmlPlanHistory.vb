@@ -63,6 +63,7 @@ Module WriteXmlPlanHistory
 					oDom.LoadXml(planObj.History)
 				Catch ex As Exception
 					MsgBox("Error: Unable to load history node from Plan Object", MsgBoxStyle.Information, "esriDistDBM - WriteXmlPlanHistory")
+					GoTo ExitFunction
 				End Try
 
 				oNodeList = oDom.ChildNodes
@@ -93,6 +94,7 @@ Module WriteXmlPlanHistory
 					oDom.Load(xmlPath)
 				Catch ex As Exception
 					MsgBox("Error: Unable to load xml file " + xmlPath, MsgBoxStyle.Information, "esriDistDBM - WriteXmlPlanHistory")
+					GoTo ExitFunction
 				End Try
 
 				' Only the first History element receives the entry.
