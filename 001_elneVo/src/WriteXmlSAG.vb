@@ -16,6 +16,7 @@ Module WriteXmlSAG
         Dim pFile As String = g_LogHome & "\" & "sag.xml"
         Dim FileNum As Short = FreeFile()
         FileOpen(FileNum, pFile, OpenMode.Output)
+        Try
         Dim strTime As String = VB6.Format(TimeOfDay, "c")
         Dim sSQL As String
 
@@ -37,6 +38,7 @@ Module WriteXmlSAG
 
         PrintLine(FileNum, "<dxsag server=" & q & g_ServerName & q & " time=" & q & strTime & q & ">")
 
+        If dt.Rows.Count > 0 Then
         'first year, state, sg
         Dim iyear As String = dt.Rows(0).Item("sg_year").Value
         Dim istate As String = dt.Rows(0).Item("sg_state").Value
@@ -151,11 +153,14 @@ Module WriteXmlSAG
         PrintLine(FileNum, SPC(9), "</" & "sg" & ">")
         PrintLine(FileNum, SPC(6), "</" & "state" & ">")
         PrintLine(FileNum, SPC(3), "</" & "year" & ">")
+        End If
         PrintLine(FileNum, "</dxsag>")
         PrintLine(FileNum)
+        Finally
         FileClose(FileNum)
         dt = Nothing
         g_conDxData.Disconnect()
+        End Try
 
         'Then finally, readback the file any string it into a single string
         FileNum = FreeFile()
@@ -170,7 +175,7 @@ Module WriteXmlSAG
     Private Function GetAttributeString(ByRef key As String, ByRef val As String) As String
         Dim str As String
         ' Example: key "id" and value "7" give id="7".
-        str = key & "=" & q & val & q
+        str = key & "=" & q & System.Security.SecurityElement.Escape(val) & q
         Return str
     End Function
 End Module
