@@ -38,6 +38,7 @@ Public Class dxExportGen
         dt = New DataTable
         Dim da As New OleDbDataAdapter(sSQL, Conn)
         da.Fill(dt)
+        Conn.Close()
         ' If no plan row matches, the name, key column and district count keep their initial
         ' values.
         If dt.Rows.Count <> 0 Then
@@ -136,6 +137,8 @@ ErrHandler:
         ' False.
         MsgBox("Error in WriteExportFile. Error number: " & Err.Number & " Description: " & Err.Description, _
                             vbInformation, "Export File")
+        If nFileUnit <> 0 Then FileClose(nFileUnit)
+        If Not Conn Is Nothing Then Conn.Close()
     End Function
 
 
