@@ -60,8 +60,6 @@ Public Class dxImportGen
 
         Dim plan_id As Integer
         plan_id = pPlanProps.PlanID
-        ' Existing assignments are cleared first. Every data line then becomes a new row.
-        DeleteRows(pImportWS, "DX_PLAN_" & plan_id, Nothing)
 
         Dim pFeatWS As IFeatureWorkspace
         Dim pTable As ITable
@@ -70,9 +68,6 @@ Public Class dxImportGen
 
         pFeatWS = pImportWS
         pTable = pFeatWS.OpenTable("DX_PLAN_" & plan_id)
-        ' This is a buffered insert cursor. The Flush after the loop writes any rows still held in
-        ' the buffer.
-        pCur = pTable.Insert(True)
 
         Dim nFileUnit As Integer
         nFileUnit = FreeFile()
@@ -103,6 +98,12 @@ Public Class dxImportGen
                             GoTo err_wrap_up
                         End If
                     End If
+                    ' Existing assignments are cleared once the district count is accepted. Every
+                    ' data line then becomes a new row.
+                    DeleteRows(pImportWS, "DX_PLAN_" & plan_id, Nothing)
+                    ' This is a buffered insert cursor. The Flush after the loop writes any rows still held in
+                    ' the buffer.
+                    pCur = pTable.Insert(True)
                 Case 1  'SG key field
                     sSGKeyFldFromFile = sBuf
                 Case Else
@@ -150,9 +151,13 @@ Public Class dxImportGen
         pCur.Flush()
         PopulateDxPlanTable = True
         FileClose(nFileUnit)
+        nFileUnit = 0
 
 ' Every path that jumps here releases the insert cursor's COM object, including the early exits.
 err_wrap_up:
+        If nFileUnit <> 0 Then
+            FileClose(nFileUnit)
+        End If
         If Not pCur Is Nothing Then
             Marshal.ReleaseComObject(pCur)
         End If
@@ -164,6 +169,12 @@ ErrHandler:
         PopulateDxPlanTable = False
         MsgBox("Error in PopulateDxPlanTable. Error number: " & Err.Number & " Description: " & Err.Description, _
                             vbInformation, "Populate Plan Table")
+        If nFileUnit <> 0 Then
+            FileClose(nFileUnit)
+        End If
+        If Not pCur Is Nothing Then
+            Marshal.ReleaseComObject(pCur)
+        End If
 
     End Function
     Private Function IsImportFileValid(ByVal sFileName As String) As Boolean
@@ -219,7 +230,7 @@ ErrHandler:
                     sSplit = Split(sBuf, m_Delimiter)
                     ' A UBound of 1 means exactly one delimiter. For example, "A,3" passes, while
                     ' "A" and "A,3,x" fail.
-                    If (UBound(sSplit) <> 1) Then
+                    If (UBound(sSplit) <> 1) OrElse Not IsNumeric(sSplit(1)) Then
                         MsgBox(strMsg, MsgBoxStyle.Information, strTitle)
                         bValid = False
                         Exit Do
@@ -296,13 +307,30 @@ ErrHandler:
         Exit Sub
 
 ErrHandler:
-        ' For this error number the method returns without a message, so the import goes on
-        ' without the old rows having been deleted.
-        If Err.Number = -2147220655 Then    'No writelocks were obtained.
-            Exit Sub
+        Dim lErrNum As Integer = Err.Number
+        Dim sErrDesc As String = Err.Description
+        AbortDeleteEdits(pWEdit, pRowCur)
+        ' For this error number no message is shown here. The error is passed on to the caller,
+        ' so the import does not go on.
+        If lErrNum = -2147220655 Then    'No writelocks were obtained.
+            Err.Raise(lErrNum, , sErrDesc)
         End If
-        MsgBox("Error in DeleteRows. Error number: " & Err.Number & " Description: " & Err.Description, _
+        MsgBox("Error in DeleteRows. Error number: " & lErrNum & " Description: " & sErrDesc, _
                             vbInformation, "Delete Rows")
+        Err.Raise(lErrNum, , sErrDesc)
+    End Sub
+
+    Private Sub AbortDeleteEdits(ByVal pWEdit As IWorkspaceEdit, ByVal pRowCur As ICursor)
+        On Error Resume Next
+        If Not pRowCur Is Nothing Then
+            Marshal.ReleaseComObject(pRowCur)
+        End If
+        If Not pWEdit Is Nothing Then
+            If pWEdit.IsBeingEdited Then
+                pWEdit.AbortEditOperation()
+                pWEdit.StopEditing(False)
+            End If
+        End If
     End Sub
 
 
