@@ -12,8 +12,7 @@ Friend Class frmPlanExport
     End Sub
 
     ''' <summary>
-    ''' The dialog result is not checked, so Cancel returns whatever FileName holds rather than an
-    ''' empty string.
+    ''' Cancel returns an empty string, which callers can treat as no file chosen.
     ''' </summary>
     Public Function GetPlanExportFile(ByRef plan_name As String) As String
         On Error GoTo getPlanExportFileError
@@ -26,7 +25,9 @@ Friend Class frmPlanExport
         Me.cmdDialogSave.Filter = "2000 Export (*.dxx)|*.dxx|Delimited Text (*.txt)|*.txt|dBase (*.dbf)|*.dbf|1990 Export (*.exp)|*.exp"
         Me.cmdDialogOpen.DefaultExt = "2000 Export (*.dxx)|*.dxx"
         Me.cmdDialogSave.DefaultExt = "2000 Export (*.dxx)|*.dxx"
-        Me.cmdDialogSave.ShowDialog()
+        If Me.cmdDialogSave.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+            Return ""
+        End If
 
         Me.cmdDialogOpen.FileName = Me.cmdDialogSave.FileName
         Return Me.cmdDialogOpen.FileName
@@ -73,9 +74,10 @@ getPlanExportFileError:
         Me.cmdDialogSave.Filter = "Delimited Text (*.txt)|*.txt"
         Me.cmdDialogOpen.DefaultExt = "Delimited Text (*.txt)|*.txt"
         Me.cmdDialogSave.DefaultExt = "Delimited Text (*.txt)|*.txt"
-        ' Cancel is not told apart here, and the open dialog's current FileName is returned either
-        ' way.
-        Me.cmdDialogOpen.ShowDialog()
+        ' Cancel yields an empty string, which callers can treat as no file chosen.
+        If Me.cmdDialogOpen.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+            Return ""
+        End If
         Me.cmdDialogSave.FileName = Me.cmdDialogOpen.FileName
 
         Return Me.cmdDialogOpen.FileName
