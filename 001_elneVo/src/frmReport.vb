@@ -22,6 +22,7 @@ Friend Class frmReport
     ''' Holds the table text built by PopulateReport, which is what cmdSave_Click writes.
     ''' </summary>
     Dim m_sRichText As String = Nothing
+	Dim m_bGenerating As Boolean = False
 	
 	
 	Private Sub cmdClose_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdClose.Click
@@ -90,7 +91,10 @@ cmdSave_Click_Error:
 	''' table rebuilt each time.
 	''' </summary>
 	Private Sub frmReport_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Activated
+		If m_bGenerating Then Exit Sub
+		m_bGenerating = True
 		GenerateReport()
+		m_bGenerating = False
 	End Sub
 	
 	Private Sub GenerateReport()
@@ -177,7 +181,7 @@ DebugsVBAError:
             For i = 0 To oDataCols.Count - 1
                 oDataCol = oDataCols.Item(i)
                 vVal = oDataRow(oDataCol.ColumnName)
-                ' A null cell adds nothing, not even padding.
+                ' A null cell adds blank padding so later values stay under their headers.
                 If Not IsDbNull(vVal) Then
                     ' Only values whose text holds a dot are rounded, so 12.3456 becomes 12.35 and
                     ' integers pass unchanged.
@@ -187,6 +191,8 @@ DebugsVBAError:
                     sTmp = GetFixedLenString(vVal)
 
                     m_sRichText = m_sRichText & sTmp & sSpace
+                Else
+                    m_sRichText = m_sRichText & GetFixedLenString("") & sSpace
                 End If
 
             Next
