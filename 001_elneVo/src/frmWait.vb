@@ -27,8 +27,8 @@ Friend Class frmWait
 	
 	Public Sub AniPlay()
 		' Play the Animation
-		fAni.pPlay()
 		Me.Show()
+		fAni.pPlay()
 		' DoEvents lets the window paint while the caller keeps the UI thread busy.
 		System.Windows.Forms.Application.DoEvents()
 	End Sub
