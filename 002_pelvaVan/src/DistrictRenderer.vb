@@ -358,10 +358,10 @@ Public Class DistrictRenderer
                 For iDistID = 0 To m_pPlan.Districts.DistrictCount - 1
                     icnt = icnt + 1
 
-                    ' While the group holds fewer classes than there are districts, each pass
-                    ' appends a new class. Once it holds enough, the class at the same index is
-                    ' reused and its symbol and label are replaced.
-                    If m_pLegendGroup.ClassCount < m_pPlan.Districts.DistrictCount Then
+                    ' When the group has no class at this district's index, a new class is
+                    ' appended. Otherwise the class at the same index is reused and its symbol
+                    ' and label are replaced.
+                    If m_pLegendGroup.ClassCount <= iDistID Then
                         pLegendClass = New LegendClassClass
                     Else
                         pLegendClass = m_pLegendGroup.Class(iDistID)
@@ -393,7 +393,7 @@ Public Class DistrictRenderer
                     iColorIndex = iColorIndex + 1
                     pLegendClass.Symbol = pFillSymbol
                     pLegendClass.Label = m_pPlan.Districts.District(iDistID).Name
-                    If m_pLegendGroup.ClassCount < m_pPlan.Districts.DistrictCount Then
+                    If m_pLegendGroup.ClassCount <= iDistID Then
                         m_pLegendGroup.AddClass(pLegendClass)
                     End If
 
@@ -476,10 +476,10 @@ Public Class DistrictRenderer
             Dim B As Integer
 
             'Find the node that is the district number
-            pList = pXML.SelectNodes("symbolcolors/color[@id='" & Dist_ID & "']")
+            pList = pXML.SelectNodes("*/color[@id='" & Dist_ID & "']")
             ' Retries with a space before the number, so ids stored as " 3" also match.
             If pList.Count = 0 Then
-                pList = pXML.SelectNodes("symbolcolors/color[@id=' " & Dist_ID & "']")
+                pList = pXML.SelectNodes("*/color[@id=' " & Dist_ID & "']")
             End If
             pNode = pList.Item(0)
             Dim pColor As IRgbColor
@@ -667,7 +667,7 @@ Public Class DistrictRenderer
             pSym = Nothing
 
         Catch ex As Exception
-
+            MsgBox("Error in Draw. Error number: " & Err.Number & " Description: " & Err.Description, MsgBoxStyle.Information, "Draw Renderer")
         End Try
     End Sub
 
