@@ -1186,6 +1186,7 @@ Imports System.Environment
             Write2Log("OpenDocument: m_pPlanProps.PlanWorkspacePath: " &
                            m_pPlanProps.PlanWorkspacePath)
             'Only tests GDB and ACCESS
+            m_sPGDBFile = ""
             bPlanOpen = IsPlanOpen(m_pPlanProps.PlanWorkspacePath)
             If bPlanOpen = True Then
                 MsgBox("The application has detected that a plan in the same plan workspace is already open" & vbCrLf & _
@@ -1212,6 +1213,7 @@ Imports System.Environment
             'Check we have a workspace 
             If m_pFeatureWS Is Nothing Then
                 MsgBox("Error Getting Plan Workspace. ", MsgBoxStyle.Critical, "Open Document Event")
+                m_bValidPlan = False
                 Exit Function
             End If
             PlanSetup()
@@ -1657,6 +1659,8 @@ errHandler:
                     pPgon = New Polygon
                     pFeat.Shape = pPgon
                     pFeat.Store()
+                    System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
+                    pFeatCursor = Nothing
 
                 Next i
             End If
@@ -1675,6 +1679,8 @@ errHandler:
                     pFeat = pFeatCursor.NextFeature
                     pFeat.Shape = pDist.Shape
                     pFeat.Store()
+                    System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
+                    pFeatCursor = Nothing
                 Next i
 
             End If
@@ -1692,6 +1698,10 @@ errHandler:
 
         Catch ex As Exception
             MsgBox("Error in SetCurrentDistricts. " & "Error number: " & CStr(Err.Number) & " Description: " & Err.Description, MsgBoxStyle.Information, "Set Current Districts")
+            If Not pFeatCursor Is Nothing Then
+                System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCursor)
+                pFeatCursor = Nothing
+            End If
         End Try
 
     End Sub
