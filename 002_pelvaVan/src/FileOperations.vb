@@ -71,8 +71,8 @@ ErrHandler:
     End Sub
 
     ''' <summary>
-    ''' SaveEdits and WriteMXL both use this. An error only clears the references, so the caller
-    ''' gets no message and no result.
+    ''' SaveEdits and WriteMXL both use this. An error shows a message to the user; a failed save
+    ''' has already shown its own.
     ''' </summary>
     Private Sub WriteXML(ByRef pDxExtension As IDxExtension)
         On Error GoTo ErrHandler
@@ -89,6 +89,8 @@ ErrHandler:
 
         Exit Sub
 ErrHandler:
+        MsgBox("Error in WriteXML. " & _
+            "Error number: " & Err.Number & " Description: " & Err.Description, MsgBoxStyle.Information, "Write XML")
 
         pPlanWorkspace = Nothing
         pPlan = Nothing
