@@ -48,13 +48,15 @@ Public Class RegistryObject
         Dim rtn As Object
        
         ' Open the sub-key
-        oSubKey = hKey.OpenSubKey(SubKey, True)
+        oSubKey = hKey.OpenSubKey(SubKey, False)
         ' Get the value. This errors if the key does not exist.
         ReturnedValueType = oSubKey.GetValueKind(ValueName)
         rtn = oSubKey.GetValue(ValueName)
+        oSubKey.Close()
         Return rtn
 
 RegReadErr:
+        If oSubKey IsNot Nothing Then oSubKey.Close()
         'The key does not exist
         If IsNothing(defaultValue) Then
             Return Nothing
@@ -74,11 +76,13 @@ RegReadErr:
         oSubKey = hKey.OpenSubKey(SubKey, True)
 
         oSubKey.SetValue(ValueName, Value, ValueType)
+        oSubKey.Close()
 
         Return RegReturnCodes.ERROR_SUCCESS
 
 RegWriteErr:
         SetLastError(False)
+        If oSubKey IsNot Nothing Then oSubKey.Close()
         ' Any nonzero result means failure. Read LastRegError for the message.
         Return Err.Number
     End Function
