@@ -21,14 +21,13 @@ Public Function GetPath(ByVal sFullName As String) As String
   iLen = Len(sFullName)
 
   Dim iCurChar As Integer
-  ' The scan starts five characters from the end, so a backslash among the last four characters is
-  ' never found.
-  iCurChar = 4
+  ' The scan starts at the last character and moves toward the start.
+  iCurChar = 0
 
   Dim sChar As String
   sChar = Mid(sFullName, iLen - iCurChar, 1)
 
-  ' If there is no backslash, or the name is shorter than five characters, Mid gets a start below
+  ' If there is no backslash, Mid gets a start below
   ' 1 and raises; the handler shows a message and the result is Nothing.
   Do Until sChar = "\"
     iCurChar = iCurChar + 1
@@ -100,6 +99,12 @@ Public Sub CreateNewTable(ByVal sName As String, ByRef pFeatWorkspace As ESRI.Ar
   Exit Sub
 ErrorHandler:
   MsgBox("Error in CreateNewTable. Error number: " & Err.Number & " Description: " & Err.Description, vbInformation, "Create New Table")
+  If Not pWorkspaceEdit Is Nothing Then
+    If pWorkspaceEdit.IsBeingEdited() Then
+      If CType(pWorkspaceEdit, ESRI.ArcGIS.Geodatabase.IWorkspaceEdit2).IsInEditOperation Then pWorkspaceEdit.AbortEditOperation()
+      pWorkspaceEdit.StopEditing(False)
+    End If
+  End If
 End Sub
 
 ''' <summary>
@@ -168,8 +173,17 @@ Public Sub SetDistricts(ByRef pPlan As esriDistGenPlan.IPlan, ByRef pPlanGeog As
           pDistrict.Name = sPrefix & i
         End If
       Else
-        pDistrict.Name = pFeat.Value(pFeat.Fields.FindField("DIST_NAME"))
+        Dim iNameFld As Integer = pFeat.Fields.FindField("DIST_NAME")
+        If Not IsDBNull(pFeat.Value(iNameFld)) Then
+          pDistrict.Name = pFeat.Value(iNameFld)
+        ElseIf i = 0 Then
+          pDistrict.Name = "Unassigned"
+        Else
+          pDistrict.Name = sPrefix & i
+        End If
       End If
+      System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pCursor)
+      pCursor = Nothing
       pPlan.Districts.AddDistrict(pDistrict)
     Next
   Else
@@ -466,9 +480,10 @@ End Sub
 ''' </summary>
 Public Function RegRead(ByVal hKey As Microsoft.Win32.RegistryKey, ByVal SubKey As String, ByVal ValueName As String, Optional ByVal defaultValue As Object = Nothing, Optional ByRef ReturnedValueType As Object = Nothing) As Object
   Try
-    Dim VBRKey As Microsoft.Win32.RegistryKey = hKey.OpenSubKey(SubKey)
-    ReturnedValueType = VBRKey.GetValueKind(ValueName)
-    Return VBRKey.GetValue(ValueName)
+    Using VBRKey As Microsoft.Win32.RegistryKey = hKey.OpenSubKey(SubKey)
+      ReturnedValueType = VBRKey.GetValueKind(ValueName)
+      Return VBRKey.GetValue(ValueName)
+    End Using
   Catch
     If IsNothing(defaultValue) Then
       Return Nothing
