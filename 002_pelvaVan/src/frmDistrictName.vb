@@ -78,7 +78,6 @@ Friend Class frmDistrictName
                 MsgBox("Invalid district name.", MsgBoxStyle.Information, "Change District Name")
             Else
 
-                m_bOk = True
                 ' ColDistNames must be set before Enter is pressed, because this loop reads its
                 ' Count.
                 For i = 0 To m_colDistNames.Count - 1
@@ -93,6 +92,7 @@ Friend Class frmDistrictName
                     MsgBox(txtNewName.Text & " has been used for another district name. Enter a different " & "name.", MsgBoxStyle.Information, "Change District Name")
                 Else
                     m_sDistrictName = txtNewName.Text
+                    m_bOk = True
                     Me.Hide()
                 End If
 
