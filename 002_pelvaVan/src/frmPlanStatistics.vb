@@ -76,6 +76,7 @@ Public Class frmPlanStatistics
                 daoMgr.OpenDB()
 
                 Dim rs As DAO.Recordset
+                Try
                 If tab_id = 0 Then
                     rs = daoMgr.GetRecordSetByQDef("DX_STATS_CURR_" & plan_id)
                     If Not rs Is Nothing Then Call PopulateListView(rs, Me.lvCurrentStat, cur_dist_id)
@@ -87,15 +88,15 @@ Public Class frmPlanStatistics
                     If Not rs Is Nothing Then
                         Call PopulateListView(rs, Me.lvCurrentStat, cur_dist_id)
                         rs.Close()
+                        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(rs)
                     End If
-                    System.Runtime.InteropServices.Marshal.FinalReleaseComObject(rs)
 
                     rs = daoMgr.GetRecordSetByQDef("DX_STATS_PROP_" & plan_id)
                     If Not rs Is Nothing Then
                         Call PopulateListView(rs, Me.lvProposedStat, cur_dist_id, colAssignIDs)
                         rs.Close()
+                        System.Runtime.InteropServices.Marshal.FinalReleaseComObject(rs)
                     End If
-                    System.Runtime.InteropServices.Marshal.FinalReleaseComObject(rs)
 
                     rs = daoMgr.GetRecordSetByQDef("DX_STATS_ASGN_" & plan_id)
                     If Not rs Is Nothing Then
@@ -116,6 +117,11 @@ Public Class frmPlanStatistics
                 End If
 
                 daoMgr.CloseDB()
+                Catch
+                    If Not rs Is Nothing Then rs.Close()
+                    daoMgr.CloseDB()
+                    Throw
+                End Try
 
                 t1 = System.Environment.TickCount
             End Using
@@ -169,6 +175,7 @@ CleanUp:
                 If UCase(pITbl.Name) = m_pPlanProps.PlanTable Then
                     Exit For
                 End If
+                pITbl = Nothing
             Next
 
             If Not pITbl Is Nothing Then
@@ -324,12 +331,12 @@ CleanUp:
 
                 For i = 1 To rsTemp.Fields.Count - 1    'skip over id field; start at 1 instead of 0
                     fc = rsTemp.Fields(i)
-                    Select Case fc.Name
-                        Case "System.Data.OracleClient.OracleType.Blob"
+                    Select Case fc.Type
+                        Case DAO.DataTypeEnum.dbLongBinary
                             lv.Items(rc).SubItems.Add("[LongBinary]")
-                        Case "System.Data.OracleClient.OracleType.CLOB", "System.Data.OracleClient.OracleType.NCLOB"
+                        Case DAO.DataTypeEnum.dbMemo
                             lv.Items(rc).SubItems.Add("[Memo]")
-                        Case "System.String"
+                        Case DAO.DataTypeEnum.dbText
                             lv.Columns(i).TextAlign = System.Windows.Forms.HorizontalAlignment.Left
                             lv.Items(rc).SubItems.Add(rsTemp.Fields(i).Value.ToString)
                         Case Else
@@ -337,7 +344,7 @@ CleanUp:
                                 lv.Columns(i).TextAlign = System.Windows.Forms.HorizontalAlignment.Left
                                 lv.Items(rc).SubItems.Add(GetDistName(CInt(rsTemp.Fields(i).Value.ToString)))
                             Else
-                                lv.Items(rc).SubItems.Add(rsTemp.Fields(i).Value)
+                                lv.Items(rc).SubItems.Add(rsTemp.Fields(i).Value.ToString)
                             End If
                     End Select
 
