@@ -329,6 +329,8 @@ L0:
 
 L0:
     MsgBox("Error in UpdateDistNameInPlanGeog. Error number: " & Err.Number & " Description: " & Err.Description, MsgBoxStyle.Information, "Update District Name")
+    If Not pFCursor Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFCursor)
+    pFCursor = Nothing
 
   End Sub
 
@@ -370,6 +372,8 @@ L0:
     pQF = New QueryFilter
     pQF.WhereClause = "PROP_ID = " & nDistID
     pQF.SubFields = "*"
+    If Not pCursor Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pCursor)
+    pCursor = Nothing
     pCursor = pTable.Update(pQF, False)
     pRow = pCursor.NextRow
     Do Until pRow Is Nothing
