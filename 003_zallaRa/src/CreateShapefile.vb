@@ -93,7 +93,7 @@ Public Class CreateShapefile
                 If (pStatus.State = esriExtensionState.esriESEnabled) Then
                     ipEdit = m_pDxExtension
                     If (m_pDxExtension.IsValid()) Then
-                        If (ipEdit.EditState() = pelvaVan.esriDxEditState.esriDxEditNotEditing) Then
+                        If (ipEdit.EditState() = pelvaVan.esriDxEditState.esriDxStateNotEditing) Then
                             bEnable = True
                         End If
                     End If
@@ -254,11 +254,11 @@ Public Class CreateShapefile
                 End If
             End If
         End If
+' Reached after the normal path and after both rejected cases; this block resets the cursor and
+' releases references.
+Exit_Sub:
         ' GL #5678: Cursor should be set to default when the process is finished.
         m_pMouseCursor.SetCursor(0)
-' Reached after the normal path and after both rejected cases; this block only releases
-' references.
-Exit_Sub:
         pGxDialog = Nothing
         m_pPlanProp = Nothing
         CreateShapefileUtil = Nothing
