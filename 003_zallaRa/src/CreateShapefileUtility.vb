@@ -106,7 +106,7 @@ Friend Class CreateShapefileUtility
                         Dim strName As String
                         Dim newName As String
                         strName = Left(pPlanStatsFields.Field(i).Name, 10)
-                        bolCheck = FieldNameExists(strName, pPlanStatsFields)
+                        bolCheck = FieldNameExists(strName, pPlanStatsFields) Or pShapefile.FindField(strName) >= 0
                         If bolCheck Then
                             newName = Left(pPlanStatsFields.Field(i).Name, 9)
                             newName = newName + "1"
@@ -141,6 +141,7 @@ Friend Class CreateShapefileUtility
         While Not pFeatBuf Is Nothing
             ' The ID is inserted without quotes, so the match works for numeric keys.
             pQueryFilt.WhereClause = strIDField & " = " & pFeatBuf.Value(lIDFieldIndex)
+            If Not pAttCur Is Nothing Then Marshal.FinalReleaseComObject(pAttCur)
             pAttCur = pSourceTable.Search(pQueryFilt, False)
             pFeat = pAttCur.NextRow
             ' Features with no matching statistics row keep empty values in the new fields.
