@@ -22,6 +22,7 @@ Public Class DistZoomUnassign
     Implements ICommand
 
     Private m_pBitmap As Bitmap
+    Private m_hBitmap As IntPtr = IntPtr.Zero
     Private m_pApp As IApplication
     Private m_pDxExtension As IDxExtension
 
@@ -48,7 +49,10 @@ Public Class DistZoomUnassign
 #Region "ICommand Implementations"
     ReadOnly Property ICommand_Bitmap() As Integer Implements ICommand.Bitmap
         Get
-            ICommand_Bitmap = m_pBitmap.GetHbitmap.ToInt32
+            If m_hBitmap = IntPtr.Zero Then
+                m_hBitmap = m_pBitmap.GetHbitmap
+            End If
+            ICommand_Bitmap = m_hBitmap.ToInt32
 
         End Get
     End Property
