@@ -79,6 +79,9 @@ Public Class DistrictComboBox
             Dim bHaveState As Boolean = False
             ' The label is greyed first so it stays disabled on every early exit below.
             m_ctrlDistrict.lblCaption.Enabled = False
+            If m_pDxExtension Is Nothing Then
+                Exit Property
+            End If
 
             m_pPlan = m_pDxExtension.Plan
             m_pPlanProps = m_pPlan
