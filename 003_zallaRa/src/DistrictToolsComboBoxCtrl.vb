@@ -106,7 +106,8 @@ Public Class DistrictToolsComboBoxCtrl
         Dim pFeat As IRow
         Dim pDxAdmin As DxAdmin_ado
 
-        If m_bEnableComboBox = True Then
+        Try
+        If m_bEnableComboBox = True And Not m_pPlan Is Nothing Then
             pPlanProps = m_pPlan
             pDxAdmin = New DxAdmin_ado
             pDxAdmin.DXWSPath = pPlanProps.PlanWorkspacePath
@@ -141,6 +142,8 @@ Public Class DistrictToolsComboBoxCtrl
 
                 ' Rows proposed for the district, matched on PROP_ID, get the same name in
                 ' PROP_NAME.
+                System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFCursor)
+                pFCursor = Nothing
                 pQFilter = New QueryFilterClass
                 pQFilter.WhereClause = "PROP_ID = " & m_pPlan.CurrentDistrictNumber
                 pQFilter.SubFields = "*"
@@ -161,9 +164,11 @@ Public Class DistrictToolsComboBoxCtrl
 
         Invalidate(True)
 
+        Finally
         If Not pFCursor Is Nothing Then
             System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFCursor)
         End If
+        End Try
         pPlanProps = Nothing
         pFWorkspace = Nothing
         pDistTable = Nothing
