@@ -187,6 +187,10 @@ Public Class ExplodeSelection
             ' Any failure shows only this generic message. Features after the failing one are
             ' neither exploded nor saved.
             MsgBox("ExplodeSelection Error")
+        Finally
+            m_pGeog = Nothing
+            If Not pCursor Is Nothing Then Runtime.InteropServices.Marshal.FinalReleaseComObject(pCursor)
+            pCursor = Nothing
         End Try
     End Sub
 
