@@ -67,9 +67,9 @@ Public Class ExplodeTract
             Dim pDxEdit As IDxEdit
 
             ICommand_Enabled = False
-            pPlanProperties = m_pDxExtension.Plan
             pDxEdit = m_pDxExtension
             If Not m_pDxExtension Is Nothing Then
+                pPlanProperties = m_pDxExtension.Plan
                 If m_pDxExtension.IsValid Then
                     If pDxEdit.EditState = esriDxEditState.esriDxStartEditing Then
                         If pPlanProperties.MaxLevel < esriGeographyLevel.esriTractLevel Then
