@@ -25,6 +25,7 @@ Public Class LockPlanGeography
     Private m_pMxDoc As IMxDocument
     Private m_pDxExtension As IDxExtension
     Private m_pBitmap As Bitmap
+    Private m_hBitmap As IntPtr = IntPtr.Zero
     Private m_pCursor As Cursor
     Private m_pMouseCursor As IMouseCursor
 
@@ -57,7 +58,8 @@ Public Class LockPlanGeography
     Private ReadOnly Property ICommand_Bitmap() As Integer Implements ESRI.ArcGIS.SystemUI.ICommand.Bitmap
         Get
             ' The framework takes the icon as a GDI bitmap handle packed into an Integer.
-            Return m_pBitmap.GetHbitmap.ToInt32
+            If m_hBitmap = IntPtr.Zero Then m_hBitmap = m_pBitmap.GetHbitmap
+            Return m_hBitmap.ToInt32
         End Get
     End Property
     Private ReadOnly Property ICommand_Caption() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Caption
@@ -222,7 +224,7 @@ Public Class LockPlanGeography
             oPlanLockIdx = pDistFeature.Fields.FindField(pPlanProp.PlanTable & ".LOCK_STATUS")
             If Not pDistFeature Is Nothing Then
                 oPlanGeogKey = pDistFeature.Value(oSGKeyFldIdx)
-                oPlanPlanLock = pDistFeature.Value(oPlanLockIdx)
+                oPlanPlanLock = Convert.ToString(pDistFeature.Value(oPlanLockIdx))
             End If
             ' Any value other than exactly "UNLOCKED" counts as locked, so the click sets it to
             ' "UNLOCKED".
