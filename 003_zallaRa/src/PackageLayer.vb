@@ -31,11 +31,11 @@ Public Class PackageLayer
     ''' </summary>
     Public Function g() As String
         Dim sPackage As String = ""
+        Dim pProgDialog As IProgressDialog2 = Nothing
         Try
             Dim pNewFC As IFeatureClass
             Dim pStepPro As IStepProgressor
             Dim pProgDialogFact As IProgressDialogFactory
-            Dim pProgDialog As IProgressDialog2
             Dim pTrackCan As ITrackCancel
 
             pProgDialogFact = New ProgressDialogFactory
@@ -89,6 +89,9 @@ Public Class PackageLayer
             pProgDialog.HideDialog()
 
         Catch ex As Exception
+            If pProgDialog IsNot Nothing Then
+                pProgDialog.HideDialog()
+            End If
             MessageBox.Show("Error creating Layer Package!")
         End Try
 
