@@ -19,6 +19,7 @@ Public Class Redo
     Private m_pDxExtension As IDxExtension
     Private m_pDxEdit As IDxEdit
     Private m_pBitmap As System.Drawing.Bitmap
+    Private m_hBitmap As IntPtr
 
     ''' <summary>
     ''' Registers the command under the MxCommands category so the application can list it among its
@@ -55,7 +56,8 @@ Public Class Redo
 
     Private ReadOnly Property ICommand_Bitmap() As Integer Implements ESRI.ArcGIS.SystemUI.ICommand.Bitmap
         Get
-            Return m_pBitmap.GetHbitmap.ToInt32
+            If m_hBitmap = IntPtr.Zero Then m_hBitmap = m_pBitmap.GetHbitmap
+            Return m_hBitmap.ToInt32
 
         End Get
     End Property
@@ -84,7 +86,7 @@ Public Class Redo
 
             ' All three conditions are needed: a valid plan, an active edit session with undo and
             ' redo turned on, and a pending redo step. And evaluates both of its operands.
-            If m_pDxExtension.IsValid Then
+            If m_pDxExtension IsNot Nothing AndAlso m_pDxExtension.IsValid Then
                 If m_pDxEdit.EditState = esriDxEditState.esriDxEditStateEditing And m_pDxEdit.EnableUndoRedo Then
                     If m_pDxEdit.HasRedo Then
                         bState = True
