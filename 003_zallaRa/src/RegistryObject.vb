@@ -55,12 +55,12 @@ Public Class RegistryObject
     ''' </summary>
     Public Function RegRead(ByVal hKey As RegistryKey, ByVal SubKey As String, ByVal ValueName As String, Optional ByVal defaultValue As Object = Nothing, Optional ByRef ReturnedValueType As Object = Nothing) As Object
         Try
-            Dim subkey1 As RegistryKey
-            subkey1 = hKey.OpenSubKey(SubKey, False)
+            Using subkey1 As RegistryKey = hKey.OpenSubKey(SubKey, False)
 
-            ReturnedValueType = subkey1.GetValueKind(ValueName)
+                ReturnedValueType = subkey1.GetValueKind(ValueName)
 
-            RegRead = subkey1.GetValue(ValueName)
+                RegRead = subkey1.GetValue(ValueName)
+            End Using
 
         Catch ex As Exception
             If IsNothing(defaultValue) Then
@@ -80,9 +80,9 @@ Public Class RegistryObject
     ''' </summary>
     Public Function RegWrite(ByVal hKey As RegistryKey, ByVal SubKey As String, Optional ByVal ValueName As Object = Nothing, Optional ByVal Value As Object = Nothing, Optional ByVal ValueType As RegistryValueKind = RegistryValueKind.String) As RegReturnCodes
         Try
-            Dim subkey1 As RegistryKey
-            subkey1 = hKey.OpenSubKey(SubKey, True)
-            subkey1.SetValue(ValueName, Value, ValueType)
+            Using subkey1 As RegistryKey = hKey.OpenSubKey(SubKey, True)
+                subkey1.SetValue(ValueName, Value, ValueType)
+            End Using
             Return RegReturnCodes.ERROR_SUCCESS
 
         Catch ex As Exception
@@ -101,9 +101,9 @@ Public Class RegistryObject
             If IsNothing(ValueName) Then
                 hKey.DeleteSubKey(SubKey)
             Else
-                Dim subkey1 As RegistryKey
-                subkey1 = hKey.OpenSubKey(SubKey, True)
-                subkey1.DeleteValue(ValueName)
+                Using subkey1 As RegistryKey = hKey.OpenSubKey(SubKey, True)
+                    subkey1.DeleteValue(ValueName)
+                End Using
             End If
             RegDelete = RegReturnCodes.ERROR_SUCCESS
 
