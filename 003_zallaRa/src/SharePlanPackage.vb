@@ -152,7 +152,7 @@ Public Class SharePlanPackage
         Dim packageTool As PackageLayer = New PackageLayer(m_pApp, m_pDxExtension)
         Dim PathtoPackageLayer As String = packageTool.g()
 
-        If PathtoPackageLayer IsNot "" Then
+        If Not String.IsNullOrEmpty(PathtoPackageLayer) Then
             Dim myToken As String = ""
             Dim myUrl As String = ""
             Dim mySignInUser As String = ""
@@ -163,9 +163,10 @@ Public Class SharePlanPackage
             myToken = arcgisOnlineInfo.Token
             mySignInUser = arcgisOnlineInfo.Username()
 
-            Dim myPublishForm As New frmPublishDetails(myToken, mySignInUser, PathtoPackageLayer, myUrl, myDataType, myFileTypes)
-            ' The form is modal, so the click does not return until the publish form closes.
-            myPublishForm.ShowDialog()
+            Using myPublishForm As New frmPublishDetails(myToken, mySignInUser, PathtoPackageLayer, myUrl, myDataType, myFileTypes)
+                ' The form is modal, so the click does not return until the publish form closes.
+                myPublishForm.ShowDialog()
+            End Using
         End If
     End Sub
 
