@@ -212,6 +212,7 @@ Public Class SymbologyPlan
         End If
 
         frmPlanSymb.Close()
+        frmPlanSymb.Dispose()
         frmPlanSymb = Nothing
 
     End Sub
