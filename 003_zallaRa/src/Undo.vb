@@ -21,6 +21,7 @@ Public Class Undo
     Private m_pDxExtension As IDxExtension
     Private m_pDxEdit As IDxEdit
     Private m_pBitmap As Bitmap
+    Private m_hBitmap As IntPtr = IntPtr.Zero
 
     ''' <summary>
     ''' Registers the class in the ArcMap commands category at COM registration, so it can be added
@@ -60,7 +61,10 @@ Public Class Undo
 
     Private ReadOnly Property ICommand_Bitmap() As Integer Implements ICommand.Bitmap
         Get
-            ICommand_Bitmap = m_pBitmap.GetHbitmap.ToInt32
+            If m_hBitmap = IntPtr.Zero Then
+                m_hBitmap = m_pBitmap.GetHbitmap
+            End If
+            ICommand_Bitmap = m_hBitmap.ToInt32
         End Get
     End Property
 
