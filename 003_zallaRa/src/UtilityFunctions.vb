@@ -396,6 +396,7 @@ StandardExit:
     Dim pCursor As IFeatureCursor
     Dim pFeature As IFeature
     pCursor = pFeatureClass.Search(Nothing, False)
+    Try
     pFeature = pCursor.NextFeature()
     Dim pFC As IFeatureClass
     pFC = pLayer.FeatureClass
@@ -453,12 +454,14 @@ StandardExit:
       End If
 
     End If
+    Finally
     ' The cursor is released now instead of waiting for garbage collection, since a live
     ' ArcObjects cursor holds data-source resources.
     If pCursor IsNot Nothing Then
       System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pCursor)
     End If
     pCursor = Nothing
+    End Try
   End Sub
   Private Function GetColorFromXML(ByRef pXML As XmlDocument, ByVal Dist_ID As Integer) As IRgbColor   'The values in this XML file are stored by district id
     Try
