@@ -16,6 +16,7 @@ Public Class ZoomToPlan
     Private m_pMxDoc As IMxDocument
     Private m_pDxExtension As pelvaVan.IDxExtension
     Private m_pBitmap As System.Drawing.Bitmap
+    Private m_hBitmap As IntPtr = IntPtr.Zero
 
     Private Sub Class_Initialize_Renamed()
         m_pBitmap = My.Resources.bmp114
@@ -41,7 +42,8 @@ Public Class ZoomToPlan
 
     Private ReadOnly Property ICommand_Bitmap() As Integer Implements ESRI.ArcGIS.SystemUI.ICommand.Bitmap
         Get
-            ICommand_Bitmap = m_pBitmap.GetHbitmap.ToInt32()
+            If m_hBitmap = IntPtr.Zero Then m_hBitmap = m_pBitmap.GetHbitmap()
+            ICommand_Bitmap = m_hBitmap.ToInt32()
         End Get
     End Property
 
