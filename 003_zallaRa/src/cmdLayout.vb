@@ -25,6 +25,7 @@ Public Class cmdLayout
 
 #Region "Global Variables"
     Private m_pBitmap As System.Drawing.Bitmap
+    Private m_hBitmap As IntPtr
     Private m_pApp As ESRI.ArcGIS.Framework.IApplication
     Private m_pMxDoc As IMxDocument
     Private m_pDxExtension As IDxExtension
@@ -75,7 +76,10 @@ Public Class cmdLayout
 #Region "ICommand Implementations"
     Private ReadOnly Property ICommand_Bitmap() As Integer Implements ESRI.ArcGIS.SystemUI.ICommand.Bitmap
         Get
-            Return m_pBitmap.GetHbitmap.ToInt32
+            If m_hBitmap = IntPtr.Zero Then
+                m_hBitmap = m_pBitmap.GetHbitmap
+            End If
+            Return m_hBitmap.ToInt32
         End Get
     End Property
     Private ReadOnly Property ICommand_Caption() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Caption
@@ -336,6 +340,8 @@ Public Class cmdLayout
                 pTabFrame = New ESRI.ArcGIS.EditorExt.TableFrameClass
                 pTabFrame.Table = pTab
                 pTableElement = CType(pTabFrame, IElement)
+                pTabFrame.StartCol = 1
+                pTabFrame.StartRow = 0
 
                 With CType(pTabFrame.TableView, ESRI.ArcGIS.GeoDatabaseUI.ITableView2)
                     Dim rect As tagRECT
