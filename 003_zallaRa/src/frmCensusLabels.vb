@@ -90,6 +90,8 @@ Friend Class frmCensusLabels
 		' the list.
 		If cboLayers.Visible = True Then
 			SetLabelLayer()
+			lstSelected.Items.Clear()
+			ListFields()
 		End If
 		
 	End Sub
@@ -123,6 +125,7 @@ Friend Class frmCensusLabels
 	Private Sub cmdDown_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDown.Click
 		Dim lIndex As Integer
 		Dim sTemp As String
+		If lstSelected.SelectedIndex < 0 Then Exit Sub
 		
 		lIndex = lstSelected.SelectedIndex
 		
@@ -188,6 +191,7 @@ Friend Class frmCensusLabels
 	Private Sub cmdUp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdUp.Click
 		Dim lIndex As Integer
 		Dim sTemp As String
+		If lstSelected.SelectedIndex < 0 Then Exit Sub
 		
 		lIndex = lstSelected.SelectedIndex
 		
@@ -232,10 +236,10 @@ Friend Class frmCensusLabels
 		
 		'Update list boxes based on current values
 		If Not (m_pCompLayer Is Nothing) Then
-			' The saved lists are restored only when both hold items; otherwise the field list is
+			' The saved lists are restored when either holds items; otherwise the field list is
 			' read again from the layer. AvailableFields and SelectedFields must be assigned
 			' before the form loads, because their Count is read here.
-			If (m_colAvailableFields.Count > 0) And (m_colSelectedFields.Count > 0) Then
+			If (m_colAvailableFields.Count > 0) Or (m_colSelectedFields.Count > 0) Then
 				AddAvailableFields()
 				AddSelectedFields()
 			Else
@@ -307,9 +311,9 @@ Friend Class frmCensusLabels
 			
 		Next lIndex
 		
-		If m_pCompLayer Is Nothing Then
+		If m_pCompLayer Is Nothing AndAlso pMap.LayerCount > 0 AndAlso TypeOf pMap.Layer(0) Is ICompositeLayer Then
 			' If no group layer matches the combo text, the first layer in the map is used
-			' instead. m_pCompLayer is not cleared first, so a layer matched on an earlier call is
+			' instead when it is a composite layer. m_pCompLayer is not cleared first, so a layer matched on an earlier call is
 			' kept when nothing matches now.
 			m_pCompLayer = pMap.Layer(0)
 		End If
