@@ -29,6 +29,7 @@ Friend Class frmComments
 	
 	
 	Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
+		m_bCancelled = False
 		
 		
 		
