@@ -101,7 +101,7 @@ Friend Class frmPlanComparison
         For iPos = 0 To iCount - 1
             sVersion = m_colCandidates(iPos)
             ' Each candidate is "ID:name", e.g. "12:Plan A" lists "Plan A" and gives plan ID 12.
-            Dim arrVersion() As String = Split(sVersion, ":")
+            Dim arrVersion() As String = Split(sVersion, ":", 2)
             lstCandidates.Items.Add(arrVersion(1))
         Next
     End Sub
@@ -120,20 +120,25 @@ Friend Class frmPlanComparison
         ' Each plan has its own feature class, e.g. plan 12 opens "DXDATA.DXGEOG_12".
         m_pFC = m_pWorkspace.OpenFeatureClass("DXDATA.DXGEOG_" & m_iComparePlanID)
         pFeatCur = m_pFC.Search(Nothing, False)
-        pFeat = pFeatCur.NextFeature
-
-        ' Clearing first keeps districts from a previously picked plan out of the list.
-        cboToDistrict.Items.Clear()
-        Do While Not pFeat Is Nothing
-            cboToDistrict.Items.Add(pFeat.Value(pFeat.Fields.FindField("DIST_NAME")))
+        Try
             pFeat = pFeatCur.NextFeature
-        Loop
-        cboToDistrict.SelectedIndex = 0
-        If Not pFeatCur Is Nothing Then
-            ' Releases the COM cursor right away instead of waiting for garbage collection.
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCur)
-        End If
-        pFeatCur = Nothing
+
+            ' Clearing first keeps districts from a previously picked plan out of the list.
+            cboToDistrict.Items.Clear()
+            Do While Not pFeat Is Nothing
+                cboToDistrict.Items.Add(pFeat.Value(pFeat.Fields.FindField("DIST_NAME")))
+                pFeat = pFeatCur.NextFeature
+            Loop
+            If cboToDistrict.Items.Count > 0 Then
+                cboToDistrict.SelectedIndex = 0
+            End If
+        Finally
+            If Not pFeatCur Is Nothing Then
+                ' Releases the COM cursor right away instead of waiting for garbage collection.
+                System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pFeatCur)
+            End If
+            pFeatCur = Nothing
+        End Try
     End Sub
     Private Sub frmPlanComparison_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         m_colCandidates = Nothing
@@ -156,7 +161,7 @@ Friend Class frmPlanComparison
         iCount = m_colCandidates.Count
         For i = 0 To iCount - 1
             sVersion = m_colCandidates(i)
-            arrVersion = Split(sVersion, ":")
+            arrVersion = Split(sVersion, ":", 2)
             ' Plans are matched by name, so if two share a name the first one wins.
             If arrVersion(1) = m_sPlanName Then
                 m_iComparePlanID = arrVersion(0)
