@@ -198,10 +198,11 @@ Friend Class frmPlanProperties
             Else
 
                 ' Lines are rejoined with CRLF so the multiline box shows them on separate lines.
-                ' Each line gets a trailing break, including the last.
+                ' Breaks go only between lines, not after the last.
                 For i = 0 To UBound(arrSplit)
-                    sVar = Trim(arrSplit(i))
-                    sAns = sAns & sVar & vbNewLine
+                    sVar = Trim(Replace(arrSplit(i), vbCr, ""))
+                    If i > 0 Then sAns = sAns & vbNewLine
+                    sAns = sAns & sVar
                 Next
                 txtComments.Text = sAns
 
@@ -249,7 +250,7 @@ Friend Class frmPlanProperties
         Dim pParentNode As Object
         Dim sSQL As String
 
-        pList = m_pUserVarXML.DocumentElement.GetElementsByTagName("set[@name='Custom Variables']")
+        pList = m_pUserVarXML.DocumentElement.SelectNodes(".//set[@name='Custom Variables']")
         If pList.Count > 0 Then
 
             pParentNode = pList.Item(0)
@@ -257,10 +258,10 @@ Friend Class frmPlanProperties
             If bReplace = True Then
                 ' Names are stored upper-cased, so the lookup for a replacement upper-cases the
                 ' name too.
-                pList = m_pUserVarXML.DocumentElement.GetElementsByTagName("var[@name='" & UCase(sName) & "']")
+                pList = m_pUserVarXML.DocumentElement.SelectNodes(".//var[@name='" & UCase(sName) & "']")
                 pNode = pList.Item(0)
             Else
-                pNode = m_pUserVarXML.CreateElement(1, "var", "")
+                pNode = m_pUserVarXML.CreateElement("var")
             End If
             sSQL = ReturnSQL(UCase(sName), sDefinition)
 
@@ -335,17 +336,17 @@ Friend Class frmPlanProperties
         Dim pDocNode As Object
         Dim pList As XmlNodeList
 
-        pList = m_pUserVarXML.DocumentElement.GetElementsByTagName("set[@name='Custom Variables']")
+        pList = m_pUserVarXML.DocumentElement.SelectNodes(".//set[@name='Custom Variables']")
 
         If pList.Count > 0 Then
-            ' A deep clone is needed because the node belongs to a different XmlDocument than
+            ' A deep import is needed because the node belongs to a different XmlDocument than
             ' m_DocXML.
-            pNewNode = pList.Item(0).CloneNode(True)
+            pNewNode = m_DocXML.ImportNode(pList.Item(0), True)
 
-            pList = m_DocXML.DocumentElement.GetElementsByTagName("set[@name='Custom Variables']")
+            pList = m_DocXML.DocumentElement.SelectNodes(".//set[@name='Custom Variables']")
             If pList.Count > 0 Then
                 pDocNode = pList.Item(0)
-                m_DocXML.DocumentElement.ReplaceChild(pNewNode, pDocNode)
+                pDocNode.ParentNode.ReplaceChild(pNewNode, pDocNode)
             End If
         End If
     End Sub
@@ -841,6 +842,15 @@ ErrHandler:
             Exit Sub
         End If
 
+        Dim dvalue As Double = m_pPlanProps.TotalTargetValue / m_pPlanProps.NumDistricts
+        If CDbl(txtIdealPop.Text) > dvalue * 2 Then
+            MsgBox("Optimal value is too large. It more than doubles the estimated value.", vbInformation, "Plan Properties")
+            txtIdealPop.Focus()
+            txtIdealPop.SelectionStart = 0
+            txtIdealPop.SelectionLength = Len(txtIdealPop.Text)
+            Exit Sub
+        End If
+
         ' update statistics form and definitions
         UpdateXML()
 
@@ -849,9 +859,13 @@ ErrHandler:
             UpdatePlanProps()
 
             If m_bXMLModified = True Then
-                m_pPlanWS.UpdateDxStatsView(m_pPlanProps)
-                ' Since Target field changed & Universe field may changed, the project setting might change
-                m_pDxExtension.PlanStatistics.PopulateAllStatsForm()
+                If m_pPlanWS Is Nothing Then
+                    MsgBox("plan workspace is nothing", vbInformation, "Plan Properties")
+                Else
+                    m_pPlanWS.UpdateDxStatsView(m_pPlanProps)
+                    ' Since Target field changed & Universe field may changed, the project setting might change
+                    m_pDxExtension.PlanStatistics.PopulateAllStatsForm()
+                End If
             End If
 
             DisplayCaption()
