@@ -24,6 +24,7 @@ Friend Class frmPlanSymbology
 	
 	Private Sub cboFillType_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cboFillType.SelectedIndexChanged
 		SetPreview()
+		m_bRendererChanged = True
 	End Sub
 	
 	Private Sub chkLabels_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkLabels.CheckStateChanged
