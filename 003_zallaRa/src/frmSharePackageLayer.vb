@@ -125,7 +125,9 @@ Public Class frmSharePackageLayer
                 ' run first, and both must use the same plan name.
                 Call Me.PackageLayer(m_pPlanProp.PlanName, packagename, m_sShapefilePath, 2)
 
-                MessageBox.Show("Layer Package " + m_pPlanProp.PlanName + ".lpk" + " has been saved in " + m_sShapefilePath)
+                If System.IO.File.Exists(packagename) Then
+                    MessageBox.Show("Layer Package " + m_pPlanProp.PlanName + ".lpk" + " has been saved in " + m_sShapefilePath)
+                End If
                 Call FileCleanUp(completeFilename)
                 Call FileCleanUp(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData + "\" + m_pPlanProp.PlanName + ".lyr")
             End If
@@ -142,20 +144,24 @@ Public Class frmSharePackageLayer
             Call FileCleanUp(completeFilename)
 
             pFC = Me.CreateShapefile(DocumentsFilepath, shapefilename)
+            If (pFC IsNot Nothing) Then
 
-            Call AddShapefile(m_sShapefilename, pFC)
+                Call AddShapefile(m_sShapefilename, pFC)
 
-            pStepProgress.Message = "Publishing Layer Package..."
-            pStepProgress.Step()
-            Dim packagename As String = DocumentsFilepath & "\" & m_pPlanProp.PlanName & ".lpk"
-            Call Me.PackageLayer(m_pPlanProp.PlanName, packagename, DocumentsFilepath, 2)
+                pStepProgress.Message = "Publishing Layer Package..."
+                pStepProgress.Step()
+                Dim packagename As String = DocumentsFilepath & "\" & m_pPlanProp.PlanName & ".lpk"
+                Call Me.PackageLayer(m_pPlanProp.PlanName, packagename, DocumentsFilepath, 2)
 
-            ' The package must still exist here. It is deleted only after sharing, because
-            ' Documents\ArcGIS\DX serves only as a work folder.
-            Call SharePackage(DocumentsFilepath & "\" & m_pPlanProp.PlanName & ".lpk")
-            Call FileCleanUp(completeFilename)
-            Call FileCleanUp(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData + "\" + m_pPlanProp.PlanName + ".lyr")
-            Call FileCleanUp(DocumentsFilepath & "\" & m_pPlanProp.PlanName & ".lpk")
+                ' The package must still exist here. It is deleted only after sharing, because
+                ' Documents\ArcGIS\DX serves only as a work folder.
+                If System.IO.File.Exists(packagename) Then
+                    Call SharePackage(DocumentsFilepath & "\" & m_pPlanProp.PlanName & ".lpk")
+                End If
+                Call FileCleanUp(completeFilename)
+                Call FileCleanUp(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData + "\" + m_pPlanProp.PlanName + ".lyr")
+                Call FileCleanUp(DocumentsFilepath & "\" & m_pPlanProp.PlanName & ".lpk")
+            End If
 
         End If
 
