@@ -16,8 +16,8 @@ Friend Class frmStatsFlds
 	''' </summary>
 	Private m_DocXML As New System.Xml.XmlDocument
 	''' <summary>
-	''' Working copy cloned on each activation and compared with m_DocXML on OK. Both buttons set it
-	''' to Nothing.
+	''' Working copy cloned on an activation that finds no copy held, and compared with m_DocXML on
+	''' OK. Both buttons set it to Nothing.
 	''' </summary>
 	Private m_TempXML As New System.Xml.XmlDocument
 	Private m_bUpdateXML As Boolean
@@ -83,15 +83,16 @@ Friend Class frmStatsFlds
 	End Sub
 
 	''' <summary>
-	''' Activated fires every time the form gains focus, so the tree is repopulated and UpdateXML is
-	''' reset to False on each activation. A root element with no children is rejected, and no
-	''' working copy is made.
+	''' Activated fires every time the form gains focus. The tree is repopulated only while no working
+	''' copy is held, and UpdateXML is reset to False on each activation. A root element with no
+	''' children is rejected, no working copy is made, and the form is hidden.
 	''' </summary>
 	Private Sub frmStatsFlds_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Activated
 		If Not m_DocXML Is Nothing Then
 			If Not m_DocXML.DocumentElement.HasChildNodes Then
 				MsgBox("XML Document not valid.")
-			Else
+				Me.Visible = False
+			ElseIf m_TempXML Is Nothing OrElse Not m_TempXML.HasChildNodes Then
 				'if documetent is ok then set temp document to xml doc
 				'so any changes made in the window can be checked against the
 				'class module XML property
@@ -153,6 +154,8 @@ Friend Class frmStatsFlds
 		
 		If xNode.GetNodeCount(False) > 0 Then
 			'have children
+			' A parent set in code by a child's change below leaves the other children as they are.
+			If eventArgs.Action = System.Windows.Forms.TreeViewAction.Unknown Then Exit Sub
 			If xNode.Checked = True Then
 				'always turn all children on
 				xNode.ImageKey = sFull
@@ -239,6 +242,7 @@ Friend Class frmStatsFlds
 					bFull = False
 				End If
 				
+				bEmpty = True
 				cNode = aNode.FirstNode
 				While Not cNode Is Nothing
 					If cNode.Checked Then
@@ -248,7 +252,8 @@ Friend Class frmStatsFlds
 					cNode = cNode.NextNode
 				End While
 
-				cNode = xNode.FirstNode
+				bFull = True
+				cNode = aNode.FirstNode
 				While Not cNode Is Nothing
 					If cNode.Checked = False Then
 						bFull = False
