@@ -65,6 +65,13 @@ Public Class AssignDistrict
         m_iDistrictNumber = iDistrictNumber
         'Get the plan geo layer or end
         Call GetPlanGeographyProperties()
+        If (m_pPlanGeog Is Nothing) = True Then
+            m_pNewDistricts = Nothing
+            m_pOldDistricts = Nothing
+            m_pMxDoc = Nothing
+            m_pApp = Nothing
+            Exit Sub
+        End If
         'Get the source geography
         Call GetSourceGeography()
         'Get the selection
@@ -306,6 +313,7 @@ Public Class AssignDistrict
                         pPolyDiff = New PolygonClass
                         pPolyTopOperator = pPolyDiff
                         pPolyTopOperator.ConstructUnion(pGeomIntersect)
+                        pPolyDiff = pPolyTopOperator.Intersect(m_pOriginDistrict, esriGeometryDimension.esriGeometry2Dimension)
                     End If
                 End If
                 '------------------------------------------------------------------------------
@@ -398,7 +406,8 @@ Public Class AssignDistrict
         pQF.WhereClause = m_pPlanGeog.FeatureClass.Fields.Field(m_iDistrictIDField).Name & " = " & CStr(m_iDistrictNumber)
         pOldCursor = m_pPlanGeog.FeatureClass.Search(pQF, False)
         pOldFeat = pOldCursor.NextFeature
-        m_pOldDistrict = pOldFeat.Shape
+        m_pOldDistrict = Nothing
+        If (pOldFeat Is Nothing) = False Then m_pOldDistrict = pOldFeat.Shape
         If (pOldFeat Is Nothing) = False Then
             If (m_pOldDistrict Is Nothing) = False Then
                 If m_pOldDistrict.IsEmpty = False Then
@@ -426,6 +435,12 @@ Public Class AssignDistrict
                 pMAware.MAware = False
                 m_pNewDistrict = pUnionGeometry
             End If
+        Else
+            pZAware = pUnionGeometry
+            pZAware.ZAware = False
+            pMAware = pUnionGeometry
+            pMAware.MAware = False
+            m_pNewDistrict = pUnionGeometry
         End If
         t1 = Environment.TickCount
         If (pOldCursor Is Nothing) = False Then
