@@ -83,6 +83,7 @@ Public Class ViewStatistics
 
         m_pApp = pApp
         m_pDxProperties = GetPlanProperties(m_pApp)
+        If m_pDxProperties Is Nothing Then Exit Sub
         ' StatsUpdated makes repeated calls write the statistics only once.
         If Not m_pDxProperties.StatsUpdated Then
             SetStatistics()
