@@ -295,6 +295,7 @@ Public Class ChartControl
                     bsp.MultipleBarType = m_BarSeriesProperties.MultipleBarType
                 Case "bar:histogram"
                     Dim hsp As IHistogramSeriesProperties = CType(sp, IHistogramSeriesProperties)
+                    If m_HistogramSeriesProperties IsNot Nothing Then
                     hsp.BinCount = m_HistogramSeriesProperties.BinCount
                     With hsp.LinesPenProperties
                         .Color = m_HistogramSeriesProperties.LinesPenProperties.Color
@@ -303,9 +304,11 @@ Public Class ChartControl
                         .Width = m_HistogramSeriesProperties.LinesPenProperties.Width
                     End With
                     hsp.Transparency = m_HistogramSeriesProperties.Transparency
+                    End If
                 Case "line:vertical", "line:horizontal"
                     Dim lsp As ILineSeriesProperties
                     lsp = CType(sp, ILineSeriesProperties)
+                    If m_LineSeriesProperties IsNot Nothing Then
                     lsp.Stairs = m_LineSeriesProperties.Stairs
                     lsp.StairsInvert = m_LineSeriesProperties.StairsInvert
 
@@ -322,19 +325,24 @@ Public Class ChartControl
                         .Visible = m_LineSeriesProperties.SymbolProperties.Visible
                         .Width = m_LineSeriesProperties.SymbolProperties.Width
                     End With
+                    End If
                 Case "area:vertical", "area:horizontal"
                     Dim asp As IAreaSeriesProperties
                     asp = CType(sp, IAreaSeriesProperties)
+                    If m_AreaSeriesProperties IsNot Nothing Then
                     asp.MultipleAreaType = m_AreaSeriesProperties.MultipleAreaType
                     asp.Stairs = m_AreaSeriesProperties.Stairs
                     asp.StairsInvert = m_AreaSeriesProperties.StairsInvert
                     asp.Transparency = m_AreaSeriesProperties.Transparency
+                    End If
                 Case "pie"
                     Dim ped As IPieSeriesProperties
                     ped = CType(sp, IPieSeriesProperties)
+                    If m_PieSeriesProperties IsNot Nothing Then
                     ped.ExplodeBiggestSlice = m_PieSeriesProperties.ExplodeBiggestSlice
                     ped.RotatePie = m_PieSeriesProperties.RotatePie
                     ped.TotalPieAngle = m_PieSeriesProperties.TotalPieAngle
+                    End If
             End Select
 
             If File.Exists(m_TemporaryImagePath + __CHART_IMAGE_FILENAME) Then
@@ -441,6 +449,8 @@ Public Class ChartControl
             frm.Dispose()
             frm = Nothing
             BuildChart2()
+        Else
+            frm.Dispose()
         End If
     End Sub
 
