@@ -51,18 +51,19 @@ Public Class DockWinStatistics
     hwnd = GetWindow(hwndBrowserContainer, GW_CHILD)
 
     While (result = 0 And hwnd <> 0)
-      hwnd = GetWindow(hwnd, GW_HWNDNEXT)
       tmp = GetClassName(hwnd, clsname.Value, 256)
 
       If hwnd <> 0 Then
         tmp = GetClassName(hwnd, clsname.Value, 256)
         'Check for Shell Embedding window class
         If Left(clsname.Value, InStr(clsname.Value, Chr(0)) - 1) = "Shell Embedding" Then
-          result = 0
+          result = hwnd
         End If
       End If
+      hwnd = GetWindow(hwnd, GW_HWNDNEXT)
     End While
 
+    GetBrowserWindow = result
   End Function
 
 #End Region
