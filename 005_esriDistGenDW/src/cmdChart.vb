@@ -17,6 +17,7 @@ Public Class cmdChart
   Private m_pDockWinMgr As IDockableWindowManager
   Private m_pDockWin As IDockableWindow
   Private m_pBitmap As System.Drawing.Bitmap
+  Private m_hBitmap As IntPtr = IntPtr.Zero
   Private m_pDxExtension As pelvaVan.IDxExtension
   Private m_pExtConfig As IExtensionConfig
 #End Region
@@ -58,7 +59,8 @@ Public Class cmdChart
 #Region "Command Properties"
   Private ReadOnly Property ICommand_Bitmap() As Integer Implements ICommand.Bitmap
     Get
-      Return m_pBitmap.GetHbitmap().ToInt32
+      If m_hBitmap = IntPtr.Zero Then m_hBitmap = m_pBitmap.GetHbitmap()
+      Return m_hBitmap.ToInt32
     End Get
   End Property
 
@@ -79,7 +81,7 @@ Public Class cmdChart
   ''' </summary>
   Private ReadOnly Property ICommand_Checked() As Boolean Implements ICommand.Checked
     Get
-      Return m_pDockWin.IsVisible
+      Return m_pDockWin IsNot Nothing AndAlso m_pDockWin.IsVisible
     End Get
   End Property
 
@@ -148,7 +150,7 @@ Public Class cmdChart
   End Sub
 
   Private Sub ICommand_OnCreate(ByVal hook As Object) Implements ICommand.OnCreate
-    ' Errors are ignored, so any member not reached yet stays Nothing.
+    ' On error the command is left disabled, and any member not reached yet stays Nothing.
     On Error GoTo OnCreate_Error
 
     Dim pUID As UID = New UIDClass
@@ -165,6 +167,7 @@ Public Class cmdChart
     Exit Sub
 
 OnCreate_Error:
+    m_pDxExtension = Nothing
   End Sub
 #End Region
 
