@@ -17,6 +17,7 @@ Public Class cmdStatistics
   Private m_pDockWinMgr As IDockableWindowManager
   Private m_pDockWin As IDockableWindow
   Private m_pBitmap As System.Drawing.Bitmap
+  Private m_hBitmap As IntPtr = IntPtr.Zero
   Private m_pDxExtension As pelvaVan.IDxExtension
   Private m_pExtConfig As IExtensionConfig
 #End Region
@@ -58,7 +59,8 @@ Public Class cmdStatistics
 #Region "Command Properties"
   Private ReadOnly Property ICommand_Bitmap() As Integer Implements ICommand.Bitmap
     Get
-      Return m_pBitmap.GetHbitmap().ToInt32
+      If m_hBitmap = IntPtr.Zero Then m_hBitmap = m_pBitmap.GetHbitmap()
+      Return m_hBitmap.ToInt32
     End Get
   End Property
 
