@@ -21,8 +21,8 @@ Partial Class frmChartProperties
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmChartProperties))
-        Dim TreeNode1 As System.Windows.Forms.TreeNode = New System.Windows.Forms.TreeNode("Horizontal Bar", 1, 1)
-        Dim TreeNode2 As System.Windows.Forms.TreeNode = New System.Windows.Forms.TreeNode("Vertical Bar", 2, 2)
+        Dim TreeNode1 As System.Windows.Forms.TreeNode = New System.Windows.Forms.TreeNode("Horizontal Bar", 2, 2)
+        Dim TreeNode2 As System.Windows.Forms.TreeNode = New System.Windows.Forms.TreeNode("Vertical Bar", 1, 1)
         Dim TreeNode3 As System.Windows.Forms.TreeNode = New System.Windows.Forms.TreeNode("Histogram", 3, 3)
         Dim TreeNode4 As System.Windows.Forms.TreeNode = New System.Windows.Forms.TreeNode("Bar", New System.Windows.Forms.TreeNode() {TreeNode1, TreeNode2, TreeNode3})
         Dim TreeNode5 As System.Windows.Forms.TreeNode = New System.Windows.Forms.TreeNode("Vertical Line", 4, 4)
@@ -131,14 +131,14 @@ Partial Class frmChartProperties
         Me.tvChartTypes.ImageList = Me.ilChartTypes
         Me.tvChartTypes.Location = New System.Drawing.Point(0, 11)
         Me.tvChartTypes.Name = "tvChartTypes"
-        TreeNode1.ImageIndex = 1
+        TreeNode1.ImageIndex = 2
         TreeNode1.Name = "Horizontal Bar"
-        TreeNode1.SelectedImageIndex = 1
+        TreeNode1.SelectedImageIndex = 2
         TreeNode1.Tag = "bar:horizontal"
         TreeNode1.Text = "Horizontal Bar"
-        TreeNode2.ImageIndex = 2
+        TreeNode2.ImageIndex = 1
         TreeNode2.Name = "Vertical Bar"
-        TreeNode2.SelectedImageIndex = 2
+        TreeNode2.SelectedImageIndex = 1
         TreeNode2.Tag = "bar:vertical"
         TreeNode2.Text = "Vertical Bar"
         TreeNode3.ImageIndex = 3
