@@ -1114,6 +1114,7 @@ PROC_EXIT:
             ' The plan layer cannot be selected with map selection tools, so selections land on
             ' the other layers in the map.
             pFL.Selectable = False
+            m_pPlanGeography = pFL
             SetDistricts(pFL)
         Catch ex As Exception
             MsgBox("Error in SetPlanGeography. Error number: " & Err.Number & " Description: " & Err.Description, MsgBoxStyle.Information, "Set Plan Geography")
