@@ -56,6 +56,7 @@ Imports pelvaVan
     Private dRadius As Double
     Private m_bInUse As Boolean
     Private m_pMouseCursor As IMouseCursor
+    Private m_hBitmap As IntPtr
 #End Region
 
 #Region "Class Constructor and Deconstructors"
@@ -87,7 +88,8 @@ Imports pelvaVan
 #Region "ICommand implementations"
     ReadOnly Property ICommand_Bitmap() As Integer Implements ESRI.ArcGIS.SystemUI.ICommand.Bitmap
         Get
-            ICommand_Bitmap = m_pBitmap.GetHbitmap().ToInt32()
+            If m_hBitmap = IntPtr.Zero Then m_hBitmap = m_pBitmap.GetHbitmap()
+            ICommand_Bitmap = m_hBitmap.ToInt32()
         End Get
     End Property
     ReadOnly Property ICommand_Caption() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Caption
@@ -220,6 +222,8 @@ L0:
         ' On error no selection or map update happens. The flag is reset so the next press starts
         ' a new circle.
         m_bInUse = False 'reset the flag, initiate new drag
+        m_pMouseCursor.SetCursor(0)
+        MsgBox("Error in circle selection", MsgBoxStyle.OkOnly)
 ' This block runs after both success and error. Clearing m_pCircleFeedback here is what lets the
 ' next OnMouseDown create a new feedback.
 Ending:
