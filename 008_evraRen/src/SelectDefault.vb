@@ -47,6 +47,7 @@ Imports pelvaVan
     Private m_pMxDoc As IMxDocument
     Private m_pDxExtension As IDxExtension
     Private m_pBitmap As Bitmap
+    Private m_hBitmap As IntPtr
     Private m_bInUse As Boolean
     Private m_pEnvFeedback As INewEnvelopeFeedback
     Private m_pSelection As IEnvelope
@@ -87,7 +88,8 @@ Imports pelvaVan
 #Region "ICommand implementations"
     ReadOnly Property ICommand_Bitmap() As Integer Implements ESRI.ArcGIS.SystemUI.ICommand.Bitmap
         Get
-            Return m_pBitmap.GetHbitmap().ToInt32()
+            If m_hBitmap = IntPtr.Zero Then m_hBitmap = m_pBitmap.GetHbitmap()
+            Return m_hBitmap.ToInt32()
         End Get
     End Property
     ReadOnly Property ICommand_Caption() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Caption
@@ -260,6 +262,12 @@ Done:
             m_pEnvFeedback = Nothing
 
         Catch ex As Exception
+            m_pMouseCursor.SetCursor(0)
+            m_bInUse = False
+            m_pAnchor = Nothing
+            m_pSelection = Nothing
+            m_pEnvFeedback = Nothing
+            MsgBox(ex.Message)
         End Try
     End Sub
     Sub ITool_Refresh(ByVal hDC As Integer) Implements ESRI.ArcGIS.SystemUI.ITool.Refresh
