@@ -4,6 +4,8 @@ Public Class SelectToolsCursor
 
     Public Declare Function CreateIconIndirect Lib "user32" (ByRef icon As IconInfo) As IntPtr
     Public Declare Function GetIconInfo Lib "user32" (ByVal hIcon As IntPtr, ByRef pIconInfo As IconInfo) As Boolean
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
+    Private Declare Function DeleteObject Lib "gdi32" (ByVal hObject As IntPtr) As Boolean
     <StructLayout(LayoutKind.Sequential)> Public Structure IconInfo
         Public fIcon As Boolean
         Public xHotspot As Integer
@@ -27,6 +29,7 @@ Public Class SelectToolsCursor
 
         Dim g As Graphics = Graphics.FromImage(iconBitmap)
         g.DrawIcon(cursorIcon, 0, 0)
+        g.Dispose()
 
 
         bitMapPtr = iconBitmap.GetHicon()
@@ -42,6 +45,9 @@ Public Class SelectToolsCursor
         newIcon.fIcon = False
 
         newIconPtr2 = CreateIconIndirect(newIcon)
+        DestroyIcon(bitMapPtr)
+        DeleteObject(newIcon.hbmMask)
+        DeleteObject(newIcon.hbmColor)
         iconBitmap.Dispose()
 
         newToolCursor = New Cursor(newIconPtr2)
