@@ -50,7 +50,7 @@ Imports esriDistGenPlan
     Private m_pDxExtension As IDxExtension
     Private m_pLineFeedback As INewLineFeedback
     ''' <summary>
-    ''' True from the first left click until the double click, an error there, or deactivation.
+    ''' True from the first left click until the double click, an error, or deactivation.
     ''' While it is True, m_pLineFeedback is expected to hold the sketch.
     ''' </summary>
     Private m_bInUse As Boolean
@@ -381,6 +381,7 @@ exitSub:
 
         Catch ex As Exception
             m_pLineFeedback = Nothing
+            m_bInUse = False
         End Try
 
     End Sub
@@ -617,7 +618,7 @@ exitRoutine:
     Function ITool_Deactivate() As Boolean Implements ESRI.ArcGIS.SystemUI.ITool.Deactivate
 
         If m_bInUse = True Then
-            Call m_pPolygonFeedback.Stop()
+            If Not m_pPolygonFeedback Is Nothing Then Call m_pPolygonFeedback.Stop()
             m_pPolygonFeedback = Nothing
             m_bInUse = False
         End If
@@ -710,8 +711,8 @@ exitSub:
             pActiveView = Nothing
 
         Catch ex As Exception
-            ' m_bInUse is left as it was, so OnMouseMove can see m_bInUse True with no feedback.
             m_pPolygonFeedback = Nothing
+            m_bInUse = False
         End Try
 
     End Sub
@@ -725,8 +726,6 @@ exitSub:
         pActiveView = m_pMxDoc.ActiveView
         pPoint = pActiveView.ScreenDisplay.DisplayTransformation.ToMapPoint(x, Y)
 
-        ' The feedback is checked as well as m_bInUse, because the Catch in OnMouseDown can clear
-        ' the feedback while m_bInUse stays True.
         If m_bInUse = True And Not m_pPolygonFeedback Is Nothing Then
 
             m_pPolygonFeedback.MoveTo(pPoint)
@@ -833,6 +832,8 @@ Public Class SelectLocation
 
             bResult = False
 
+            If m_pDxExtension Is Nothing Then Return False
+
             pDxEdit = m_pDxExtension
 
             ' And evaluates both sides, so the edit state is read even when the plan is invalid.
@@ -904,6 +905,7 @@ Public Class SelectLocation
             call m_frmLocation.SetApplication(m_pApp, m_pDxExtension)
             m_frmLocation.ShowDialog()
             m_frmLocation.Close()
+            m_frmLocation.Dispose()
             m_frmLocation = Nothing
         End If
     End Sub
