@@ -51,6 +51,8 @@ Friend Class frmAttQuery
 
     Private m_pPlanProp As IPlanProperties
 
+    Private m_bJoined As Boolean
+
     Private Const c_sModuleFileName As String = "C:\Prjs\AIDistricting\Source\SelectionTools\frmAttQuery.frm"
 
 #End Region
@@ -211,7 +213,7 @@ CleanUp:
         m_sWhereClause = ""
         Me.txtSQL.Text = m_sWhereClause
         ' remove join before closing
-        If Len(m_pPlanProp.CensusAttrTable) > 0 Then
+        If Not m_pPlanProp Is Nothing AndAlso Len(m_pPlanProp.CensusAttrTable) > 0 Then
             ClearJoin()
         End If
         ' Closing only hides the dialog. The join is removed here, and a later SetUp recreates it
@@ -290,7 +292,7 @@ CleanUp:
         ' clear out the SQL window and whereclause flag
         m_sWhereClause = ""
         Me.txtSQL.Text = m_sWhereClause
-        If Len(m_pPlanProp.CensusAttrTable) > 0 Then
+        If Not m_pPlanProp Is Nothing AndAlso Len(m_pPlanProp.CensusAttrTable) > 0 Then
             ClearJoin()
         End If
         Me.Hide()
@@ -330,6 +332,7 @@ CleanUp:
         ' previous values stay listed.
         If m_iFieldIndex <> iFldIndex And iFldIndex > -1 Then
             lstValues.Items.Clear()
+            Err.Clear()
 
             pCursor = pDOT.SearchDisplayTable(Nothing, False)
 
@@ -348,7 +351,11 @@ CleanUp:
                 If pFLD1.Type = esriFieldType.esriFieldTypeString Then
                     ' String values are quoted here so a value can be inserted into the query as a
                     ' literal, e.g. 'ABC'.
-                    pCurrent = "'" & pEnumVar.Current.ToString & "'"
+                    If Convert.ToString(pEnumVar.Current) <> "" Then
+                        pCurrent = "'" & pEnumVar.Current.ToString & "'"
+                    Else
+                        pCurrent = ""
+                    End If
                 Else
                     pCurrent = pEnumVar.Current
                 End If
@@ -357,6 +364,7 @@ CleanUp:
                     lstValues.Items.Add(pCurrent)
                 End If
             Loop
+            If Err.Number <> 0 Then m_iFieldIndex = 9999
 
             ' sort the list of values
             If pFLD1.Type <> esriFieldType.esriFieldTypeString Then
@@ -436,6 +444,7 @@ GoodExit:
 
         pDRC = m_pSourceGeog
         pDRC.DisplayRelationshipClass(pRelClass, 1)
+        m_bJoined = True
 
 GoodExit:
 
@@ -527,6 +536,8 @@ Cleanup:
 
         On Error GoTo ErrorHandler
 
+        If Not m_bJoined Then Exit Sub
+
         Dim pDOT As IDisplayTable, pTable As ITable
         Dim pDRC As IDisplayRelationshipClass
         Dim pRelTable As IRelQueryTable
@@ -544,11 +555,14 @@ Cleanup:
         pDRC = m_pSourceGeog
 
         ' Only a nested join is re-displayed here. When the table under the outermost join is a
-        ' plain table, the layer is left unchanged.
+        ' plain table, the join is removed from the layer.
         If TypeOf pTable Is IRelQueryTable Then
             pRelTable = pTable
             pDRC.DisplayRelationshipClass(pRelTable.RelationshipClass, 1)
+        ElseIf Not pRelTable Is Nothing Then
+            pDRC.DisplayRelationshipClass(Nothing, 1)
         End If
+        m_bJoined = False
 
         GoTo GoodExit
 
@@ -725,9 +739,11 @@ GoodExit:
 
     Private Function Smaller(ByRef str1 As String, ByRef str2 As String) As Boolean
 
-        ' Compares length first, then text. For non-negative integers written without leading
-        ' zeros this gives numeric order: "9" < "10", and "12" < "15".
-        If Len(str1) < Len(str2) Then
+        ' Numeric values compare by value; other values compare length first, then text. For
+        ' non-negative integers written without leading zeros this gives numeric order: "9" < "10", and "12" < "15".
+        If IsNumeric(str1) And IsNumeric(str2) Then
+            Smaller = CDbl(str1) < CDbl(str2)
+        ElseIf Len(str1) < Len(str2) Then
             Smaller = True
         ElseIf Len(str1) > Len(str2) Then
             Smaller = False
