@@ -64,6 +64,12 @@ Friend Class frmSpatQuery
 			
 		Next
 		
+		If pLayer Is Nothing Then
+			MsgBox("The " & m_sEDLayer & " layer is not in the map.", MsgBoxStyle.Information, "Select")
+			Me.Cursor = System.Windows.Forms.Cursors.Default
+			Exit Sub
+		End If
+		
 		Dim pFeatureSelection As IFeatureSelection
 		pFeatureSelection = pLayer
 		
