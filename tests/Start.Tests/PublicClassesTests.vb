@@ -73,6 +73,20 @@ Public Class PublicClassesTests
         Assert.Equal(IO.File.ReadAllText(IO.Path.Combine(sFolder, "Plan1.xml")), IO.File.ReadAllText(sFolder & ".xml"))
     End Sub
 
+    ' J33: the plan XML the plan's row holds is written to a file as its text by DxBlobUtil_ado.RetrieveClob.
+    <Fact>
+    Public Sub ThePlansXmlBlobIsRetrievedAsText()
+        Dim app As Application = TestPlan.OpenNewPlan(2, 1, 2)
+        Dim plan As esriDistGenPlan.IPlanProperties = DirectCast(app.FindExtensionByName("Generic Districting Extension"), pelvaVan.IDxExtension).Plan
+        Dim sFile As String = IO.Path.ChangeExtension(plan.PlanWorkspacePath, ".xml")
+        Dim blob As New elneVo.DxBlobUtil_ado
+        blob.ServerConnectString = New elneVo.PlanWorkspace().GetADOWSString(plan.PlanWorkspacePath)
+        blob.BlobTable = "DX_PLAN_DATA" : blob.BlobField = "PLAN_XML"
+
+        Assert.True(blob.RetrieveClob(sFile, "PLAN_ID=1"))
+        Assert.Equal(IO.File.ReadAllText(IO.Path.Combine(IO.Path.ChangeExtension(plan.PlanWorkspacePath, Nothing) & "_dxm", "Plan1.xml")), IO.File.ReadAllText(sFile))
+    End Sub
+
     ' J34: the statistics-variables catalogue XML (DxData.GetStatVarsXml) is written from the open plan's store, one var per DX_VARS row,
     ' into LOG_HOME as aidist.ini ships it (Logs, beside the assemblies, where the host is started).
     <Fact>
