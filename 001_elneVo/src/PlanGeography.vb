@@ -108,6 +108,7 @@ Public Class PlanGeography
 
         ' 0) Initialize the Status Bar
         InitStatusBar()
+        Try
         m_pProgDialog.ShowDialog()
         m_pStepProg.MaxRange = 4
         m_pStepProg.StepValue = 1
@@ -136,8 +137,10 @@ Public Class PlanGeography
         m_pStepProg.Step()
         Debug.Print(m_pStepProg.Position)
 
+        Finally
         ' Close the progress Bar
         CloseStatusBar()
+        End Try
 
         ' Returns True whenever the level was valid. The row counts from InsertSumLevel are not
         ' checked.
