@@ -40,9 +40,9 @@ Module WriteXmlSAG
 
         If dt.Rows.Count > 0 Then
         'first year, state, sg
-        Dim iyear As String = dt.Rows(0).Item("sg_year").Value
-        Dim istate As String = dt.Rows(0).Item("sg_state").Value
-        Dim isg As String = dt.Rows(0).Item("sg_name").Value
+        Dim iyear As String = dt.Rows(0).Item("sg_year")
+        Dim istate As String = dt.Rows(0).Item("sg_state")
+        Dim isg As String = dt.Rows(0).Item("sg_name")
 
         Dim year_line As String
         Dim state_line As String
@@ -56,12 +56,12 @@ Module WriteXmlSAG
         key1 = "state_code"
         val1 = istate
         state_line = GetAttributeString(key1, val1)
-        state_line = state_line & " " & GetAttributeString("state_name", dt.Rows(0).Item("state_name").Value)
+        state_line = state_line & " " & GetAttributeString("state_name", dt.Rows(0).Item("state_name"))
 
         'do 'sg'
-        sg_line = GetAttributeString("id", dt.Rows(0).Item("sg_name_id").Value)
-        sg_line = sg_line & " " & GetAttributeString("type", dt.Rows(0).Item("sg_type").Value)
-        sg_line = sg_line & " " & GetAttributeString("level", dt.Rows(0).Item("sum_level").Value)
+        sg_line = GetAttributeString("id", dt.Rows(0).Item("sg_name_id"))
+        sg_line = sg_line & " " & GetAttributeString("type", dt.Rows(0).Item("sg_type"))
+        sg_line = sg_line & " " & GetAttributeString("level", dt.Rows(0).Item("sum_level"))
         sg_line = sg_line & " " & GetAttributeString("name", isg)
 
         ' The first row's year, state and sg are opened before the loop. Inside the loop a group
@@ -73,9 +73,9 @@ Module WriteXmlSAG
         ' Rows of one group must arrive together. A group closes as soon as the next row differs,
         ' so a value that comes back later opens a second element of the same name.
         For i As Integer = 0 To dt.Rows.Count - 1
-            Dim year As String = dt.Rows(i).Item("sg_year").Value
-            Dim state As String = dt.Rows(i).Item("sg_state").Value
-            Dim sg As String = dt.Rows(i).Item("sg_name").Value
+            Dim year As String = dt.Rows(i).Item("sg_year")
+            Dim state As String = dt.Rows(i).Item("sg_state")
+            Dim sg As String = dt.Rows(i).Item("sg_name")
 
 
             ' The comparison ignores case, so values differing only in case stay in one group. A
@@ -97,12 +97,12 @@ Module WriteXmlSAG
                 key1 = "state_code"
                 val1 = istate
                 state_line = GetAttributeString(key1, val1)
-                state_line = state_line & " " & GetAttributeString("state_name", dt.Rows(i).Item("state_name").Value)
+                state_line = state_line & " " & GetAttributeString("state_name", dt.Rows(i).Item("state_name"))
 
                 'do 'sg'
-                sg_line = GetAttributeString("id", dt.Rows(i).Item("sg_name_id").Value)
-                sg_line = sg_line & " " & GetAttributeString("type", dt.Rows(i).Item("sg_type").Value)
-                sg_line = sg_line & " " & GetAttributeString("level", dt.Rows(i).Item("sum_level").Value)
+                sg_line = GetAttributeString("id", dt.Rows(i).Item("sg_name_id"))
+                sg_line = sg_line & " " & GetAttributeString("type", dt.Rows(i).Item("sg_type"))
+                sg_line = sg_line & " " & GetAttributeString("level", dt.Rows(i).Item("sum_level"))
                 sg_line = sg_line & " " & GetAttributeString("name", isg)
 
                 PrintLine(FileNum, SPC(3), "<year " & year_line & ">")
@@ -119,12 +119,12 @@ Module WriteXmlSAG
                 key1 = "state_code"
                 val1 = istate
                 state_line = GetAttributeString(key1, val1)
-                state_line = state_line & " " & GetAttributeString("state_name", dt.Rows(i).Item("state_name").Value)
+                state_line = state_line & " " & GetAttributeString("state_name", dt.Rows(i).Item("state_name"))
 
                 'do 'sg'
-                sg_line = GetAttributeString("id", dt.Rows(i).Item("sg_name_id").Value)
-                sg_line = sg_line & " " & GetAttributeString("type", dt.Rows(i).Item("sg_type").Value)
-                sg_line = sg_line & " " & GetAttributeString("level", dt.Rows(i).Item("sum_level").Value)
+                sg_line = GetAttributeString("id", dt.Rows(i).Item("sg_name_id"))
+                sg_line = sg_line & " " & GetAttributeString("type", dt.Rows(i).Item("sg_type"))
+                sg_line = sg_line & " " & GetAttributeString("level", dt.Rows(i).Item("sum_level"))
                 sg_line = sg_line & " " & GetAttributeString("name", isg)
 
                 PrintLine(FileNum, SPC(6), "<state " & state_line & ">")
@@ -133,17 +133,17 @@ Module WriteXmlSAG
             If StrComp(isg, sg, vbTextCompare) <> 0 Then
                 isg = sg
                 PrintLine(FileNum, SPC(9), "</" & "sg" & ">")
-                sg_line = GetAttributeString("id", dt.Rows(i).Item("sg_name_id").Value)
-                sg_line = sg_line & " " & GetAttributeString("type", dt.Rows(i).Item("sg_type").Value)
-                sg_line = sg_line & " " & GetAttributeString("level", dt.Rows(i).Item("sum_level").Value)
+                sg_line = GetAttributeString("id", dt.Rows(i).Item("sg_name_id"))
+                sg_line = sg_line & " " & GetAttributeString("type", dt.Rows(i).Item("sg_type"))
+                sg_line = sg_line & " " & GetAttributeString("level", dt.Rows(i).Item("sum_level"))
                 sg_line = sg_line & " " & GetAttributeString("name", isg)
                 PrintLine(FileNum, SPC(9), "<sg " & sg_line & ">")
             End If
 
-            sa_line = GetAttributeString("id", dt.Rows(i).Item("sa_name_id").Value)
-            sa_line = sa_line & " " & GetAttributeString("name", dt.Rows(i).Item("sa_name").Value)
+            sa_line = GetAttributeString("id", dt.Rows(i).Item("sa_name_id"))
+            sa_line = sa_line & " " & GetAttributeString("name", dt.Rows(i).Item("sa_name"))
 
-            sa_line = sa_line & " " & GetAttributeString("total", dt.Rows(i).Item("sag_total").Value)
+            sa_line = sa_line & " " & GetAttributeString("total", dt.Rows(i).Item("sag_total"))
             ' Each sa is one line holding both its open and close tag, so it never stays open
             ' across rows.
             PrintLine(FileNum, SPC(12), "<" & "sa " & sa_line & ">" & " </" & "sa" & ">")
