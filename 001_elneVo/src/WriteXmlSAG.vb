@@ -32,7 +32,7 @@ Module WriteXmlSAG
         sFields = sFields & ",sum_level"
         sFields = sFields & ",sa_name"
 
-        sSQL = "select " & sFields & " from dxdata.dx_sag_listing"
+        sSQL = "select " & sFields & " from dxdata.dx_sag_listing order by sg_year, sg_state, sg_name"
         g_conDxData.Connect()
         dt = g_conDxData.ExecuteSql(sSQL)
 
