@@ -202,10 +202,11 @@ Public Class DxRepository
         Dim pBlob As DxBlobUtil_ado
         pBlob = New DxBlobUtil_ado
         b = False
-        ' A missing file is only reported here. Store is still called, and its result alone
-        ' decides the return value.
-        If Not File.Exists(FileName) Then MsgBox("Error: File " & FileName & " does not exist", MsgBoxStyle.Information, _
+        If Not File.Exists(FileName) Then
+            MsgBox("Error: File " & FileName & " does not exist", MsgBoxStyle.Information, _
                 "esriDistDBM - DxRepository")
+            Exit Function
+        End If
         pBlob.ServerConnectString = g_DxAdmin.GetDxBlobConnectString
         pBlob.BlobField = BlobField
         pBlob.BlobTable = "DXRM"
