@@ -193,8 +193,7 @@ Public Class DxSQLADO
         oNodeList = xmlDom.SelectNodes("vars/var[@status='ON']")
 
         Dim n As Integer
-        ' With no variable switched ON, only the two leading columns are built and no FROM or
-        ' GROUP BY clause follows.
+        ' FROM and GROUP BY follow whether or not any variable is switched ON.
         If oNodeList.Count > 0 Then
 
             Dim oNode As Object
@@ -213,6 +212,8 @@ Public Class DxSQLADO
                     End If
                 End If
             Next
+        End If
+        sqlstr = sqlstr.TrimEnd(" "c, ","c) & " "
 
             ' Universe population filter
             sqlstr = sqlstr & "FROM " & GeogTableName & " INNER JOIN " & _
@@ -224,7 +225,6 @@ Public Class DxSQLADO
             sqlstr = sqlstr & " GROUP BY " & _
                 "[" & m_pPlanObj.PlanTable & "].[DIST_ID], " & _
                 "[" & m_pPlanObj.PlanTable & "].[DIST_NAME]; "
-        End If
         GetCurrentStatsSql = sqlstr
     End Function
 
@@ -277,6 +277,8 @@ Public Class DxSQLADO
                 End If
 
             Next
+        End If
+        sqlstr = sqlstr.TrimEnd(" "c, ","c) & " "
             'from clause - add the tables needed for the query
             sqlstr = sqlstr & "FROM " & CensusGeogTableName & " INNER JOIN " & _
                 m_pPlanObj.PlanTable & " ON [" & CensusGeogTableName & "].[" & _
@@ -287,7 +289,6 @@ Public Class DxSQLADO
             sqlstr = sqlstr & " GROUP BY " & _
                 "[" & m_pPlanObj.PlanTable & "].[PROP_ID], " & _
                 "[" & m_pPlanObj.PlanTable & "].[PROP_NAME]; "
-        End If
         GetProposedStatsSql = sqlstr
     End Function
 
@@ -337,6 +338,8 @@ Public Class DxSQLADO
                     End If
                 End If
             Next
+        End If
+        sqlstr = sqlstr.TrimEnd(" "c, ","c) & " "
             'from clause - add the tables needed for the query
             sqlstr = sqlstr & "FROM " & _
                 "(DX_SelectedFeatures_" & m_pPlanObj.PlanID & " INNER JOIN " & _
@@ -355,7 +358,6 @@ Public Class DxSQLADO
             sqlstr = sqlstr & " GROUP BY " & _
                 "[" & m_pPlanObj.PlanTable & "].[PROP_ID], " & _
                 "[" & m_pPlanObj.PlanTable & "].[PROP_NAME]; "
-        End If
         GetSelectedStatsSql = sqlstr
     End Function
 
