@@ -101,19 +101,19 @@ Module WriteXmlRPMS
 
         ' The first row seeds the three open folders, so the query must return at least one row or
         ' indexing Rows(0) fails.
-        state = dt.Rows(0)("state").Value
-        plantype = dt.Rows(0)("plan_type").Value
-        plangroupname = dt.Rows(0)("plan_group_name").Value
+        state = dt.Rows(0)("state")
+        plantype = dt.Rows(0)("plan_type")
+        plangroupname = dt.Rows(0)("plan_group_name")
 
 
         statename = GetAttributeString("postal_code", state)
-        statename = statename & GetAttributeString(" name", dt.Rows(0)("state_name").Value)
+        statename = statename & GetAttributeString(" name", dt.Rows(0)("state_name"))
 
         plantypename = GetAttributeString(" type", plantype)
-        plantypename = plantypename & GetAttributeString(" name", dt.Rows(0)("plan_type_name").Value)
+        plantypename = plantypename & GetAttributeString(" name", dt.Rows(0)("plan_type_name"))
 
         group_attr = GetAttributeString(" type", plantype)
-        group_attr = group_attr & GetAttributeString(" name", dt.Rows(0)("plan_group_name").Value)
+        group_attr = group_attr & GetAttributeString(" name", dt.Rows(0)("plan_group_name"))
 
         '    '    write the opening portion of the RPMS tree
         '    '   opening tags for state, plan_type, plan_group
@@ -129,13 +129,13 @@ Module WriteXmlRPMS
         ' folders with the same name.
         For row = 0 To dt.Rows.Count - 1
 
-            state_code = dt.Rows(row)("state").Value
-            plan_type = dt.Rows(row)("plan_type").Value
-            org = dt.Rows(row)("plan_group_name").Value
-            plan_id = dt.Rows(row)("plan_id").Value
-            plan_name = dt.Rows(row)("plan_name").Value
-            plan_type = dt.Rows(row)("plan_type").Value
-            Status = dt.Rows(row)("status").Value
+            state_code = dt.Rows(row)("state")
+            plan_type = dt.Rows(row)("plan_type")
+            org = dt.Rows(row)("plan_group_name")
+            plan_id = dt.Rows(row)("plan_id")
+            plan_name = dt.Rows(row)("plan_name")
+            plan_type = dt.Rows(row)("plan_type")
+            Status = dt.Rows(row)("status")
 
             ' A state change closes and reopens all three levels and updates all three tracked
             ' values, so the type and group checks below match and add nothing for this row. Keep
@@ -154,16 +154,16 @@ Module WriteXmlRPMS
                 ''   now print the start of the next tree
                 ''   the values most likely have changed
                 statename = GetAttributeString("postal_code", state)
-                statename = statename & GetAttributeString(" name", dt.Rows(row)("state_name").Value)
+                statename = statename & GetAttributeString(" name", dt.Rows(row)("state_name"))
                 statename = statename & GetAttributeString(" nodetype", "folder")
 
 
                 type_attr = GetAttributeString(" type", plantype)
-                type_attr = type_attr & GetAttributeString(" name", dt.Rows(row)("plan_type_name").Value)
+                type_attr = type_attr & GetAttributeString(" name", dt.Rows(row)("plan_type_name"))
                 type_attr = type_attr & GetAttributeString(" nodetype", "folder")
 
                 group_attr = GetAttributeString(" type", plantype)
-                group_attr = group_attr & GetAttributeString(" name", dt.Rows(row)("plan_group_name").Value)
+                group_attr = group_attr & GetAttributeString(" name", dt.Rows(row)("plan_group_name"))
                 group_attr = group_attr & GetAttributeString(" nodetype", "folder")
 
                 PrintLine(f, SPC(3), "<state " & statename & "> ")
@@ -183,11 +183,11 @@ Module WriteXmlRPMS
                 PrintLine(f)
 
                 type_attr = GetAttributeString(" type", plantype)
-                type_attr = type_attr & GetAttributeString(" name", dt.Rows(row)("plan_type_name").Value)
+                type_attr = type_attr & GetAttributeString(" name", dt.Rows(row)("plan_type_name"))
                 type_attr = type_attr & GetAttributeString(" nodetype", "folder")
 
                 group_attr = GetAttributeString(" type", plantype)
-                group_attr = group_attr & GetAttributeString(" name", dt.Rows(row)("plan_group_name").Value)
+                group_attr = group_attr & GetAttributeString(" name", dt.Rows(row)("plan_group_name"))
                 group_attr = group_attr & GetAttributeString(" nodetype", "folder")
 
                 PrintLine(f, SPC(6), "<plan_type " & type_attr & "> ")
@@ -202,7 +202,7 @@ Module WriteXmlRPMS
                 PrintLine(f)
 
                 group_attr = GetAttributeString(" type", plantype)
-                group_attr = group_attr & GetAttributeString(" name", dt.Rows(row)("plan_group_name").Value)
+                group_attr = group_attr & GetAttributeString(" name", dt.Rows(row)("plan_group_name"))
                 group_attr = group_attr & GetAttributeString(" nodetype", "folder")
 
                 PrintLine(f, SPC(9), "<plan_group " & group_attr & "> ")
@@ -303,11 +303,11 @@ Module WriteXmlRPMS
         counter = 0
         For row = 0 To dt.Rows.Count - 1
 
-            plan_id = dt.Rows(row)("plan_id").Value
-            plan_name = dt.Rows(row)("plan_name").Value
-            plan_type = dt.Rows(row)("plan_type").Value
-            Status = dt.Rows(row)("plan_status").Value ' more for debugging
-            postal_code = dt.Rows(row)("state_code").Value
+            plan_id = dt.Rows(row)("plan_id")
+            plan_name = dt.Rows(row)("plan_name")
+            plan_type = dt.Rows(row)("plan_type")
+            Status = dt.Rows(row)("plan_status") ' more for debugging
+            postal_code = dt.Rows(row)("state_code")
 
             '' don't want the same plan name twice in a list - assumes same name is probably the same plan - could also compare id
             If (Not dict.ContainsKey(plan_name)) Then
