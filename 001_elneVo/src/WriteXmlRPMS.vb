@@ -359,7 +359,7 @@ Module WriteXmlRPMS
     ''' </summary>
     Private Function GetAttributeString(ByRef key As String, ByRef val As String) As String
         Dim line As String
-        line = key & "=" & q & val & q
+        line = key & "=" & q & System.Security.SecurityElement.Escape(val) & q
         GetAttributeString = line
 
     End Function
