@@ -65,7 +65,7 @@ Module WriteXmlStatVars
 
     Private Function GetAttributeString(ByRef key As String, ByRef val As String) As String
         Dim str As String
-        str = key & "=" & q & val & q
+        str = key & "=" & q & System.Security.SecurityElement.Escape(val) & q
         Return str
     End Function
 End Module
