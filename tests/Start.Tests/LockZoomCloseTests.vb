@@ -53,6 +53,18 @@ Public Class LockZoomCloseTests
         Assert.Equal({"0 100", "1 500"}, xml.SelectNodes("//DistStats/rowset/row").Cast(Of Xml.XmlNode).Select(Function(r) r.ChildNodes(0).InnerText.Trim() & " " & r.ChildNodes(2).InnerText.Trim()))
     End Sub
 
+    ' J8: the plan XML a save writes stays XML when the description and the user's details hold & or <.
+    <Fact>
+    Public Sub SavedPlanXmlKeepsTextWithAmpersandsAndAngleBrackets()
+        Dim app As Application = TestPlan.OpenNewPlan(2, 1, 2)
+        Dim plan As esriDistGenPlan.IPlanProperties = Extension(app).Plan
+        plan.PlanDescription = "Roads & Rivers" : plan.UserOrg = "Smith & Sons <North>"
+        Assert.True(New elneVo.PlanWorkspace().SavePlanXML(plan))
+        Dim xml As New Xml.XmlDocument
+        xml.Load(IO.Path.ChangeExtension(app.Templates.Item(app.Templates.Count - 1), ".xml"))
+        Assert.Equal({"Roads & Rivers", "Smith & Sons <North>"}, {xml.SelectSingleNode("//PlanDescription").InnerText.Trim(), xml.SelectSingleNode("//UserOrg").InnerText.Trim()})
+    End Sub
+
     ' Edits not saved (the answer No to "Save Edits?": SaveEdits(False), editing ended) are rolled back; closed and reopened,
     ' the plan is as it was before editing.
     <Fact>
