@@ -153,6 +153,20 @@ Public Class PlanOutputTests
         Assert.Equal("T1=2 T2=0 T3=1 T4=1 | 0:1-2 1:2-4 2:0-1", Districts())
     End Sub
 
+    ' J26: declining a file with more districts than the plan leaves the plan's assignments as they were.
+    <Fact>
+    Public Sub ImportDeclinedForMoreDistrictsKeepsTheAssignments()
+        Assign(1, 1, 2, 0)
+        Dim before As String = Districts()
+        Dim sFile As String = TempFile()
+        IO.File.WriteAllLines(sFile, {"3", "GEOID", "T1,3", "T2,3", "T3,3", "T4,3"})
+        DirectCast(m_app.GetCommand(GetType(zallaRa.StartEditing)), ICommand).OnClick()
+        Dim answers As New Queue(Of String)({"Yes", "No"})
+        Run(GetType(zallaRa.Import), New Dictionary(Of String, Action(Of Form)) From {{"Import Plan", Sub(form) Click(answers.Dequeue())(form)}, {"Open", FileDialog(sFile)}})
+        Assert.Empty(answers)
+        Assert.Equal(before, Districts())
+    End Sub
+
     ' J27: Create Shapefile (saved, then added to the map) writes each district's length and numeric statistics, and the
     ' host lists its layer in the table of contents.
     <Fact>
