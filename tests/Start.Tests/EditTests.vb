@@ -182,6 +182,16 @@ Public Class EditTests
         Assert.NotNull(scratch.DatasetNames(esriDatasetType.esriDTFeatureClass).Next)
     End Sub
 
+    ' Units taken from a district around an enclave (D1 inside Unassigned) leave the enclave out of that district.
+    <Fact>
+    Public Sub TakingUnitsFromADistrictAroundAnEnclaveKeepsItsHole()
+        Click(Of zallaRa.StartEditing)()
+        PickDistrict(1) : SelectUnits("T7", "T8") : Click(Of esriDistGenUM.Assign)()
+        PickDistrict(3) : SelectUnits("T10") : Click(Of esriDistGenUM.Assign)()
+        PickDistrict(2) : SelectUnits("T10", "T15") : Click(Of esriDistGenUM.Assign)()
+        AssertGeographyFollowsPlanTable()
+    End Sub
+
     ' Assignments that take units from other districts, empty a district, then are undone, redone and rolled back by
     ' stopping without saving: the geography stays the union of each district's units throughout.
     <Fact>
