@@ -74,6 +74,22 @@ Public Class PlanSettingsTests
         Assert.Equal(dIdeal, CDbl(plan.IdealPop))
     End Sub
 
+    ' Apply refuses an optimal value above twice the estimate as OK does, and leaves the plan as it was.
+    <Fact>
+    Public Sub ApplyRefusesAnOptimalValueAboveTwiceTheEstimate()
+        Dim app As Application = TestPlan.OpenNewPlan(3, 2, 2)
+        Dim plan As esriDistGenPlan.IPlanProperties = DirectCast(app.FindExtensionByName("Generic Districting Extension"), pelvaVan.IDxExtension).Plan
+
+        Dim messages = Run(app.GetCommand(GetType(zallaRa.PlanProperties)), "Plan Properties", Sub(c)
+                                                                                                   c("txtIdealPop").Text = "2101"
+                                                                                                   Click(c("cmdApply"))
+                                                                                                   Click(c("cmdCancel"))
+                                                                                               End Sub)
+
+        Assert.Equal({"Optimal value is too large. It more than doubles the estimated value."}, messages)
+        Assert.Equal(1050.0, CDbl(plan.IdealPop))
+    End Sub
+
     ' J20: Preferences: assigning at once forces the immediate statistics preview, and both reach the extension.
     <Fact>
     Public Sub PreferencesSetAutoAssignAndWithItAutoPreview()
