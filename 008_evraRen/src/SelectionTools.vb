@@ -57,6 +57,7 @@ Imports esriDistGenPlan
 
     ' Icon To Display In The Toolbar
     Private m_pBitmap As Bitmap
+    Private m_hBitmap As IntPtr
     Private m_pCursor As Cursor
     Private m_pMouseCursor As IMouseCursor
 
@@ -107,7 +108,8 @@ Imports esriDistGenPlan
         Get
 
             ' ICommand expects the bitmap handle as a 32-bit integer.
-            ICommand_Bitmap = m_pBitmap.GetHbitmap.ToInt32
+            If m_hBitmap = IntPtr.Zero Then m_hBitmap = m_pBitmap.GetHbitmap
+            ICommand_Bitmap = m_hBitmap.ToInt32
 
         End Get
     End Property
@@ -435,6 +437,7 @@ End Class
 
     ' Icon To Display In The Toolbar
     Private m_pBitmap As Bitmap
+    Private m_hBitmap As IntPtr
     Private m_pCursor As Cursor
     Private m_pMouseCursor As IMouseCursor
 
@@ -483,7 +486,8 @@ End Class
         Get
 
 
-            ICommand_Bitmap = m_pBitmap.GetHbitmap.ToInt32
+            If m_hBitmap = IntPtr.Zero Then m_hBitmap = m_pBitmap.GetHbitmap
+            ICommand_Bitmap = m_hBitmap.ToInt32
 
         End Get
     End Property
