@@ -17,6 +17,7 @@ Public Class cmdReport
 
 #Region "Global Variables"
     Private m_pBitmap As System.Drawing.Bitmap
+    Private m_hBitmap As IntPtr
     Private m_pApp As IApplication
     Private m_pMxDoc As MxDocument
     Private m_pDxExtension As IDxExtension
@@ -54,7 +55,8 @@ Public Class cmdReport
 #Region "ICommand Implementations"
     Private ReadOnly Property ICommand_Bitmap() As Integer Implements ESRI.ArcGIS.SystemUI.ICommand.Bitmap
         Get
-            Return m_pBitmap.GetHbitmap.ToInt32
+            If m_hBitmap = IntPtr.Zero Then m_hBitmap = m_pBitmap.GetHbitmap
+            Return m_hBitmap.ToInt32
         End Get
     End Property
     Private ReadOnly Property ICommand_Caption() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Caption
