@@ -29,6 +29,7 @@ Public Class UnExplodeSelection
     Private m_pMxDoc As IMxDocument
     Private m_pDxExtension As IDxExtension
     Private m_pBitmap As Bitmap
+    Private m_hBitmap As IntPtr
     Private m_pCursor As Icon
     Private m_pSourceGeography As IFeatureLayer
     Private m_sCensusGeogTable As String
@@ -64,7 +65,8 @@ Public Class UnExplodeSelection
 
     Private ReadOnly Property ICommand_Bitmap() As Integer Implements ICommand.Bitmap
         Get
-            ICommand_Bitmap = m_pBitmap.GetHbitmap.ToInt32
+            If m_hBitmap = IntPtr.Zero Then m_hBitmap = m_pBitmap.GetHbitmap
+            ICommand_Bitmap = m_hBitmap.ToInt32
         End Get
     End Property
 
