@@ -131,6 +131,7 @@ Public Class SelectAttribute
         ' ShowDialog is modal, so this call returns only after the user closes the dialog.
         frmQuery.ShowDialog()
         frmQuery.Close()
+        frmQuery.Dispose()
         frmQuery = Nothing
     End Sub
     Sub ICommand_OnCreate(ByVal hook As Object) Implements ESRI.ArcGIS.SystemUI.ICommand.OnCreate
