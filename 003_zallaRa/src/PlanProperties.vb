@@ -19,6 +19,7 @@ Public Class PlanProperties
         m_frmPlanProp.AppCurrent = m_pApp
         m_frmPlanProp.ShowDialog()
         m_frmPlanProp.Close()
+        m_frmPlanProp.Dispose()
         m_frmPlanProp = Nothing
     End Sub
 
