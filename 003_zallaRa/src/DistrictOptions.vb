@@ -35,6 +35,7 @@ Public Class DistrictOptions
         m_frmProperties.ShowDialog()
 
         m_frmProperties.Close()
+        m_frmProperties.Dispose()
 
         m_frmProperties = Nothing
 
