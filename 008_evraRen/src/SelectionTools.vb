@@ -298,9 +298,11 @@ exitRoutine:
 
         GoTo exitSub
 
-' Errors are not reported. The sketch is abandoned, and the next left click starts a new line.
+' The sketch is abandoned, and the next left click starts a new line.
 gotError:
         m_bInUse = False
+        m_pMouseCursor.SetCursor(0)
+        MsgBox("Error in line selection", MsgBoxStyle.OkOnly)
 
 exitSub:
         ' The feedback is released on every path, so a finished or failed line is never extended
@@ -664,9 +666,11 @@ exitRoutine:
 
         GoTo exitSub
 
-' Errors are not reported. The sketch is abandoned, and the next left click starts a new polygon.
+' The sketch is abandoned, and the next left click starts a new polygon.
 gotError:
         m_bInUse = False
+        m_pMouseCursor.SetCursor(0)
+        MsgBox("Error in polygon selection", MsgBoxStyle.OkOnly)
 
 exitSub:
         m_pPolygonFeedback = Nothing
