@@ -72,7 +72,7 @@ Public Class ExplodeSelection
             pDxEdit = m_pDxExtension
             pDxProperties = m_pDxExtension
             ICommand_Enabled = False
-            If m_pDxExtension.IsValid Then
+            If m_pDxExtension IsNot Nothing AndAlso m_pDxExtension.IsValid Then
                 If pDxEdit.EditState = esriDxEditState.esriDxStartEditing Then
                     pMap = m_pMxDoc.FocusMap
                     If pDxProperties.Selection = True Then
