@@ -135,6 +135,18 @@ Public Class PlanOutputTests
         Assert.NotNull(DirectCast(elements("DX_PLANCHART_ELEMENT"), BmpPictureElement).Picture.Image)
     End Sub
 
+    ' J24: Plan Layout run again rebuilds the statistics table where it stood, its first column (the district key) still hidden.
+    <Fact>
+    Public Sub PlanLayoutRunAgainKeepsTheTablesFirstColumnHidden()
+        DirectCast(m_app.GetCommand(GetType(esriDistGenDW.cmdChart)), ICommand).OnClick()
+        DirectCast(m_app.GetCommand(GetType(zallaRa.cmdLayout)), ICommand).OnClick()
+        DirectCast(m_app.GetCommand(GetType(zallaRa.cmdLayout)), ICommand).OnClick()
+
+        Dim doc As ESRI.ArcGIS.ArcMapUI.IMxDocument = m_app.Document
+        Dim table = DirectCast(doc.PageLayout, PageLayout).Elements.Single(Function(e) DirectCast(e, IElementProperties).Name = "DX_PLANSTATS_ELEMENT")
+        Assert.Equal(1, DirectCast(table, ESRI.ArcGIS.ArcMapUI.ITableFrame).StartCol)
+    End Sub
+
     ' J25: Export Plan writes the district count, the key field and each unit's district.
     <Fact>
     Public Sub ExportPlanWritesEachUnitsDistrict()
