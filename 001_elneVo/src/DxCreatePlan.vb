@@ -127,8 +127,8 @@ Module DxCreatePlan
             "plan_series = " & series
         dt = (conRPMS.ExecuteSql(sql))
         If dt.Rows.Count <> 0 Then
-            If IsNumeric(dt.Rows(0).Item(0).Value) Then
-                VersNum = dt.Rows(0).Item(0).Value + 1
+            If IsNumeric(dt.Rows(0).Item(0)) Then
+                VersNum = dt.Rows(0).Item(0) + 1
             Else
                 VersNum = 1
             End If
@@ -150,7 +150,7 @@ Module DxCreatePlan
         sql = "select seq_plan_id.nextval from dual"
         dt = (conRPMS.ExecuteSql(sql))
         If dt.Rows.Count <> 0 Then
-            PlanId = dt.Rows(0).Item(0).Value
+            PlanId = dt.Rows(0).Item(0)
             pObj.PlanID = PlanId
             retval = True
         Else
@@ -173,7 +173,7 @@ Module DxCreatePlan
         sql = "select sg_table_name from dx_sg where sg_name_id = " & pObj.CensusGeogID
         dt = (conRPMS.ExecuteSql(sql))
         If dt.Rows.Count <> 0 Then
-            pObj.CensusGeogTable = dt.Rows(0).Item(0).Value
+            pObj.CensusGeogTable = dt.Rows(0).Item(0)
             retval = True
         Else
             MsgBox("Error: Unable to retrieve SG table name", MsgBoxStyle.Critical, "DxCreatePlan Module")
@@ -185,7 +185,7 @@ Module DxCreatePlan
         sql = "select sa_table_name from dx_sa where sa_name_id = " & pObj.CensusAttrID
         dt = (conRPMS.ExecuteSql(sql))
         If dt.Rows.Count <> 0 Then
-            pObj.CensusAttrTable = dt.Rows(0).Item(0).Value
+            pObj.CensusAttrTable = dt.Rows(0).Item(0)
             retval = True
         Else
             MsgBox("Error: Unable to retrieve SA table name", MsgBoxStyle.Critical, "DxCreatePlan Module")
