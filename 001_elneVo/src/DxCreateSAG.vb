@@ -176,7 +176,7 @@ Module DxCreateSAG
 
         dt = InitMain.g_conDxData.ExecuteSql(sql)
         If dt.Rows.Count <> 0 Then
-            sagTotal = dt.Rows(0).Item(0).Value
+            sagTotal = dt.Rows(0).Item(0)
         Else
             MsgBox("Error: Unable to retrieve SAG Total", MsgBoxStyle.Critical, "esriDBMDist - DxCreateSAG Module")
             sagTotal = 0
@@ -371,7 +371,7 @@ Module DxCreateSAG
         sql = "select seq_dxsa_id.nextval from dual"
         dt = InitMain.g_conDxData.ExecuteSql(sql)
         If dt.Rows.Count <> 0 Then
-            nextid = dt.Rows(0).Item(0).Value
+            nextid = dt.Rows(0).Item(0)
         Else
             nextid = 0
             MsgBox("Error: Unable to retrieve SA Name ID", MsgBoxStyle.Critical, "esriDBMDist - DxCreateSAG Module")
@@ -392,7 +392,7 @@ Module DxCreateSAG
         sql = "select seq_dxsg_id.nextval from dual"
         dt = InitMain.g_conDxData.ExecuteSql(sql)
         If dt.Rows.Count <> 0 Then
-            nextid = dt.Rows(0).Item(0).Value
+            nextid = dt.Rows(0).Item(0)
         Else
             nextid = 0
             MsgBox("Error: Unable to retrieve SG Name ID", MsgBoxStyle.Critical, "esriDBMDist - DxCreateSAG Module")
