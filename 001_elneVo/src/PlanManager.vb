@@ -86,9 +86,9 @@ Imports System.Xml
 
         ' The form is shown only when the plan row exists.
         If dt.Rows.Count() <> 0 Then
-            pfrmPlanInfo.tbPlanId.Text = dt.Rows(0).Item("plan_id").Value
-            pfrmPlanInfo.tbPlanName.Text = dt.Rows(0).Item("plan_name").Value
-            pfrmPlanInfo.tbUserName.Text = dt.Rows(0).Item("full_name").Value
+            pfrmPlanInfo.tbPlanId.Text = dt.Rows(0).Item("plan_id")
+            pfrmPlanInfo.tbPlanName.Text = dt.Rows(0).Item("plan_name")
+            pfrmPlanInfo.tbUserName.Text = dt.Rows(0).Item("full_name")
             pfrmPlanInfo.Show()
         Else
             MsgBox("Not a valid PlanId: " & PlanId, MsgBoxStyle.OkOnly, "Plan Manager - DisplayPlanInfo")
@@ -426,7 +426,7 @@ ErrorHandler:
         dt = g_conDxData.ExecuteSql(sSQL)
 
         If dt.Rows.Count() <> 0 Then
-            GetPlanName = dt.Rows(0).Item("plan_name").Value
+            GetPlanName = dt.Rows(0).Item("plan_name")
         Else
             ' Callers receive "ERROR" as a plan name, so paths such as g_PlanHome\ERROR are built
             ' from it.
