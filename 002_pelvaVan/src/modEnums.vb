@@ -5,20 +5,6 @@ Public Enum esriDxEditState As Integer
     esriDxStateNotEditing = 0
     esriDxStateEditing = 1
     esriDxStateUnknown = 2
-    ' Other names the commands use for the same two states.
-    esriDxEditing = esriDxStateEditing
-    esriDxIsEditing = esriDxStateEditing
-    esriDxEdit = esriDxStateEditing
-    esriDxEditStateEditing = esriDxStateEditing
-    esriDxEditingEditState = esriDxStateEditing
-    esriDxEditStateTopology = esriDxStateEditing
-    esriDxStartEditing = esriDxStateEditing
-    DxStartState = esriDxStateEditing
-    esriDETResume = esriDxStateEditing
-    esriDxStateNormal = esriDxStateEditing
-    esriDxNotEditing = esriDxStateNotEditing
-    esriDxEditNotEditing = esriDxStateNotEditing
-    esriDxStopEditing = esriDxStateNotEditing
 End Enum
 
 ''' <summary>

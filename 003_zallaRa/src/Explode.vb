@@ -87,7 +87,7 @@ Public Class Explode
 
 
     ''' <summary>
-    ''' Available only while the extension is valid and its edit state is DxStartState.
+    ''' Available only while the extension is valid and its edit state is esriDxStateEditing.
     ''' </summary>
     ReadOnly Property ICommand_Enabled() As Boolean Implements ICommand.Enabled
         Get
@@ -97,7 +97,7 @@ Public Class Explode
                 If m_pDxExtension.IsValid() = True Then
                     Dim pDxEdit As IDxEdit
                     pDxEdit = m_pDxExtension
-                    If pDxEdit.EditState = esriDxEditState.DxStartState Then
+                    If pDxEdit.EditState = esriDxEditState.esriDxStateEditing Then
                         bHaveState = True
                     Else
                         bHaveState = False

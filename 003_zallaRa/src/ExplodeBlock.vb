@@ -73,7 +73,7 @@ Public Class ExplodeBlock
                 pPlanProperties = m_pDxExtension.Plan
                 pDxEdit = m_pDxExtension
                 If m_pDxExtension.IsValid Then
-                    If pDxEdit.EditState = esriDxEditState.esriDxStartEditing Then
+                    If pDxEdit.EditState = esriDxEditState.esriDxStateEditing Then
                         If pPlanProperties.MaxLevel < esriGeographyLevel.esriBlockLevel Then
                             ICommand_Enabled = True
                         End If

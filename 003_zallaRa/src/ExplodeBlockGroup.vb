@@ -71,7 +71,7 @@ Public Class ExplodeBlockGroup
                 pPlanProperties = m_pDxExtension.Plan
                 pDxEdit = m_pDxExtension
                 If m_pDxExtension.IsValid Then
-                    If pDxEdit.EditState = esriDxEditState.esriDxStartEditing Then
+                    If pDxEdit.EditState = esriDxEditState.esriDxStateEditing Then
                         If pPlanProperties.MaxLevel < esriGeographyLevel.esriBlockGroupLevel Then
                             ICommand_Enabled = True
                         End If

@@ -73,7 +73,7 @@ Public Class ExplodeSelection
             pDxProperties = m_pDxExtension
             ICommand_Enabled = False
             If m_pDxExtension IsNot Nothing AndAlso m_pDxExtension.IsValid Then
-                If pDxEdit.EditState = esriDxEditState.esriDxStartEditing Then
+                If pDxEdit.EditState = esriDxEditState.esriDxStateEditing Then
                     pMap = m_pMxDoc.FocusMap
                     If pDxProperties.Selection = True Then
                         ICommand_Enabled = True

@@ -71,7 +71,7 @@ Public Class ExplodeTract
             If Not m_pDxExtension Is Nothing Then
                 pPlanProperties = m_pDxExtension.Plan
                 If m_pDxExtension.IsValid Then
-                    If pDxEdit.EditState = esriDxEditState.esriDxStartEditing Then
+                    If pDxEdit.EditState = esriDxEditState.esriDxStateEditing Then
                         If pPlanProperties.MaxLevel < esriGeographyLevel.esriTractLevel Then
                             ICommand_Enabled = True
                         End If

@@ -73,7 +73,7 @@ Public Class Export
                 ' keeps the command disabled.
                 If pExtension.State = esriExtensionState.esriESEnabled Then
                     If m_pDxExtension.IsValid Then
-                        If pDxEdit.EditState = esriDxEditState.esriDxStopEditing Then
+                        If pDxEdit.EditState = esriDxEditState.esriDxStateNotEditing Then
                             ICommand_Enabled = True
                         End If
                     End If

@@ -60,7 +60,7 @@ Imports zallaRa.UtilityFunctions
 	''' <summary>
 	''' The extension is looked up only once, in OnCreate, so if it was Nothing then this command
 	''' stays disabled. Enabled requires all four: the extension exists, its state is enabled, it is
-	''' valid, and its edit state is esriDxEdit.
+	''' valid, and its edit state is esriDxStateEditing.
 	''' </summary>
 	ReadOnly Property ICommand_Enabled() As Boolean Implements ESRI.ArcGIS.SystemUI.ICommand.Enabled
 		Get
@@ -73,7 +73,7 @@ Imports zallaRa.UtilityFunctions
                 If myExtension.State = ESRI.ArcGIS.esriSystem.esriExtensionState.esriESEnabled Then
                     If m_pDxExtension.IsValid = True Then
                         pEditor = m_pDxExtension
-                        If pEditor.EditState = pelvaVan.esriDxEditState.esriDxEdit Then
+                        If pEditor.EditState = pelvaVan.esriDxEditState.esriDxStateEditing Then
                             bImport = True
                         Else
                             bImport = False

@@ -95,7 +95,7 @@ Public Class LockPlanGeography
             If m_pDxExtension.IsValid = False Then Return bEnable
 
             pDxEdit = m_pDxExtension
-            If pDxEdit.EditState <> esriDxEditState.esriDxEditingEditState Then Return bEnable
+            If pDxEdit.EditState <> esriDxEditState.esriDxStateEditing Then Return bEnable
             If pDxProp.Selection Then Return bEnable
 
             bEnable = True

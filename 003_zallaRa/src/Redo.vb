@@ -87,7 +87,7 @@ Public Class Redo
             ' All three conditions are needed: a valid plan, an active edit session with undo and
             ' redo turned on, and a pending redo step. And evaluates both of its operands.
             If m_pDxExtension IsNot Nothing AndAlso m_pDxExtension.IsValid Then
-                If m_pDxEdit.EditState = esriDxEditState.esriDxEditStateEditing And m_pDxEdit.EnableUndoRedo Then
+                If m_pDxEdit.EditState = esriDxEditState.esriDxStateEditing And m_pDxEdit.EnableUndoRedo Then
                     If m_pDxEdit.HasRedo Then
                         bState = True
                     End If

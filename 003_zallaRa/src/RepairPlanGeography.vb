@@ -87,7 +87,7 @@ Public Class RepairPlanGeography
 
             ' are we editing?
             Dim pDxEdit As pelvaVan.IDxEdit = m_pDxExtension
-            If pDxEdit.EditState <> pelvaVan.esriDxEditState.esriDxEditing Then Exit Property
+            If pDxEdit.EditState <> pelvaVan.esriDxEditState.esriDxStateEditing Then Exit Property
 
             ICommand_Enabled = True
         End Get

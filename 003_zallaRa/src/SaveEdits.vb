@@ -73,7 +73,7 @@ Public Class SaveEdits
             If m_pDxExtension.IsValid = False Then Exit Property
             ' And evaluates both sides, so HasEdits is read even when the plan is not being
             ' edited.
-            If pDxEdit.EditState = pelvaVan.esriDxEditState.esriDxEditing And pDxEdit.HasEdits Then ICommand_Enabled = True
+            If pDxEdit.EditState = pelvaVan.esriDxEditState.esriDxStateEditing And pDxEdit.HasEdits Then ICommand_Enabled = True
         End Get
     End Property
 

@@ -63,8 +63,8 @@ Public Class SharePlanPackage
     End Property
 
     ''' <summary>
-    ''' Enabled only outside an edit session. Any EditState other than esriDxNotEditing turns it
-    ''' off, not just esriDxEditing. It also needs an enabled extension and a valid plan.
+    ''' Enabled only outside an edit session. Any EditState other than esriDxStateNotEditing turns it
+    ''' off, not just esriDxStateEditing. It also needs an enabled extension and a valid plan.
     ''' </summary>
     ReadOnly Property ICommand_Enabled() As Boolean Implements ESRI.ArcGIS.SystemUI.ICommand.Enabled
         Get
@@ -79,7 +79,7 @@ Public Class SharePlanPackage
                 If pDxExtConfig.State <> esriExtensionState.esriESEnabled Then Exit Property
 
                 If m_pDxExtension.IsValid = False Then Exit Property
-                If pDxEdit.EditState <> pelvaVan.esriDxEditState.esriDxNotEditing Then Exit Property  ' don't save unless not editing
+                If pDxEdit.EditState <> pelvaVan.esriDxEditState.esriDxStateNotEditing Then Exit Property  ' don't save unless not editing
 
                 ICommand_Enabled = True
             End If

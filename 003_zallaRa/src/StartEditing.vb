@@ -62,7 +62,7 @@ Public Class StartEditing
 
     ''' <summary>
     ''' Turns on whenever the extension is switched on, the plan is valid and the state is anything
-    ''' but esriDxEditing. This mirrors Stop Editing, so for a valid plan exactly one of the two is
+    ''' but esriDxStateEditing. This mirrors Stop Editing, so for a valid plan exactly one of the two is
     ''' enabled.
     ''' </summary>
     ReadOnly Property ICommand_Enabled() As Boolean Implements ESRI.ArcGIS.SystemUI.ICommand.Enabled
@@ -75,7 +75,7 @@ Public Class StartEditing
 
                 If m_pDxExtension.IsValid Then
                     Dim pDxEdit As pelvaVan.IDxEdit = m_pDxExtension
-                    If pDxEdit.EditState <> pelvaVan.esriDxEditState.esriDxEditing Then
+                    If pDxEdit.EditState <> pelvaVan.esriDxEditState.esriDxStateEditing Then
                         ICommand_Enabled = True
                     End If
                 End If

@@ -71,7 +71,7 @@ Public Class StopEditing
                 'test to see if plan is valid
                 If m_pDxExtension.IsValid Then
                     Dim pDxEdit As pelvaVan.IDxEdit = m_pDxExtension
-                    If pDxEdit.EditState = pelvaVan.esriDxEditState.esriDxEditing Then
+                    If pDxEdit.EditState = pelvaVan.esriDxEditState.esriDxStateEditing Then
                         ICommand_Enabled = True
                     End If
                 End If
@@ -148,7 +148,7 @@ Public Class StopEditing
         End If
 
         ' This is set on every branch, which turns Start Editing back on and Stop Editing off.
-        pDxEdit.EditState = pelvaVan.esriDxEditState.esriDxNotEditing
+        pDxEdit.EditState = pelvaVan.esriDxEditState.esriDxStateNotEditing
 
         pFileOperations = Nothing
         pDxProperties = Nothing

@@ -70,7 +70,7 @@ Public Class UnExplode
 
             If Not m_pDxExtension Is Nothing Then
                 If m_pDxExtension.IsValid Then
-                    If pDxEdit.EditState = esriDxEditState.esriDxEditStateEditing Then
+                    If pDxEdit.EditState = esriDxEditState.esriDxStateEditing Then
                         ICommand_Enabled = True
                     Else
                         ICommand_Enabled = False

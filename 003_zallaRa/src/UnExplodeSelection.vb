@@ -96,7 +96,7 @@ Public Class UnExplodeSelection
             If Not m_pDxExtension Is Nothing Then
                 If m_pDxExtension.IsValid Then
                     pDxEdit = m_pDxExtension
-                    If pDxEdit.EditState = esriDxEditState.esriDxEditStateEditing Then
+                    If pDxEdit.EditState = esriDxEditState.esriDxStateEditing Then
                         ICommand_Enabled = True
                     Else
                         ICommand_Enabled = False

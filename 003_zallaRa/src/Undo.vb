@@ -94,7 +94,7 @@ Public Class Undo
             ICommand_Enabled = False
 
             If m_pDxExtension IsNot Nothing AndAlso m_pDxExtension.IsValid Then
-                If m_pDxEdit.EditState = esriDxEditState.esriDxEditStateEditing And m_pDxEdit.EnableUndoRedo Then
+                If m_pDxEdit.EditState = esriDxEditState.esriDxStateEditing And m_pDxEdit.EnableUndoRedo Then
                     If m_pDxEdit.HasUndo Then
                         ICommand_Enabled = True
                     End If

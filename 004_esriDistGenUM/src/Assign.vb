@@ -80,7 +80,7 @@ Public Class Assign
                 m_pExtConfig = m_pDxExtension
                 If m_pExtConfig.State = esriExtensionState.esriESEnabled Then
                     If m_pDxExtension.IsValid Then
-                        If m_pDxEdit.EditState = esriDxEditState.esriDxEditStateTopology Then
+                        If m_pDxEdit.EditState = esriDxEditState.esriDxStateEditing Then
                             If m_pDxProp.Selection Then bEnable = True
                         End If
                     End If

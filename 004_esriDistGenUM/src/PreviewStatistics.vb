@@ -84,7 +84,7 @@ Public Class PreviewStatistics
                             ' Enabled only with a valid, enabled extension and a selection,
                             ' AutoPreview off, and the normal edit state.
                             If Not m_pDxProperties.AutoPreview Then
-                                If m_pDxEdit.EditState = esriDxEditState.esriDxStateNormal Then
+                                If m_pDxEdit.EditState = esriDxEditState.esriDxStateEditing Then
                                     lOK = True
                                 End If
                             End If

@@ -124,7 +124,7 @@ Imports pelvaVan
                 If pConfig.State = esriExtensionState.esriESEnabled Then
                     pEdit = CType(m_pDxExtension, IDxEdit)
                     If m_pDxExtension.IsValid Then 'we have a valid extension
-                        If pEdit.EditState = esriDxEditState.esriDxIsEditing Then 'we are in an edit session
+                        If pEdit.EditState = esriDxEditState.esriDxStateEditing Then 'we are in an edit session
                             ICommand_Enabled = True
                         End If
                     End If

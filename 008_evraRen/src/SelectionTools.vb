@@ -157,7 +157,7 @@ Imports esriDistGenPlan
                 If pExtConfig.State = esriExtensionState.esriESEnabled Then
                     pDxEdit = m_pDxExtension
                     If m_pDxExtension.IsValid = True Then
-                        If pDxEdit.EditState = esriDxEditState.esriDETResume Then
+                        If pDxEdit.EditState = esriDxEditState.esriDxStateEditing Then
                             ICommand_Enabled = True
                         End If
                     End If
@@ -533,7 +533,7 @@ End Class
                 If pExtConfig.State = esriExtensionState.esriESEnabled Then
                     pDxEdit = m_pDxExtension
                     If m_pDxExtension.IsValid = True Then
-                        If pDxEdit.EditState = esriDxEditState.esriDETResume Then
+                        If pDxEdit.EditState = esriDxEditState.esriDxStateEditing Then
                             ICommand_Enabled = True
                         End If
                     End If
@@ -845,7 +845,7 @@ Public Class SelectLocation
             pDxEdit = m_pDxExtension
 
             ' And evaluates both sides, so the edit state is read even when the plan is invalid.
-            If m_pDxExtension.IsValid = True And pDxEdit.EditState = esriDxEditState.esriDETResume Then
+            If m_pDxExtension.IsValid = True And pDxEdit.EditState = esriDxEditState.esriDxStateEditing Then
 
                 bResult = True
 
