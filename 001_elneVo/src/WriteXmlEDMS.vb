@@ -40,15 +40,15 @@ Module WriteXmlEDMS
     'Initialize the loop and write out the first state, category and layers (if they exist)
     Dim currState As String = dt.Rows(0)("state_code")
     Dim currType As String = dt.Rows(0)("edms_type")
-    Dim xyz As String
+    Dim sTypeAttr As String
     Dim category As String
     Dim layer As String
     Dim w As String
 
     w = GetAttributeString("state_code", currState) & " " & GetAttributeString("name", dt.Rows(0)("state_name"))
 
-    xyz = GetAttributeString("type", dt.Rows(0)("edms_type"))
-    category = xyz & " " & GetAttributeString("name", dt.Rows(0)("edms_category"))
+    sTypeAttr = GetAttributeString("type", dt.Rows(0)("edms_type"))
+    category = sTypeAttr & " " & GetAttributeString("name", dt.Rows(0)("edms_category"))
 
     PrintLine(f, SPC(3), "<state " & w & ">")
     PrintLine(f, SPC(6), "<category " & category & ">")
@@ -76,8 +76,8 @@ Module WriteXmlEDMS
 
         w = GetAttributeString("state_code", currState) & " " & GetAttributeString("name", dt.Rows(I)("state_name"))
 
-        xyz = GetAttributeString("type", dt.Rows(I)("edms_type"))
-        category = xyz & " " & GetAttributeString("name", dt.Rows(I)("edms_category"))
+        sTypeAttr = GetAttributeString("type", dt.Rows(I)("edms_type"))
+        category = sTypeAttr & " " & GetAttributeString("name", dt.Rows(I)("edms_category"))
 
         PrintLine(f, SPC(3), "<state " & w & ">")
         PrintLine(f, SPC(6), "<category " & category & ">")
@@ -90,8 +90,8 @@ Module WriteXmlEDMS
         currType = ty
         PrintLine(f, SPC(6), "</category>")
         PrintLine(f)
-        xyz = GetAttributeString("type", dt.Rows(I)("edms_type"))
-        category = xyz & " " & GetAttributeString("name", dt.Rows(I)("edms_category"))
+        sTypeAttr = GetAttributeString("type", dt.Rows(I)("edms_type"))
+        category = sTypeAttr & " " & GetAttributeString("name", dt.Rows(I)("edms_category"))
         PrintLine(f, SPC(6), "<category " & category & ">")
       End If
 

@@ -278,9 +278,9 @@ CleanUp:
         pFCursor = pDisplayTable.SearchDisplayTable(pSFilter, False)
         pFeat = pFCursor.NextFeature
 
-        Dim nPix As PlanGeography
+        Dim pPlanGeography As PlanGeography
 
-        nPix = New PlanGeography
+        pPlanGeography = New PlanGeography
 
         If Not pFeat Is Nothing Then
             ' Field names are qualified with the census table name, for example
@@ -293,8 +293,8 @@ CleanUp:
             ' the error handler.
             If sSumLevel <> "" And sIDNumber <> "" Then
                 Dim i As Integer
-                i = nPix.InsertChildFeatures(CInt(sSumLevel), CInt(sIDNumber))
-                nPix = Nothing
+                i = pPlanGeography.InsertChildFeatures(CInt(sSumLevel), CInt(sIDNumber))
+                pPlanGeography = Nothing
             End If
             ' The redraw is limited to the exploded feature's envelope on the source layer.
             m_pMxDoc.ActiveView.PartialRefresh(esriViewDrawPhase.esriViewGeography, m_pSourceGeography, pFeat.Shape.Envelope)

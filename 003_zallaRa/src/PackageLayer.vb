@@ -254,41 +254,41 @@ Public Class PackageLayer
         If File.Exists(filename) Then
             File.Delete(filename)
 
-            Dim STR2 As String
-            STR2 = Replace(filename, ".shp", ".dbf")
-            If File.Exists(STR2) Then
-                File.Delete(STR2)
+            Dim sSideFile As String
+            sSideFile = Replace(filename, ".shp", ".dbf")
+            If File.Exists(sSideFile) Then
+                File.Delete(sSideFile)
             End If
 
-            STR2 = Replace(filename, ".shp", ".shx")
-            If File.Exists(STR2) Then
-                File.Delete(STR2)
+            sSideFile = Replace(filename, ".shp", ".shx")
+            If File.Exists(sSideFile) Then
+                File.Delete(sSideFile)
             End If
 
-            STR2 = Replace(filename, ".shp", ".prj")
-            If File.Exists(STR2) Then
-                File.Delete(STR2)
+            sSideFile = Replace(filename, ".shp", ".prj")
+            If File.Exists(sSideFile) Then
+                File.Delete(sSideFile)
             End If
 
 
-            STR2 = Replace(filename, ".shp", ".ain")
-            If File.Exists(STR2) Then
-                File.Delete(STR2)
+            sSideFile = Replace(filename, ".shp", ".ain")
+            If File.Exists(sSideFile) Then
+                File.Delete(sSideFile)
             End If
 
-            STR2 = Replace(filename, ".shp", ".aih")
-            If File.Exists(STR2) Then
-                File.Delete(STR2)
+            sSideFile = Replace(filename, ".shp", ".aih")
+            If File.Exists(sSideFile) Then
+                File.Delete(sSideFile)
             End If
 
-            STR2 = Replace(filename, ".shp", ".sbn")
-            If File.Exists(STR2) Then
-                File.Delete(STR2)
+            sSideFile = Replace(filename, ".shp", ".sbn")
+            If File.Exists(sSideFile) Then
+                File.Delete(sSideFile)
             End If
 
-            STR2 = Replace(filename, ".shp", ".sbx")
-            If File.Exists(STR2) Then
-                File.Delete(STR2)
+            sSideFile = Replace(filename, ".shp", ".sbx")
+            If File.Exists(sSideFile) Then
+                File.Delete(sSideFile)
             End If
         End If
     End Sub

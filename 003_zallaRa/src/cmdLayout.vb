@@ -171,9 +171,9 @@ Public Class cmdLayout
         Dim pTextSym As ITextSymbol
         Dim pEPrps As IElementProperties
         Dim pEPrps2 As IElementProperties
-        Dim testEnv As IEnvelope = Nothing
-        Dim ptable2 As IEnvelope
-        Dim pMap2 As IEnvelope = Nothing
+        Dim titleEnv As IEnvelope = Nothing
+        Dim tableEnv As IEnvelope
+        Dim chartEnv As IEnvelope = Nothing
         Dim sTitleString As String = ""
         ' Page coordinates for PutCoords(xMin, yMin, xMax, yMax). For example, xPos 0.5 and Width8
         ' 8.0 give a band 7.5 units wide.
@@ -196,13 +196,13 @@ Public Class cmdLayout
                 ElseIf pEPrps2.Name = TITLE_ELEMENT_NAME Then
                     pText = CType(pElement, ITextElement)
                     sTitleString = pText.Text
-                    testEnv = pElement.Geometry.Envelope
+                    titleEnv = pElement.Geometry.Envelope
                 ElseIf pEPrps2.Name = TABLE_ELEMENT_NAME Then
                     pTableElement = pElement
-                    ptable2 = pTableElement.Geometry.Envelope
+                    tableEnv = pTableElement.Geometry.Envelope
                 ElseIf pEPrps2.Name = CHART_ELEMENT_NAME Then
                     pChartElement = pElement
-                    pMap2 = pChartElement.Geometry.Envelope
+                    chartEnv = pChartElement.Geometry.Envelope
                 End If
                 pElement = pGC.Next
             Loop
@@ -252,7 +252,7 @@ Public Class cmdLayout
                 pText = New TextElementClass
                 pTitleElement = CType(pText, IElement)
 
-                pTitleElement.Geometry = CType(testEnv, IGeometry)
+                pTitleElement.Geometry = CType(titleEnv, IGeometry)
 
                 'Assign Text to Text feature
                 Dim pTxSym As stdole.IFontDisp
@@ -332,7 +332,7 @@ Public Class cmdLayout
                 ' The old envelope is kept and the frame is rebuilt there. The user's placement
                 ' survives, and the rows are reread from the current statistics table.
                 pGC.DeleteElement(pTableElement)
-                ptable2 = pTableElement.Geometry.Envelope
+                tableEnv = pTableElement.Geometry.Envelope
 
                 'add a table to the map layout.
                 pTab = m_pFeatureWS.OpenTable(m_pPlanProps.PlanStatsTable)
@@ -347,13 +347,13 @@ Public Class cmdLayout
                     Dim rect As tagRECT
                     rect.top = 0
                     rect.left = 0
-                    rect.right = CInt(ptable2.Width)
-                    rect.bottom = CInt(ptable2.Height)
+                    rect.right = CInt(tableEnv.Width)
+                    rect.bottom = CInt(tableEnv.Height)
 
                     .Table = pTab
                     .Show(0, rect, True)
                 End With
-                pTableElement.Geometry = CType(ptable2, IGeometry)
+                pTableElement.Geometry = CType(tableEnv, IGeometry)
                 pEPrps = CType(pTableElement, IElementProperties)
                 pEPrps.Name = TABLE_ELEMENT_NAME
 
@@ -384,7 +384,7 @@ Public Class cmdLayout
                 pChartElement = GetChartImage()
 
                 ' A rebuilt chart keeps the envelope of the chart it replaces.
-                pChartElement.Geometry = CType(pMap2, IGeometry)
+                pChartElement.Geometry = CType(chartEnv, IGeometry)
                 pEPrps = CType(pChartElement, IElementProperties)
                 pEPrps.Name = CHART_ELEMENT_NAME
 

@@ -493,14 +493,14 @@ Public Class AssignDistrict
                 sTable = "out_" & Environment.TickCount.ToString.Trim("-")
                 Dim sOutputFeatureClass As String
                 sOutputFeatureClass = pWorkspace.PathName & IO.Path.DirectorySeparatorChar & sTable
-                Dim pDissolve2 As New Dissolve
-                pDissolve2.in_features = m_pSourceGeog
-                pDissolve2.out_feature_class = sOutputFeatureClass
+                Dim pDissolve As New Dissolve
+                pDissolve.in_features = m_pSourceGeog
+                pDissolve.out_feature_class = sOutputFeatureClass
                 ' Keeps one multipart output feature instead of one feature per separate piece.
-                pDissolve2.multi_part = "true"
-                pDissolve2.unsplit_lines = "false"
+                pDissolve.multi_part = "true"
+                pDissolve.unsplit_lines = "false"
                 pTempGP.AddOutputsToMap = False
-                pTempGP.Execute(pDissolve2, Nothing)
+                pTempGP.Execute(pDissolve, Nothing)
                 pInputFeatureClass = pFeatureWorkspace.OpenFeatureClass(sTable)
                 pEnumGeomBind.BindGeometrySource(Nothing, pInputFeatureClass)
             Catch ex As Exception

@@ -24,7 +24,7 @@ Public Class SelectToolsCursor
         Dim iconBitmap As Bitmap = New Bitmap(140, 27)
         Dim newIcon As IconInfo
         Dim newToolCursor As Cursor
-        Dim newIconPtr2 As IntPtr
+        Dim cursorPtr As IntPtr
         Dim bitMapPtr As IntPtr
 
         Dim g As Graphics = Graphics.FromImage(iconBitmap)
@@ -44,13 +44,13 @@ Public Class SelectToolsCursor
         ' ignores it.
         newIcon.fIcon = False
 
-        newIconPtr2 = CreateIconIndirect(newIcon)
+        cursorPtr = CreateIconIndirect(newIcon)
         DestroyIcon(bitMapPtr)
         DeleteObject(newIcon.hbmMask)
         DeleteObject(newIcon.hbmColor)
         iconBitmap.Dispose()
 
-        newToolCursor = New Cursor(newIconPtr2)
+        newToolCursor = New Cursor(cursorPtr)
         Return newToolCursor
 
     End Function
