@@ -24,13 +24,11 @@ Imports System.Runtime.InteropServices
     Public Function GetRecordSetBySQL(ByRef sql As String) As DAO.Recordset
         Dim dbsQDef As QueryDef
         Dim dbsRst As DAO.Recordset
-        Dim dbsRst2 As Object
         ' An empty name makes a temporary QueryDef that is not saved in QueryDefs. The snapshot is
         ' a read-only static copy.
         dbsQDef = m_pDAODB.CreateQueryDef("", sql)
         dbsRst = dbsQDef.OpenRecordset(RecordsetTypeEnum.dbOpenSnapshot)
-        dbsRst2 = dbsRst
-        GetRecordSetBySQL = dbsRst2
+        GetRecordSetBySQL = dbsRst
     End Function
 
     Public Sub UpdateQuery(ByVal sQueryName As String, _
@@ -60,16 +58,11 @@ Imports System.Runtime.InteropServices
     Public Function GetRecordSetByQDef(ByRef qdName As String) As DAO.Recordset
 
         Dim dbsRst As Recordset
-        Dim dbsRst2 As Object
-        Dim tck As Integer
-        tck = System.Environment.TickCount
         Try
             ' qdName may be a table name, a saved query name or an SQL statement. Any failure
             ' returns Nothing.
             dbsRst = m_pDAODB.OpenRecordset(qdName, RecordsetTypeEnum.dbOpenSnapshot)
-            dbsRst2 = dbsRst
-            tck = System.Environment.TickCount
-            GetRecordSetByQDef = dbsRst2
+            GetRecordSetByQDef = dbsRst
         Catch ex As Exception
             If Err.Number = 3190 Then
                 MsgBox("There are too many fields defined, uncheck some fields. This is a limitation of the microsoft jet engine.")

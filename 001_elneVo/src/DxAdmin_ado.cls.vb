@@ -155,7 +155,6 @@ L0:
         End Property
 
         Public Function GetDxAdminConnectString() As String
-            Dim sConnect As String = ""
             'encoded names for all the users
             Dim sDXUser As String = "dx"
             Dim sDXPassword As String = "<DX_PASSWORD>"
@@ -167,24 +166,20 @@ L0:
             ElseIf InitMain.g_DxVersion = "PERSONAL" Then
                 ConString = "Provider=" & InitMain.g_DataProvider & "; Data Source=" & (m_sDXWSPath)
             End If
-            sConnect = ConString
-            Return sConnect
+            Return ConString
         End Function
 
         Public Function GetDxBlobConnectString() As String
-            Dim sConnect As String = ""
             'encoded names for all the users
             Dim sDXUser As String = "dxdata"
             Dim sDXPassword As String = "<DXDATA_PASSWORD>"
             'for ADO and RDO open by odbc
             Dim ConString As String
             ConString = "DSN=" & m_pDataSource & ";UID=" & sDXUser & ";PWD=" & sDXPassword
-            sConnect = ConString
-            Return sConnect
+            Return ConString
         End Function
 
         Public Function GetDxDataConnectString() As String
-            Dim sConnect As String = ""
             'encoded names for all the users
             Dim sDXUser As String = "dxdata"
             Dim sDXPassword As String = "<DXDATA_PASSWORD>"
@@ -196,12 +191,10 @@ L0:
             ElseIf InitMain.g_DxVersion = "PERSONAL" Then
                 ConString = "Provider=" & InitMain.g_DataProvider & "; Data Source=" & (m_sDXWSPath)
             End If
-            sConnect = ConString
-            Return sConnect
+            Return ConString
         End Function
 
         Public Function GetDxUserConnectString() As String
-            Dim sConnect As String = ""
             'encoded names for all the users
             Dim sDXUser As String
             sDXUser = NetUserId.GetNTUserID
@@ -214,8 +207,7 @@ L0:
             ElseIf InitMain.g_DxVersion = "PERSONAL" Then
                 ConString = "Provider=" & InitMain.g_DataProvider & "; Data Source=" & (m_sDXWSPath)
             End If
-            sConnect = ConString
-            Return sConnect
+            Return ConString
         End Function
 
         Public Function GetDxDataWorkspace() As ESRI.ArcGIS.Geodatabase.IWorkspace

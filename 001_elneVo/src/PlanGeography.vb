@@ -660,7 +660,7 @@ EndProcessing:
         m_pTrackCancel = New CancelTrackerClass
 
         ' Window handle 0 creates the dialog without a parent window.
-        m_pStepProg = m_pProgfact.Create(CType(m_pTrackCancel, ESRI.ArcGIS.esriSystem.ITrackCancel), 0)
+        m_pStepProg = m_pProgfact.Create(m_pTrackCancel, 0)
         m_pProgDialog = CType(m_pStepProg, IProgressDialog2)
         m_pProgDialog.Animation = ESRI.ArcGIS.Framework.esriProgressAnimationTypes.esriProgressSpiral
         m_pProgDialog.Title = "Plan Geography"

@@ -483,10 +483,8 @@ ErrorHandler:
     End Sub
 
     Public Function GetADOWSString(ByVal sWSPath As String) As String
-        Dim sWSStr As String
         ' For a provider P and path C:\Plans\A.mdb this gives "Provider=P; Data
         ' Source=C:\Plans\A.mdb".
-        sWSStr = "Provider=" & g_DataProvider & "; Data Source=" & sWSPath
-        Return sWSStr
+        Return "Provider=" & g_DataProvider & "; Data Source=" & sWSPath
     End Function
 End Class

@@ -273,7 +273,6 @@ Module WriteXmlRPMS
         Dim counter As Short
         Dim strSQL As String
         Dim row As Integer
-        Dim heavyFolderPath As String
 
         href = Nothing
 
@@ -324,7 +323,6 @@ Module WriteXmlRPMS
                 ' and the first, most recent one is kept.
                 dict.Add(plan_name, plan_id)
 
-                heavyFolderPath = System.IO.Path.Combine(g_PlanHome, plan_name)
 
                 geog = "DXDATA.DXGEOG_" & plan_id
                 stats = "DXDATA.DXSTATS_" & plan_id
@@ -358,9 +356,7 @@ Module WriteXmlRPMS
     ''' space, for example " type" and "X" give  type="X".
     ''' </summary>
     Private Function GetAttributeString(ByRef key As String, ByRef val As String) As String
-        Dim line As String
-        line = key & "=" & q & System.Security.SecurityElement.Escape(val) & q
-        GetAttributeString = line
+        GetAttributeString = key & "=" & q & System.Security.SecurityElement.Escape(val) & q
 
     End Function
 

@@ -173,9 +173,7 @@ Module WriteXmlSAG
     End Function
 
     Private Function GetAttributeString(ByRef key As String, ByRef val As String) As String
-        Dim str As String
         ' Example: key "id" and value "7" give id="7".
-        str = key & "=" & q & System.Security.SecurityElement.Escape(val) & q
-        Return str
+        Return key & "=" & q & System.Security.SecurityElement.Escape(val) & q
     End Function
 End Module

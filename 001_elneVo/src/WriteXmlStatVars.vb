@@ -64,8 +64,6 @@ Module WriteXmlStatVars
     End Function
 
     Private Function GetAttributeString(ByRef key As String, ByRef val As String) As String
-        Dim str As String
-        str = key & "=" & q & System.Security.SecurityElement.Escape(val) & q
-        Return str
+        Return key & "=" & q & System.Security.SecurityElement.Escape(val) & q
     End Function
 End Module

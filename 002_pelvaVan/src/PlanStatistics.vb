@@ -255,7 +255,6 @@ PROC_ERR:
             Dim pQF As IQueryFilter
             Dim pUpdCursor As ICursor
             Dim pRow As IRow
-            Dim sWhere As String
             Dim pRowBuf As IRowBuffer
             Dim sDistName As String
             Dim nDistNum As Integer = m_pActivePlan.CurrentDistrictNumber
@@ -265,8 +264,7 @@ PROC_ERR:
             pInsCursor = pTransTab.Insert(True)
 
             pQF = New QueryFilter
-            sWhere = sSelJoinSQL
-            pQF.WhereClause = sWhere
+            pQF.WhereClause = sSelJoinSQL
             pQF.SubFields = "*"
 
             pUpdCursor = pTable.Update(pQF, False)

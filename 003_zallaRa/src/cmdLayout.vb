@@ -225,7 +225,7 @@ Public Class cmdLayout
                 Dim pEnvelope As IEnvelope
                 pEnvelope = New Envelope
                 pEnvelope.PutCoords(xPos, titleY, Width8, 10)
-                pTitleElement.Geometry = CType(pEnvelope, IGeometry)
+                pTitleElement.Geometry = pEnvelope
 
                 'Assign Text to Text feature
                 Dim pTxSym As stdole.IFontDisp
@@ -252,7 +252,7 @@ Public Class cmdLayout
                 pText = New TextElementClass
                 pTitleElement = CType(pText, IElement)
 
-                pTitleElement.Geometry = CType(titleEnv, IGeometry)
+                pTitleElement.Geometry = titleEnv
 
                 'Assign Text to Text feature
                 Dim pTxSym As stdole.IFontDisp
@@ -283,7 +283,7 @@ Public Class cmdLayout
                     mapEnv.PutCoords(0.5, 10.0, 8.0, 4.0)
                 End If
 
-                pMapElement.Geometry = CType(mapEnv, IGeometry)
+                pMapElement.Geometry = mapEnv
                 pEPrps = CType(pMapElement, IElementProperties)
                 pEPrps.Name = MAP_ELEMENT_NAME
                 pGC.UpdateElement(pMapElement)
@@ -323,7 +323,7 @@ Public Class cmdLayout
                     .Table = pTab
                     .Show(0, rect, True)
                 End With
-                pTableElement.Geometry = CType(pEnvelope, IGeometry)
+                pTableElement.Geometry = pEnvelope
                 pEPrps = CType(pTableElement, IElementProperties)
                 pEPrps.Name = TABLE_ELEMENT_NAME
 
@@ -353,7 +353,7 @@ Public Class cmdLayout
                     .Table = pTab
                     .Show(0, rect, True)
                 End With
-                pTableElement.Geometry = CType(tableEnv, IGeometry)
+                pTableElement.Geometry = tableEnv
                 pEPrps = CType(pTableElement, IElementProperties)
                 pEPrps.Name = TABLE_ELEMENT_NAME
 
@@ -373,7 +373,7 @@ Public Class cmdLayout
                     pEnv.PutCoords(xPos, 1.0, Width8, 3.0)
                 End If
 
-                pChartElement.Geometry = CType(pEnv, IGeometry)
+                pChartElement.Geometry = pEnv
                 pEPrps = CType(pChartElement, IElementProperties)
                 pEPrps.Name = CHART_ELEMENT_NAME
 
@@ -384,7 +384,7 @@ Public Class cmdLayout
                 pChartElement = GetChartImage()
 
                 ' A rebuilt chart keeps the envelope of the chart it replaces.
-                pChartElement.Geometry = CType(chartEnv, IGeometry)
+                pChartElement.Geometry = chartEnv
                 pEPrps = CType(pChartElement, IElementProperties)
                 pEPrps.Name = CHART_ELEMENT_NAME
 

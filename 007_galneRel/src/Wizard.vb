@@ -131,8 +131,7 @@ L0:
 
     Private Function SetFontSize(ByVal newsize As Int16, ByVal control As Control) As Drawing.Font
         ' Keeps the control's font name and style and changes only the size.
-        Dim v As Drawing.Font = New Drawing.Font(control.Font.Name, CType(newsize, Single), control.Font.Style)
-        Return v
+        Return New Drawing.Font(control.Font.Name, newsize, control.Font.Style)
     End Function
 
     Public WriteOnly Property FontSize() As Int16
@@ -156,8 +155,7 @@ L0:
     End Property
 
     Private Function SetFontName(ByVal newName As String, ByVal control As Control) As Drawing.Font
-        Dim v As Drawing.Font = New Drawing.Font(newName, control.Font.Size, control.Font.Style)
-        Return v
+        Return New Drawing.Font(newName, control.Font.Size, control.Font.Style)
     End Function
 
     Public WriteOnly Property FontName() As String

@@ -23,7 +23,6 @@ Public Class SelectToolsCursor
 
         Dim iconBitmap As Bitmap = New Bitmap(140, 27)
         Dim newIcon As IconInfo
-        Dim newToolCursor As Cursor
         Dim cursorPtr As IntPtr
         Dim bitMapPtr As IntPtr
 
@@ -50,8 +49,7 @@ Public Class SelectToolsCursor
         DeleteObject(newIcon.hbmColor)
         iconBitmap.Dispose()
 
-        newToolCursor = New Cursor(cursorPtr)
-        Return newToolCursor
+        Return New Cursor(cursorPtr)
 
     End Function
 
