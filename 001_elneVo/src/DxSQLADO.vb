@@ -49,7 +49,7 @@ Public Class DxSQLADO
         ' only the view name.
         select_sql = GetCurrentStatsSql()
 
-        ' Bug 1888 - use planID for view name
+        ' Use planID for view name
         viewname = "dxstats_" & plan.PlanID
         ' The view name is built from the plan id; plan 7 gives dxstats_7.
         sql = sql & "create view " & viewname & " as " 'For Oracle
@@ -84,7 +84,7 @@ Public Class DxSQLADO
         select_sql = select_sql & "and sa.total > 0 "
         select_sql = select_sql & "group by "
         select_sql = select_sql & "p.dist_id "
-        ' Bug 1888 - use planID for view name
+        ' Use planID for view name
         viewname = "dxstats_" & m_pPlanObj.PlanID
 
         'For MS Access

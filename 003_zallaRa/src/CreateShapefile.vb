@@ -143,7 +143,7 @@ Public Class CreateShapefile
 
     Private Sub ICommand_OnClick() Implements ESRI.ArcGIS.SystemUI.ICommand.OnClick
 
-        ' GL #5678: Changed cursor to hourglass when process takes over a second.
+        ' Changed cursor to hourglass when process takes over a second.
         m_pMouseCursor.SetCursor(2)
 
         'create shapefile from redistricting plan
@@ -257,7 +257,7 @@ Public Class CreateShapefile
 ' Reached after the normal path and after both rejected cases; this block resets the cursor and
 ' releases references.
 Exit_Sub:
-        ' GL #5678: Cursor should be set to default when the process is finished.
+        ' Cursor should be set to default when the process is finished.
         m_pMouseCursor.SetCursor(0)
         pGxDialog = Nothing
         m_pPlanProp = Nothing
