@@ -166,7 +166,7 @@ Public Class DistrictRenderer
         Get
             Dim pLegendGroup As ILegendGroup
 
-            If m_iSymbologyType = 2 Then
+            If m_iSymbologyType = SYMBOLOGY_SINGLECOLOR Then
                 pLegendGroup = m_pSingleColorGroup
             Else
                 pLegendGroup = m_pLegendGroup
@@ -565,7 +565,7 @@ Public Class DistrictRenderer
                     pFeature = Cursor.NextFeature()
                     ' In single-colour mode every feature uses class 0 of the single-colour group,
                     ' which CreateLegend must already have added.
-                    If m_iSymbologyType = 2 Then 'get single color 
+                    If m_iSymbologyType = SYMBOLOGY_SINGLECOLOR Then 'get single color 
                         pFillSymbolB = m_pSingleColorGroup.Class(0).Symbol 'get single color
                     End If
                     Do Until pFeature Is Nothing
@@ -573,7 +573,7 @@ Public Class DistrictRenderer
                         ' set pFillSymbolB
                         PICnt = CInt(CStr(pFeature.Value(m_pPlan.Districts.DistrictIDField)))
                         Dim pRelOp As IRelationalOperator
-                        If Not (m_iSymbologyType = 2) Then 'not a single color but multiple colors
+                        If Not (m_iSymbologyType = SYMBOLOGY_SINGLECOLOR) Then 'not a single color but multiple colors
                             For iDisID = 0 To m_pPlan.Districts.DistrictCount - 1
                                 If PICnt = m_pPlan.Districts.District(iDisID).DistrictNumber Then
                                     ' A number outside the legend's class range leaves the symbol
@@ -693,7 +693,7 @@ Public Class DistrictRenderer
             Dim pPlanSymbology As PlanSymbology
             pPlanSymbology = New pelvaVan.PlanSymbology
 
-            If m_iSymbologyType = 0 Or m_iSymbologyType = 1 Then
+            If m_iSymbologyType = SYMBOLOGY_SOLIDFILL Or m_iSymbologyType = SYMBOLOGY_DROPLINE Then
                 If Not m_pLegendGroup Is Nothing Then
                     For iClassIndex = 0 To m_pLegendGroup.ClassCount - 1
                         m_pLegendGroup.Class(iClassIndex).Symbol = pPlanSymbology.GetDistrictSymbol(m_pLegendGroup.Class(iClassIndex).Symbol, m_iSymbologyType, m_iFillType)

@@ -118,7 +118,7 @@ Imports System.Environment
             m_bAutoAssign = False
             m_bAutoPreview = True
             m_bStatsUpdated = True
-            m_iSymbologyType = 1 'single Color
+            m_iSymbologyType = SYMBOLOGY_DROPLINE
             m_iFillType = 0 'district number
             m_bDistrictLabels = True
             m_bSelection = False
@@ -2413,7 +2413,7 @@ errhandler:
                 ' standalone tables are cleared first.
                 m_pLayers.DeleteLayer(m_pLayers.Layer(0))
             End If
-            m_iSymbologyType = 1
+            m_iSymbologyType = SYMBOLOGY_DROPLINE
             m_bDistrictLabels = True
 
             Dim bLoaded As Boolean

@@ -56,7 +56,7 @@ Public Class PlanSymbology
 
         ' Types 1 and 2 change the passed symbol itself and return that same object. Type 0
         ' returns a new symbol. Any other type returns Nothing.
-        If iSymbologyType = 1 Then
+        If iSymbologyType = SYMBOLOGY_DROPLINE Then
             'change the symbol to simple fill with conditional outline
             If pSymbol.Style <> esriSimpleFillStyle.esriSFSNull Then
                 pCartographicLineSymbol = New CartographicLineSymbol
@@ -72,7 +72,7 @@ Public Class PlanSymbology
                 pSymbol.Outline = pCartographicLineSymbol
             End If
             GetDistrictSymbol = pSymbol
-        ElseIf iSymbologyType = 0 Then
+        ElseIf iSymbologyType = SYMBOLOGY_SOLIDFILL Then
             'Create a simple fill symbol using gray outlines for the districts with actual fill color for the
             'labels categories. In this case the pSymbol's color property is rgbcolor for the label categories
             pSimpleFillSymbol = New SimpleFillSymbol
@@ -117,7 +117,7 @@ Public Class PlanSymbology
             pSimpleFillSymbol = Nothing
             pRgbColor1 = Nothing
             pSimpleLineSymbol1 = Nothing
-        ElseIf iSymbologyType = 2 Then
+        ElseIf iSymbologyType = SYMBOLOGY_SINGLECOLOR Then
             'if the pSymbol's style is not null then the symbology type is by fill color.  In this case 
             'the simple fill symbol's outline property will be used to distinguish different lock status. 
             'else this fill symbology uses outline colors to distinguish the lock status.  In this case 

@@ -420,7 +420,7 @@ StandardExit:
 
         ' Symbology type 2 (SYMBOLOGY_SINGLECOLOR) skips the XML colours, and the fill keeps its
         ' default colour.
-        If pPlanProp.SymbologyType <> 2 Then
+        If pPlanProp.SymbologyType <> SYMBOLOGY_SINGLECOLOR Then
           ' This is Nothing when the colour list has no entry for the district.
           pOutlineSymbol.Color = GetColorFromXML(valuesXML, iDist_ID)
           pSimpleFillSymbol.Color = pOutlineSymbol.Color
