@@ -33,7 +33,7 @@ Public Class AdminTests
         Return {sg.SGNameID, sa.SANameID}
     End Function
 
-    ' J2: Create Plan Workspace copies the shipped template into PLAN_HOME.
+    ' Create Plan Workspace copies the shipped template into PLAN_HOME.
     <Fact>
     Public Sub CreateWorkspaceMakesThePlanWorkspaceFromTheTemplate()
         Dim sWS As String = Command(Of esriDistGenPF.CreateDXWorkspace)().CreateWorkspace("Congressional")
@@ -41,7 +41,7 @@ Public Class AdminTests
         Assert.Equal(0, Workspace(sWS).OpenTable("DX_SG").RowCount(Nothing))
     End Sub
 
-    ' J3: Add Source Geography copies the shapefile into the workspace and records its key in DX_SG.
+    ' Add Source Geography copies the shapefile into the workspace and records its key in DX_SG.
     <Fact>
     Public Sub AddSourceGeographyCopiesTheShapefileAndRecordsItsKey()
         Dim sWS As String = Command(Of esriDistGenPF.CreateDXWorkspace)().CreateWorkspace("Congressional")
@@ -51,7 +51,7 @@ Public Class AdminTests
         Assert.Equal({"1", "tracts", "GEOID"}, {CStr(row.Value(0)), CStr(row.Value(2)), CStr(row.Value(3))})
     End Sub
 
-    ' J4: Add Source Attributes records the universe and target totals and the statistics variables.
+    ' Add Source Attributes records the universe and target totals and the statistics variables.
     <Fact>
     Public Sub AddSourceAttributesRecordsTotalsAndVariables()
         Dim sWS As String = Command(Of esriDistGenPF.CreateDXWorkspace)().CreateWorkspace("Congressional")
@@ -63,7 +63,7 @@ Public Class AdminTests
         Assert.Equal("POP_DEV", vars.NextRow.Value(1))
     End Sub
 
-    ' J5: Remove Source Attributes and Remove Source Geography take unused sources out again.
+    ' Remove Source Attributes and Remove Source Geography take unused sources out again.
     <Fact>
     Public Sub RemoveCommandsTakeUnusedSourcesOut()
         Dim sWS As String = Command(Of esriDistGenPF.CreateDXWorkspace)().CreateWorkspace("Congressional")
@@ -74,7 +74,7 @@ Public Class AdminTests
         Assert.False(DirectCast(Workspace(sWS), IWorkspace2).NameExists(esriDatasetType.esriDTFeatureClass, "tracts"))
     End Sub
 
-    ' J6: Create New Plan makes the plan's tables, geography, statistics queries, XML and document.
+    ' Create New Plan makes the plan's tables, geography, statistics queries, XML and document.
     <Fact>
     Public Sub CreateNewPlanMakesThePlan()
         Dim sWS As String = Command(Of esriDistGenPF.CreateDXWorkspace)().CreateWorkspace("Congressional")

@@ -4,7 +4,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports Xunit
 
-' J9, J10, J12-J14 on a 5 x 4 plan with 3 districts: units T1..T20 (T1 at the bottom left, T6 above it), POP 100 x n.
+' Editing jobs on a 5 x 4 plan with 3 districts: units T1..T20 (T1 at the bottom left, T6 above it), POP 100 x n.
 Public Class EditTests
     Implements IDisposable
     Private m_app As Application
@@ -93,7 +93,7 @@ Public Class EditTests
         Return lv.Items.Cast(Of ListViewItem).Select(Function(it) it.SubItems(1).Text & "=" & it.SubItems(2).Text).ToArray()
     End Function
 
-    ' J9: the combo box lists the districts under the plan's caption and makes the picked one current.
+    ' The combo box lists the districts under the plan's caption and makes the picked one current.
     <Fact>
     Public Sub ComboBoxMakesThePickedDistrictCurrent()
         PickDistrict(2)
@@ -104,7 +104,7 @@ Public Class EditTests
         Assert.Equal("D2", DirectCast(m_ext.Plan, esriDistGenPlan.IPlanProperties).CurrentDistrictName)
     End Sub
 
-    ' J9: before any district is picked the current district is Unassigned, by name too: a selection previews and assigns as one.
+    ' Before any district is picked the current district is Unassigned, by name too: a selection previews and assigns as one.
     <Fact>
     Public Sub BeforeAnyDistrictIsPickedASelectionPreviewsAndAssignsAsUnassigned()
         Click(Of zallaRa.StartEditing)()
@@ -114,7 +114,7 @@ Public Class EditTests
         Assert.Equal({"Unassigned=21000"}, Populations("lvCurrentStat"))
     End Sub
 
-    ' J10: Start Editing backs up the plan table, Save Edits keeps the edits, Stop Editing ends the session and drops the backup.
+    ' Start Editing backs up the plan table, Save Edits keeps the edits, Stop Editing ends the session and drops the backup.
     <Fact>
     Public Sub StartSaveStopEditingKeepTheSavedAssignment()
         Dim edit As pelvaVan.IDxEdit = m_ext
@@ -130,7 +130,7 @@ Public Class EditTests
         Assert.Equal({"T1", "T2"}, Units(1))
     End Sub
 
-    ' J12: Assign Selection moves the selected units to the current district, in the plan table and the plan geography.
+    ' Assign Selection moves the selected units to the current district, in the plan table and the plan geography.
     <Fact>
     Public Sub AssignSelectionMovesTheUnitsToTheCurrentDistrict()
         Click(Of zallaRa.StartEditing)()
@@ -141,7 +141,7 @@ Public Class EditTests
         AssertGeographyFollowsPlanTable()
     End Sub
 
-    ' J13: with automatic preview off, Preview Statistics shows the selection's populations on the proposed tab.
+    ' With automatic preview off, Preview Statistics shows the selection's populations on the proposed tab.
     <Fact>
     Public Sub PreviewStatisticsShowsTheProposedPopulations()
         DirectCast(m_ext, pelvaVan.IDxProperties).AutoPreview = False
@@ -152,7 +152,7 @@ Public Class EditTests
         Assert.Equal(20, Units(0).Length)
     End Sub
 
-    ' J14: Undo takes the last assignment back and Redo makes it again, in the plan table, the geography and the statistics.
+    ' Undo takes the last assignment back and Redo makes it again, in the plan table, the geography and the statistics.
     <Fact>
     Public Sub UndoAndRedoTheLastAssignment()
         Click(Of zallaRa.StartEditing)()
@@ -169,7 +169,7 @@ Public Class EditTests
         AssertGeographyFollowsPlanTable()
     End Sub
 
-    ' J12 from 5,000 units up: the selection is dissolved by the geoprocessor into the scratch workspace, then assigned.
+    ' Assign Selection from 5,000 units up: the selection is dissolved by the geoprocessor into the scratch workspace, then assigned.
     <Fact>
     Public Sub AssignSelectionOfManyUnitsGoesThroughDissolve()
         OpenPlan(100, 50)

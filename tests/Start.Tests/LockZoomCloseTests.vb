@@ -6,7 +6,7 @@ Imports ESRI.ArcGIS.SystemUI
 Imports Xunit
 
 Public Class LockZoomCloseTests
-    ' J15: with editing started, the Lock/Unlock tool clicked on a unit locks it in the plan table; a second click unlocks it.
+    ' With editing started, the Lock/Unlock tool clicked on a unit locks it in the plan table; a second click unlocks it.
     <Fact>
     Public Sub LockToolLocksAndUnlocksTheClickedUnit()
         Dim app As Application = OpenForEditing(3, 1, 2)
@@ -16,7 +16,7 @@ Public Class LockZoomCloseTests
         Assert.Equal("T1 0 UNLOCKED|T2 0 UNLOCKED|T3 0 UNLOCKED", Units(app))
     End Sub
 
-    ' J16: Zoom To Plan shows the plan widened by 5%; Zoom to unassigned shows the unassigned area; the host's Zoom To Selected the selection.
+    ' Zoom To Plan shows the plan widened by 5%; Zoom to unassigned shows the unassigned area; the host's Zoom To Selected the selection.
     <Fact>
     Public Sub ZoomCommandsShowThePlanTheUnassignedAreaAndTheSelection()
         Dim app As Application = OpenForEditing(3, 1, 2)
@@ -30,7 +30,7 @@ Public Class LockZoomCloseTests
         Assert.Equal({2.5, 0.5, 1.0}, {(view.Extent.XMin + view.Extent.XMax) / 2, (view.Extent.YMin + view.Extent.YMax) / 2, view.Extent.Height})
     End Sub
 
-    ' J8 and the rule it rests on: a locked unit is left out of the next assignment; saved, closed and reopened, the plan
+    ' Saving edits, and the rule it rests on: a locked unit is left out of the next assignment; saved, closed and reopened, the plan
     ' keeps its assignments, and the plan XML written on close reads back with them.
     <Fact>
     Public Sub LockedUnitIsLeftOutOfAssignmentAndSavedPlanReopensWithIt()
@@ -53,7 +53,7 @@ Public Class LockZoomCloseTests
         Assert.Equal({"0 100", "1 500"}, xml.SelectNodes("//DistStats/rowset/row").Cast(Of Xml.XmlNode).Select(Function(r) r.ChildNodes(0).InnerText.Trim() & " " & r.ChildNodes(2).InnerText.Trim()))
     End Sub
 
-    ' J8: the plan XML a save writes stays XML when the description and the user's details hold & or <.
+    ' The plan XML a save writes stays XML when the description and the user's details hold & or <.
     <Fact>
     Public Sub SavedPlanXmlKeepsTextWithAmpersandsAndAngleBrackets()
         Dim app As Application = TestPlan.OpenNewPlan(2, 1, 2)

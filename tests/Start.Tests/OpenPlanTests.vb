@@ -4,7 +4,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports Xunit
 
 Public Class OpenPlanTests
-    ' J7: a plan made by the admin commands opens in the host: a valid plan, both layers in "Layers", the join and the statistics.
+    ' A plan made by the admin commands opens in the host: a valid plan, both layers in "Layers", the join and the statistics.
     <Fact>
     Public Sub OpeningAPlanLoadsItsLayersJoinAndStatistics()
         Dim app As Application = TestPlan.OpenNewPlan(6, 1, 3)

@@ -63,7 +63,7 @@ Public Class PlanGeographyTests
         DirectCast(app.GetCommand(t), ESRI.ArcGIS.SystemUI.ICommand).OnClick()
     End Sub
 
-    ' J4: Add Source Attributes on a nested census totals the level a new plan starts at (the counties, 1000 + 2000), so the ideal is half of that.
+    ' Add Source Attributes on a nested census totals the level a new plan starts at (the counties, 1000 + 2000), so the ideal is half of that.
     <Fact>
     Public Sub NestedCensusTotalsAreThoseOfTheLevelAPlanStartsAt()
         Dim app As Application = Nothing
@@ -71,7 +71,7 @@ Public Class PlanGeographyTests
         Assert.Equal({3000.0, 1500.0}, {Plan(app).TotalPop, Plan(app).IdealPop})
     End Sub
 
-    ' J27: the plan geography goes to a shapefile with the statistics of each district; a statistics field name over ten characters is cut to ten.
+    ' The plan geography goes to a shapefile with the statistics of each district; a statistics field name over ten characters is cut to ten.
     <Fact>
     Public Sub CreateShapefileWritesDistrictsWithTheirStatistics()
         Dim app As Application = Nothing
@@ -96,7 +96,7 @@ Public Class PlanGeographyTests
         Assert.Equal({"1:D1:1000:True:4", "2:D2:2000:True:4"}, found)
     End Sub
 
-    ' J28: Repair Plan Geography rebuilds the district polygons from the plan table.
+    ' Repair Plan Geography rebuilds the district polygons from the plan table.
     <Fact>
     Public Sub RepairRebuildsDistrictPolygonsFromThePlanTable()
         Dim app As Application = Nothing
@@ -107,7 +107,7 @@ Public Class PlanGeographyTests
         Assert.Equal("1|D1|4 2|D2|4", Rows(db, "select DIST_ID, DIST_NAME, SHAPE_Area from DX_GEOG_1 where SHAPE_Area > 0 order by DIST_ID"))
     End Sub
 
-    ' J29: Explode All to tracts, then to blocks, changes the plan's units, unlocked as the lock tool, renderer and selection take them; UnExplode gives the counties back as they were.
+    ' Explode All to tracts, then to blocks, changes the plan's units, unlocked as the lock tool, renderer and selection take them; UnExplode gives the counties back as they were.
     <Fact>
     Public Sub ExplodeAllThenUnExplodeRestoresThePlanTable()
         Dim app As Application = Nothing
@@ -122,7 +122,7 @@ Public Class PlanGeographyTests
         Assert.Equal(before, Rows(db, "select * from DX_PLAN_1 order by SG_ID"))
     End Sub
 
-    ' J29: a unit exploded into its children (the Explode tools), while under a preview, gives children proposed as they stand; merged back into its parent (the UnExplode Selection tool).
+    ' A unit exploded into its children (the Explode tools), while under a preview, gives children proposed as they stand; merged back into its parent (the UnExplode Selection tool).
     <Fact>
     Public Sub ExplodedUnitMergesBackIntoItsParent()
         Dim app As Application = Nothing

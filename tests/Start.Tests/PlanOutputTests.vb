@@ -109,7 +109,7 @@ Public Class PlanOutputTests
         Run(GetType(zallaRa.Import), New Dictionary(Of String, Action(Of Form)) From {{"Import Plan", Click("Yes")}, {"Open", FileDialog(sFile)}})
     End Sub
 
-    ' J23: the Plan Report shows each district's population sum and deviation, and saves that text.
+    ' The Plan Report shows each district's population sum and deviation, and saves that text.
     <Fact>
     Public Sub PlanReportShowsAndSavesTheDistrictSums()
         Assign(1, 1, 2, 0)
@@ -119,7 +119,7 @@ Public Class PlanOutputTests
         Assert.Equal(shown & vbCrLf, IO.File.ReadAllText(sFile))
     End Sub
 
-    ' J24: Plan Layout shows the page layout with the plan's title, the map frame, the statistics table and the chart picture.
+    ' Plan Layout shows the page layout with the plan's title, the map frame, the statistics table and the chart picture.
     <Fact>
     Public Sub PlanLayoutHoldsTitleMapTableAndChart()
         DirectCast(m_app.GetCommand(GetType(esriDistGenDW.cmdChart)), ICommand).OnClick()
@@ -135,7 +135,7 @@ Public Class PlanOutputTests
         Assert.NotNull(DirectCast(elements("DX_PLANCHART_ELEMENT"), BmpPictureElement).Picture.Image)
     End Sub
 
-    ' J24: Plan Layout run again rebuilds the statistics table where it stood, its first column (the district key) still hidden.
+    ' Plan Layout run again rebuilds the statistics table where it stood, its first column (the district key) still hidden.
     <Fact>
     Public Sub PlanLayoutRunAgainKeepsTheTablesFirstColumnHidden()
         DirectCast(m_app.GetCommand(GetType(esriDistGenDW.cmdChart)), ICommand).OnClick()
@@ -147,7 +147,7 @@ Public Class PlanOutputTests
         Assert.Equal(1, DirectCast(table, ESRI.ArcGIS.ArcMapUI.ITableFrame).StartCol)
     End Sub
 
-    ' J25: Export Plan writes the district count, the key field and each unit's district.
+    ' Export Plan writes the district count, the key field and each unit's district.
     <Fact>
     Public Sub ExportPlanWritesEachUnitsDistrict()
         Assign(1, 1, 2, 0)
@@ -156,7 +156,7 @@ Public Class PlanOutputTests
         Assert.Equal({" 2 ", "GEOID", "T1,1", "T2,1", "T3,2", "T4,0"}, IO.File.ReadAllLines(sFile))
     End Sub
 
-    ' J26: Import Plan replaces the plan table's assignments and rebuilds the district polygons.
+    ' Import Plan replaces the plan table's assignments and rebuilds the district polygons.
     <Fact>
     Public Sub ImportPlanReplacesTheAssignmentsAndDistricts()
         Dim sFile As String = TempFile()
@@ -165,7 +165,7 @@ Public Class PlanOutputTests
         Assert.Equal("T1=2 T2=0 T3=1 T4=1 | 0:1-2 1:2-4 2:0-1", Districts())
     End Sub
 
-    ' J26: declining a file with more districts than the plan leaves the plan's assignments as they were.
+    ' Declining a file with more districts than the plan leaves the plan's assignments as they were.
     <Fact>
     Public Sub ImportDeclinedForMoreDistrictsKeepsTheAssignments()
         Assign(1, 1, 2, 0)
@@ -179,7 +179,7 @@ Public Class PlanOutputTests
         Assert.Equal(before, Districts())
     End Sub
 
-    ' J27: Create Shapefile (saved, then added to the map) writes each district's length and numeric statistics, and the
+    ' Create Shapefile (saved, then added to the map) writes each district's length and numeric statistics, and the
     ' host lists its layer in the table of contents.
     <Fact>
     Public Sub CreateShapefileWritesNumbersAndListsItsLayer()

@@ -37,7 +37,7 @@ Public Class PlanSettingsTests
         Return DirectCast(DirectCast(app.Document, IMxDocument).FocusMap.Layer(0), IGeoFeatureLayer)
     End Function
 
-    ' J19: Plan Properties sets a new optimal value; the statistics queries and the statistics window follow, and the caption shows it.
+    ' Plan Properties sets a new optimal value; the statistics queries and the statistics window follow, and the caption shows it.
     <Fact>
     Public Sub PlanPropertiesChangesTheIdealPopulationAndTheStatisticsFollow()
         Dim app As Application = TestPlan.OpenNewPlan(3, 2, 2)
@@ -90,7 +90,7 @@ Public Class PlanSettingsTests
         Assert.Equal(1050.0, CDbl(plan.IdealPop))
     End Sub
 
-    ' J20: Preferences: assigning at once forces the immediate statistics preview, and both reach the extension.
+    ' Preferences: assigning at once forces the immediate statistics preview, and both reach the extension.
     <Fact>
     Public Sub PreferencesSetAutoAssignAndWithItAutoPreview()
         Dim app As Application = TestPlan.OpenNewPlan(2, 1, 2)
@@ -106,7 +106,7 @@ Public Class PlanSettingsTests
         Assert.True(props.AutoPreview)
     End Sub
 
-    ' J21: Symbology: a cross-hatched multi-colour fill reaches the plan layer's renderer, each district in its style colour.
+    ' Symbology: a cross-hatched multi-colour fill reaches the plan layer's renderer, each district in its style colour.
     <Fact>
     Public Sub SymbologyGivesThePlanLayerCrossHatchedDistrictFills()
         Dim app As Application = TestPlan.OpenNewPlan(2, 1, 2)
@@ -124,7 +124,7 @@ Public Class PlanSettingsTests
         Assert.Equal({141, 211, 199}, {color.Red, color.Green, color.Blue})
     End Sub
 
-    ' J22: the District Colors page of the layer's properties gives a district a new colour and name: legend, plan colours, plan table.
+    ' The District Colors page of the layer's properties gives a district a new colour and name: legend, plan colours, plan table.
     <Fact>
     Public Sub DistrictColorsPageRecoloursAndRenamesADistrict()
         Dim app As Application = TestPlan.OpenNewPlan(2, 1, 2)

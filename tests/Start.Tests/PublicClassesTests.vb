@@ -4,7 +4,7 @@ Imports ESRI.ArcGIS.SystemUI
 Imports Xunit
 
 Public Class PublicClassesTests
-    ' J31: the Locator tool's dialog refuses a key that is not in the plan (T99) and, opened again, given a unit's key, zooms the
+    ' The Locator tool's dialog refuses a key that is not in the plan (T99) and, opened again, given a unit's key, zooms the
     ' map to that unit (T5, the square (1,1)-(2,2)), widened to the window.
     <Fact>
     Public Sub LocatorToolRefusesAMissingKeyAndZoomsToTheUnitWhoseKeyIsTyped()
@@ -44,7 +44,7 @@ Public Class PublicClassesTests
         Assert.Equal({1.5, 1.0, 2.0}, {Math.Round((extent.XMin + extent.XMax) / 2, 9), extent.YMin, extent.YMax})
     End Sub
 
-    ' J33: opening a plan records "Opened Plan" in its history through PlanManager.RecordPlanAction, as the extension calls it.
+    ' Opening a plan records "Opened Plan" in its history through PlanManager.RecordPlanAction, as the extension calls it.
     <Fact>
     Public Sub OpeningAPlanWritesAHistoryEntry()
         Dim app As Application = TestPlan.OpenNewPlan(2, 1, 2)
@@ -54,7 +54,7 @@ Public Class PublicClassesTests
         Assert.Equal({"Opened Plan Plan1", elneVo.InitMain.g_sUserName}, {action.@desc, action.@user})
     End Sub
 
-    ' J33: the plan's folder zipped and unzipped into an empty folder (DxZipUtil); the plan XML the plan's row holds as a blob
+    ' The plan's folder zipped and unzipped into an empty folder (DxZipUtil); the plan XML the plan's row holds as a blob
     ' is retrieved to a file (DxBlobUtil_ado on the personal store).
     <Fact>
     Public Sub APlanFolderZipsAndUnzipsAndItsXmlBlobIsRetrieved()
@@ -73,7 +73,7 @@ Public Class PublicClassesTests
         Assert.Equal(IO.File.ReadAllText(IO.Path.Combine(sFolder, "Plan1.xml")), IO.File.ReadAllText(sFolder & ".xml"))
     End Sub
 
-    ' J33: the plan XML the plan's row holds is written to a file as its text by DxBlobUtil_ado.RetrieveClob.
+    ' The plan XML the plan's row holds is written to a file as its text by DxBlobUtil_ado.RetrieveClob.
     <Fact>
     Public Sub ThePlansXmlBlobIsRetrievedAsText()
         Dim app As Application = TestPlan.OpenNewPlan(2, 1, 2)
@@ -87,7 +87,7 @@ Public Class PublicClassesTests
         Assert.Equal(IO.File.ReadAllText(IO.Path.Combine(IO.Path.ChangeExtension(plan.PlanWorkspacePath, Nothing) & "_dxm", "Plan1.xml")), IO.File.ReadAllText(sFile))
     End Sub
 
-    ' J34: the statistics-variables catalogue XML (DxData.GetStatVarsXml) is written from the open plan's store, one var per DX_VARS row,
+    ' The statistics-variables catalogue XML (DxData.GetStatVarsXml) is written from the open plan's store, one var per DX_VARS row,
     ' into LOG_HOME as aidist.ini ships it (Logs, beside the assemblies, where the host is started).
     <Fact>
     Public Sub StatisticsVariablesCatalogueIsWrittenFromThePersonalStore()

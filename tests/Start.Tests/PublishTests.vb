@@ -55,7 +55,7 @@ Public Class PublishTests
         m_portal = portal
     End Sub
 
-    ' J30: Publish Plan signs in, packages the plan geography and adds it to the folder typed, with its title, summary and tags as typed, shared to the group checked.
+    ' Publish Plan signs in, packages the plan geography and adds it to the folder typed, with its title, summary and tags as typed, shared to the group checked.
     <Fact>
     Public Sub PublishPlanPutsThePackageInTheChosenFolderWithTagsSharedToTheGroup()
         If Environment.GetEnvironmentVariable("TEMP") Is Nothing Then Environment.SetEnvironmentVariable("TEMP", Path.GetTempPath())

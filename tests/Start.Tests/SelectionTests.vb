@@ -70,7 +70,7 @@ Public Class SelectionTests
         Return lv.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text & "=" & i.SubItems(2).Text).ToArray()
     End Function
 
-    ' J11: a drag with the default tool selects the units in the box; the statistics show the selection as District 1's.
+    ' A drag with the default tool selects the units in the box; the statistics show the selection as District 1's.
     <Fact>
     Public Sub DefaultToolSelectsTheUnitsInTheDraggedBox()
         Dim app = EditPlan()
@@ -83,7 +83,7 @@ Public Class SelectionTests
         Assert.Contains("D1=300", Tab("lvProposedStat"))
     End Sub
 
-    ' J11: the circle tool (press at the centre, move to the radius, double click) selects the units the circle touches.
+    ' The circle tool (press at the centre, move to the radius, double click) selects the units the circle touches.
     <Fact>
     Public Sub CircleToolSelectsTheUnitsTheCircleTouches()
         Dim app = EditPlan()
@@ -95,7 +95,7 @@ Public Class SelectionTests
         Assert.Equal({"T2", "T5", "T6", "T7", "T10"}, Selected(app))
     End Sub
 
-    ' J11: the line tool (a click for each vertex, a double click at the end) selects the units the line crosses.
+    ' The line tool (a click for each vertex, a double click at the end) selects the units the line crosses.
     <Fact>
     Public Sub LineToolSelectsTheUnitsTheLineCrosses()
         Dim app = EditPlan()
@@ -105,7 +105,7 @@ Public Class SelectionTests
         Assert.Equal({"T1", "T2", "T6", "T10"}, Selected(app))
     End Sub
 
-    ' J11: the polygon tool selects the units the drawn polygon overlaps.
+    ' The polygon tool selects the units the drawn polygon overlaps.
     <Fact>
     Public Sub PolygonToolSelectsTheUnitsInThePolygon()
         Dim app = EditPlan()
@@ -115,7 +115,7 @@ Public Class SelectionTests
         Assert.Equal({"T8", "T11", "T12"}, Selected(app))
     End Sub
 
-    ' J11: Select by Attributes (the context menu's first item) runs the query the dialog builds.
+    ' Select by Attributes (the context menu's first item) runs the query the dialog builds.
     <Fact>
     Public Sub SelectByAttributesSelectsTheUnitsTheQueryFinds()
         Dim app = EditPlan()
@@ -133,7 +133,7 @@ Public Class SelectionTests
         Assert.Equal({"D1=2300"}, Tab("lvAssignmentStat"))
     End Sub
 
-    ' J11: Select by Attributes' Close button (the dialog's Cancel button) removes the census join and closes the dialog.
+    ' Select by Attributes' Close button (the dialog's Cancel button) removes the census join and closes the dialog.
     <Fact>
     Public Sub SelectByAttributesCloseRemovesTheJoinAndClosesTheDialog()
         Dim app = EditPlan()
@@ -153,7 +153,7 @@ Public Class SelectionTests
         Assert.Equal(iFields, layer.DisplayTable.Fields.FieldCount)
     End Sub
 
-    ' J11: Select by Location selects the units related to the selected features of another layer, a shapefile of two
+    ' Select by Location selects the units related to the selected features of another layer, a shapefile of two
     ' polygons added to the map as the host's Add Data adds one.
     <Fact>
     Public Sub SelectByLocationSelectsTheUnitsRelatedToAnotherLayersSelection()

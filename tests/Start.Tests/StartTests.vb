@@ -3,7 +3,7 @@ Imports ESRI.ArcGIS.SystemUI
 Imports Xunit
 
 Public Class StartTests
-    ' J1: the host stand-in starts as its Main does; the extension runs and the Districting bar and menus hold the real commands.
+    ' The host stand-in starts as its Main does; the extension runs and the Districting bar and menus hold the real commands.
     <Fact>
     Public Sub HostStartsTheExtensionAndBuildsTheDistrictingBarAndMenu()
         Dim app As Application = TestPlan.StartHost()

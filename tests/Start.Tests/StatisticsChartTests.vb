@@ -6,7 +6,7 @@ Imports ESRI.ArcGIS.SystemUI
 Imports Xunit
 
 Public Class StatisticsChartTests
-    ' J17: the Statistics Window command shows the statistics panel; its current tab holds the sums of DX_STATS_CURR_1.
+    ' The Statistics Window command shows the statistics panel; its current tab holds the sums of DX_STATS_CURR_1.
     <Fact>
     Public Sub StatisticsWindowShowsTheDistrictSums()
         Dim app As Application = TestPlan.OpenNewPlan(6, 1, 3)
@@ -20,7 +20,7 @@ Public Class StatisticsChartTests
         Assert.Equal({"Unassigned|2100"}, Rows(win, "lvCurrentStat"))
     End Sub
 
-    ' J18: the Chart Window command shows the chart window; its picture is the chart drawn from the current statistics.
+    ' The Chart Window command shows the chart window; its picture is the chart drawn from the current statistics.
     <Fact>
     Public Sub ChartWindowShowsTheChartOfTheCurrentStatistics()
         Dim app As Application = TestPlan.OpenNewPlan(6, 1, 3)
