@@ -248,8 +248,8 @@ Friend Class CRegAPI
 		Dim cbData As Integer
 		Dim vData As String
 		Dim cbValueName As Integer
-		Dim value2 As String
-		Dim Value3 As Integer
+		Dim sValueName As String
+		Dim lValueData As Integer
 		Dim cbMaxSubKeyLen, cSubKeys, dWLowDateTime As Integer
 		Dim cbMaxClassLen, lpReserved As Integer
 		Dim dwIndex As Integer
@@ -284,17 +284,17 @@ Friend Class CRegAPI
 				cbData = cbMaxValueData
 				lType = 0
 				
-				value2 = Space(cbMaxValueName + 1)
+				sValueName = Space(cbMaxValueName + 1)
 				Dim bData(cbMaxValueData) As Byte
 				' This first pass reads the name and type; cbData comes back as the data size used
 				' to size the string buffer.
-				lRetVal = RegEnumValueNull(lhKey, dwIndex, value2, cbValueName, 0, lType, bData(0), cbData)
+				lRetVal = RegEnumValueNull(lhKey, dwIndex, sValueName, cbValueName, 0, lType, bData(0), cbData)
 				
 				If lRetVal <> ERROR_NONE Then Exit Do
 				
 				'Now look at the value datType and display it acordingly
 				'( on the dwType )
-				vaResults(dwIndex, 1) = Left(value2, cbValueName)
+				vaResults(dwIndex, 1) = Left(sValueName, cbValueName)
 				
 				'(cbData now => contains the actual length of the
 				'data field. If this is 0 then no information was stored
@@ -309,7 +309,7 @@ Friend Class CRegAPI
 						
 						' The same index is read again, now with a string buffer of the reported
 						' size.
-						lRetVal = RegEnumValueString(lhKey, dwIndex, value2, cbValueName, 0, lType, vData, cbData)
+						lRetVal = RegEnumValueString(lhKey, dwIndex, sValueName, cbValueName, 0, lType, vData, cbData)
 						
 						If lRetVal = ERROR_NONE Then
 							' cbData counts the terminating null, so "abc" gives cbData 4 and Left
@@ -324,11 +324,11 @@ Friend Class CRegAPI
 						cbValueName = cbMaxValueName + 1
 						cbData = cbMaxValueData
 						
-						lRetVal = RegEnumValueLong(lhKey, dwIndex, value2, cbValueName, 0, lType, Value3, cbData)
+						lRetVal = RegEnumValueLong(lhKey, dwIndex, sValueName, cbValueName, 0, lType, lValueData, cbData)
 						
 						If lRetVal = ERROR_NONE Then
 							' Types other than REG_SZ and REG_DWORD leave column 2 as Nothing.
-							vaResults(dwIndex, 2) = Value3
+							vaResults(dwIndex, 2) = lValueData
 						End If
 					Case Else
 						
