@@ -267,8 +267,8 @@ Public Class DxRepository
         PrintLine(fn, "<dxrm server=" & q & g_ServerName & q & " time=" & q & sTime & q & ">")
         For i = 0 To dt.Rows.Count - 1
             g_xmlSegFldPrefix = "<template "
-            ' Values are written between double quotes, with &, <, > and double quotes escaped as
-            ' XML entities.
+            ' Values are written between double quotes, with &, <, >, double quotes and apostrophes
+            ' escaped as XML entities.
             g_xmlSegFldPrefix = g_xmlSegFldPrefix & GetAttributeString("id", CStr(dt.Rows(i).Item("dxrm_id"))) & " "
             g_xmlSegFldPrefix = g_xmlSegFldPrefix & GetAttributeString("name", CStr(dt.Rows(i).Item("dxrm_name"))) & " "
             g_xmlSegFldPrefix = g_xmlSegFldPrefix & GetAttributeString("type", CStr(dt.Rows(i).Item("dxrm_type"))) & " "
@@ -292,7 +292,7 @@ Public Class DxRepository
     ''' Relies on q, which WriteXml sets before building any attribute.
     ''' </summary>
     Private Function GetAttributeString(ByRef key As String, ByRef val_Renamed As String) As String
-        GetAttributeString = key & "=" & q & Replace(Replace(Replace(Replace(val_Renamed, "&", "&amp;"), "<", "&lt;"), ">", "&gt;"), q, "&quot;") & q
+        GetAttributeString = key & "=" & q & System.Security.SecurityElement.Escape(val_Renamed) & q
     End Function
 
 #End Region
