@@ -333,7 +333,6 @@ ErrorHandler:
         Dim xpathvarsetsNodes As System.Xml.XmlNodeList
         Dim xpathvarNodeI As Object
         Dim pDAOMgr As DAOMgr
-        Dim bDbOpen As Boolean
         pDAOMgr = New DAOMgr
         Dim sPafUnionSql, sPafAsgnSql, sPafPropSql As String
         Dim sWSPath As String = pPlanProps.PlanWorkspacePath
@@ -431,18 +430,17 @@ ErrorHandler:
 
         'update planwks stats
         pDAOMgr.OpenDB()
-        bDbOpen = True
         Call pDAOMgr.UpdateQuery("DX_STATS_CURR_" + CStr(pPlanProps.PlanID), sPafUnionSql, sPlanTable)
         Call pDAOMgr.UpdateQuery("DX_STATS_ASGN_" + CStr(pPlanProps.PlanID), sPafAsgnSql, sPlanTable)
         Call pDAOMgr.UpdateQuery("DX_STATS_PROP_" + CStr(pPlanProps.PlanID), sPafPropSql, sPlanTable)
-        bDbOpen = False
         Call pDAOMgr.CloseDB()
         ' DoEvents handles pending window messages before returning to the caller.
         System.Windows.Forms.Application.DoEvents()
         GoTo Cleanup
 ErrorHandler:
         MsgBox("Error in UpdateStatsQueries. Error number: " & CStr(Err.Number) & " Description: " & Err.Description, MsgBoxStyle.Information, "Update Statistics")
-        If bDbOpen Then pDAOMgr.CloseDB()
+        ' CloseDB does nothing when no database is open.
+        pDAOMgr.CloseDB()
 Cleanup:
         xpathDoc = Nothing
         xpathvarsetsNodes = Nothing

@@ -12,7 +12,6 @@ Module ReadXMLPlan
     Dim oDom As New XmlDocument
     Dim oNodeList As XmlNodeList
     Dim pPlanObject As IPlanProperties
-    Dim bPopulateFailed As Boolean
 
     Public Function ReadPlanXmlById(ByRef PlanObject As IPlanProperties, ByRef plan_id As Integer) As Boolean
         Dim bRes As Boolean = False
@@ -37,19 +36,17 @@ Module ReadXMLPlan
             ' Leaves the function with its default return value, False.
             Exit Function
         End Try
-        PopulatePlanObject()
-        If bPopulateFailed Then Exit Function
+        If Not PopulatePlanObject() Then Exit Function
         bRes = True
         ReadPlanXML = bRes
     End Function
 
     ''' <summary>
     ''' A missing key leaves string properties Nothing and numeric ones 0. The first exception stops
-    ''' all later assignments, and fields already set keep their values.
+    ''' all later assignments, and fields already set keep their values. Returns False then.
     ''' </summary>
-    Private Sub PopulatePlanObject()
+    Private Function PopulatePlanObject() As Boolean
         Dim dateCreated As Date
-        bPopulateFailed = False
         Try
             With pPlanObject
                 .PlanID = ConvLng(GetKeyValue("PlanID"))
@@ -132,11 +129,11 @@ Module ReadXMLPlan
                 .Comments = GetKeyValueForCmments("Comments")
                 .History = GetXmlChild("History")
             End With
+            PopulatePlanObject = True
         Catch e As Exception
-            bPopulateFailed = True
             MsgBox("Error in PopulatePlanObject. Error number: " & Err.Number & " Description: " & Err.Description, vbInformation, "Read Plan XML")
         End Try
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Empty, missing or non-numeric text gives 0. A numeric value outside the Short range throws,

@@ -407,8 +407,8 @@ Public Class AssignDistrict
         pOldCursor = m_pPlanGeog.FeatureClass.Search(pQF, False)
         pOldFeat = pOldCursor.NextFeature
         m_pOldDistrict = Nothing
-        If (pOldFeat Is Nothing) = False Then m_pOldDistrict = pOldFeat.Shape
         If (pOldFeat Is Nothing) = False Then
+            m_pOldDistrict = pOldFeat.Shape
             If (m_pOldDistrict Is Nothing) = False Then
                 If m_pOldDistrict.IsEmpty = False Then
                     pGeomUnion = pUnionGeometry

@@ -373,7 +373,6 @@ L0:
     pQF.WhereClause = "PROP_ID = " & nDistID
     pQF.SubFields = "*"
     If Not pCursor Is Nothing Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pCursor)
-    pCursor = Nothing
     pCursor = pTable.Update(pQF, False)
     pRow = pCursor.NextRow
     Do Until pRow Is Nothing
