@@ -95,7 +95,7 @@ Module WriteXmlRPMS
         qryFlds = qryFlds & "state_name,"
         qryFlds = qryFlds & "status"
 
-        strSQL = "select " & qryFlds & " from Plan_Listing where status <> 'A'"
+        strSQL = "select " & qryFlds & " from Plan_Listing where status <> 'A' order by state, plan_type, plan_group_name"
 
         dt = g_conDxData.ExecuteSql(strSQL)
 
@@ -124,9 +124,8 @@ Module WriteXmlRPMS
         PrintLine(f, SPC(6), "<plan_type " & plantypename & "> ")
         PrintLine(f, SPC(9), "<plan_group " & group_attr & "> ")
 
-        ' Each folder closes and reopens whenever its value differs from the previous row, so rows
-        ' of one state, plan type and group must arrive together; scattered rows produce repeated
-        ' folders with the same name.
+        ' Each folder closes and reopens whenever its value differs from the previous row, so the
+        ' query orders the rows by state, plan type and group to bring each folder's rows together.
         For row = 0 To dt.Rows.Count - 1
 
             state_code = dt.Rows(row)("state")
