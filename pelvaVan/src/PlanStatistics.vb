@@ -182,9 +182,8 @@ PROC_ERR:
             ' DX_SelectedFeatures_7)".
             sSelJoinSQL = m_pActivePlan.SGKeyFld & " IN ( SELECT " & m_pActivePlan.SGKeyFld & " FROM DX_SelectedFeatures_" & m_pActivePlan.PlanID & ")"
 
-            ' SetTrans_PlanTables writes the history rows and also the DIST_ID and DIST_NAME
-            ' of the plan rows. It is called only inside this block, when transactions are
-            ' enabled.
+            ' SetTrans_PlanTables writes the DIST_ID and DIST_NAME of the plan rows, and the
+            ' history rows when transactions are enabled.
             If m_EnableTransactions Then
                 pTransTable = m_pFWS.OpenTable(m_TransactionTable)
 
@@ -206,11 +205,10 @@ PROC_ERR:
                 m_NumberOfTransactions = m_NumberOfTransactions + 1
 
                 pInsCursor = pTransTable.Insert(True)
-                pPlanTable = m_pFWS.OpenTable(sPlanTable)
                 pQF = New QueryFilter
-
-                SetTrans_PlanTables(sSelJoinSQL, pTransTable, pPlanTable)
             End If
+            pPlanTable = m_pFWS.OpenTable(sPlanTable)
+            SetTrans_PlanTables(sSelJoinSQL, pTransTable, pPlanTable)
 
             ' A single edit operation covers both the history inserts and the plan updates.
             ' StopEditing(True) saves both.
@@ -243,9 +241,9 @@ PROC_ERR:
     End Function
 
     ''' <summary>
-    ''' For every selected plan row, this writes one history row and then assigns the current
-    ''' district to DIST_ID and DIST_NAME. All history rows carry m_CurrentTransaction and the
-    ''' same TO_ID.
+    ''' For every selected plan row, this writes one history row when transactions are enabled
+    ''' and then assigns the current district to DIST_ID and DIST_NAME. All history rows carry
+    ''' m_CurrentTransaction and the same TO_ID.
     ''' </summary>
     Private Sub SetTrans_PlanTables(ByVal sSelJoinSQL As String, ByRef pTransTab As ITable, ByRef pTable As ITable)
         Try
@@ -261,7 +259,7 @@ PROC_ERR:
 
             sDistName = m_pActivePlan.CurrentDistrictName
 
-            pInsCursor = pTransTab.Insert(True)
+            If m_EnableTransactions Then pInsCursor = pTransTab.Insert(True)
 
             pQF = New QueryFilter
             pQF.WhereClause = sSelJoinSQL
@@ -274,7 +272,7 @@ PROC_ERR:
             Dim nDistIdFld As Integer = pTable.FindField("DIST_ID")
             Dim nDistNameFld As Integer = pTable.FindField("DIST_NAME")
 
-            pRowBuf = pTransTab.CreateRowBuffer
+            If m_EnableTransactions Then pRowBuf = pTransTab.CreateRowBuffer
 
             Do While Not pRow Is Nothing
                 If m_EnableTransactions Then
@@ -305,7 +303,7 @@ PROC_ERR:
 
             ' Insert(True) buffers rows. Flush writes them to the table before the cursors are
             ' released.
-            pInsCursor.Flush()
+            If Not pInsCursor Is Nothing Then pInsCursor.Flush()
             pUpdCursor.Flush()
 
             If Not pUpdCursor Is Nothing Then Marshal.FinalReleaseComObject(pUpdCursor)

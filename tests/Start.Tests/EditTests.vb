@@ -139,6 +139,10 @@ Public Class EditTests
         Assert.Equal({"T11", "T12", "T16", "T17"}, Units(1))
         Assert.Equal({"Unassigned=15400", "D1=5600"}, Populations("lvCurrentStat"))
         AssertGeographyFollowsPlanTable()
+        ' With undo and redo turned off (IDxEdit.EnableUndoRedo, as the Preferences form sets it), the units are assigned all the same.
+        DirectCast(m_ext, pelvaVan.IDxEdit).EnableUndoRedo = False
+        PickDistrict(2) : SelectUnits("T1", "T2") : Click(Of esriDistGenUM.Assign)()
+        Assert.Equal({"T1", "T2"}, Units(2))
     End Sub
 
     ' With automatic preview off, Preview Statistics shows the selection's populations on the proposed tab.
