@@ -607,7 +607,6 @@ PROC_ERR:
 
             pWSEdit = pWS
             pWSEdit.StartEditing(False)
-            pWSEdit.StartEditOperation()
 
             pTable = m_pFWS.OpenTable(sPlanTable)
 
@@ -618,6 +617,7 @@ PROC_ERR:
 
             ' Bring the district assignments in line with the proposed ones once
             If m_SyncPropId Then
+                pWSEdit.StartEditOperation()
                 pQF = New QueryFilter
                 ' Only rows with PROP_ID above 0 overwrite their DIST values. Rows with no
                 ' proposed district keep their current one. The block runs once per instance
