@@ -17,8 +17,9 @@ Friend Class frmRadius
         Dim Shift As Short = eventArgs.KeyData \ &H10000
 
         If KeyCode = System.Windows.Forms.Keys.Enter Then
-            ' CDbl uses the current culture and throws on empty or non-numeric text.
-            m_dRadius = CDbl(Me.txtRadius.Text)
+            ' CDbl uses the current culture. Empty or non-numeric text is not taken, and the
+            ' radius stays as it was.
+            If IsNumeric(Me.txtRadius.Text) Then m_dRadius = CDbl(Me.txtRadius.Text)
         End If
     End Sub
 End Class
