@@ -302,13 +302,14 @@ Friend Class frmSpatQuery
 		
 		pDisTable = pLayer
 		
-		' Non-recycling cursor, so each NextFeature returns a separate feature object that can be
-		' handed to Add.
+		' Non-recycling cursor, so each NextFeature returns a separate feature object.
 		pFeatCur = pDisTable.SearchDisplayTable(pSpatFilter, False)
 		
 		'Get the first Shape
 		Dim pFeat As IFeature
 		pFeat = pFeatCur.NextFeature
+		' The object ids of the matches; -1 is no feature's id, so the list is never empty.
+		Dim sOIDs As String = "-1"
 		
 		Do Until pFeat Is Nothing
 			
@@ -327,15 +328,18 @@ Friend Class frmSpatQuery
 			
 			If pRelOp.Within(pSelection) Then
 				
-				' Matches are added one by one, so the cboMethod choice is not applied and the
-				' existing selection is kept.
-				pFeatSel.Add(pFeat)
+				sOIDs = sOIDs & "," & pFeat.OID
 				
 			End If
 			
 			pFeat = pFeatCur.NextFeature
 			
 		Loop
+		
+		' The matches are selected with the cboMethod choice, as SpatialSelect does.
+		Dim pQF As IQueryFilter = New QueryFilterClass()
+		pQF.WhereClause = pDisTable.DisplayTable.OIDFieldName & " IN (" & sOIDs & ")"
+		pFeatSel.SelectFeatures(pQF, cboMethod.SelectedIndex, False)
 		
 		Dim pSS As ISelectionSet
 		pSS = pFeatSel.SelectionSet

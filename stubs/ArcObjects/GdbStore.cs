@@ -634,6 +634,7 @@ namespace ESRI.ArcGIS.Geodatabase
         }
 
         public IFields Fields { get { return Table.FieldList; } }
+        public int OID { get { return Oid; } }
 
         public object this[int Index]
         {

@@ -182,6 +182,7 @@ namespace ESRI.ArcGIS.Geodatabase
 
     public interface IRow : IRowBuffer
     {
+        int OID { get; }
         void Store();
         void Delete();
     }

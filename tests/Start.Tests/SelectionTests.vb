@@ -154,7 +154,7 @@ Public Class SelectionTests
     End Sub
 
     ' Select by Location selects the units related to the selected features of another layer, a shapefile of two
-    ' polygons added to the map as the host's Add Data adds one.
+    ' polygons added to the map as the host's Add Data adds one; as a new selection, it drops a unit selected before.
     <Fact>
     Public Sub SelectByLocationSelectsTheUnitsRelatedToAnotherLayersSelection()
         Dim app = EditPlan()
@@ -167,6 +167,7 @@ Public Class SelectionTests
         Dim reference As New FeatureLayer With {.FeatureClass = ws.OpenFeatureClass("Reference"), .Name = "Reference"}
         DirectCast(app.Document, IMxDocument).FocusMap.AddLayer(reference)
         reference.SelectFeatures(New QueryFilter, esriSelectionResultEnum.esriSelectionResultNew, False)
+        DirectCast(Plan(app).SourceGeography, IFeatureSelection).SelectFeatures(New QueryFilter With {.WhereClause = "tracts.GEOID = 'T3'"}, esriSelectionResultEnum.esriSelectionResultNew, False)
         Using form As Form = Activator.CreateInstance(GetType(evraRen.SelectLocation).Assembly.GetType("evraRen.frmSpatQuery"), True)
             CallByName(form, "SetApplication", CallType.Method, app, app.FindExtensionByName("Generic Districting Extension"))
             form.Show()
