@@ -161,6 +161,8 @@ Public Class AssignDistrict
         'keep the unioned result - a Geometry
         Dim pPolyNewGeom As IPolygon
         pPolyNewGeom = UnionSelectedFeatures()
+        ' Nothing when the dissolve failed; no district is cut then.
+        If pPolyNewGeom Is Nothing Then Return False
         'Now Erase the selected Features
         DifferenceDistrict(pPolyNewGeom)
         'Union this with all the geography
@@ -456,7 +458,8 @@ Public Class AssignDistrict
     ''' Under 5000 selected units, the selected shapes are unioned directly. From 5000 up, the
     ''' source layer is dissolved into the default scratch file geodatabase and the dissolve output
     ''' is unioned instead. Geoprocessing tools run on a layer's selected features, so the dissolve
-    ''' sees only the selection. The result takes the plan layer's spatial reference.
+    ''' sees only the selection. The result takes the plan layer's spatial reference. A failed
+    ''' dissolve is shown and gives Nothing.
     ''' </summary>
     Private Function UnionSelectedFeatures() As IGeometry
         'depending upon the number of features
@@ -504,7 +507,8 @@ Public Class AssignDistrict
                 pInputFeatureClass = pFeatureWorkspace.OpenFeatureClass(sTable)
                 pEnumGeomBind.BindGeometrySource(Nothing, pInputFeatureClass)
             Catch ex As Exception
-
+                MsgBox("error " & Err.Number & " " & Err.Description, vbOKOnly, "Assign")
+                Return Nothing
             End Try
 
         End If
