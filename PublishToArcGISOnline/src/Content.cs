@@ -302,7 +302,8 @@ namespace PublishToArcGISOnline
                     JProperty creditsProp = jsonObj.Property("accessInformation");
                     if (creditsProp != null)
                     {
-                        credits = ((creditsProp.Value as JValue).Value).ToString();
+                        // A JSON null (no credits) gives the empty string.
+                        credits = Convert.ToString((creditsProp.Value as JValue).Value);
                     }
                     string url = "";
                     JProperty urlProp = jsonObj.Property("url");

@@ -132,6 +132,9 @@ Public Class PublishTests
         Dim itemId = stored("id").ToString()
         Dim item = m_content.GetItem(token, itemId)
         Assert.Equal({"North.lpk", "Roads & Rivers #1", "districts, 2020", "A+B = 100%"}, {item.Name, item.Title, item.Tags, stored("description").ToString()})
+        ' An item added without credits (by another client) comes back with empty credits.
+        Dim other = m_portal.Post($"/content/users/{user}/addItem", "token", token, "name", "other.lpk", "tags", "a")("id").ToString()
+        Assert.Equal("", m_content.GetItem(token, other).Credits)
         Assert.Equal(groupId, m_content.GetItemGroups(itemId, folderId, user, token))
         ' The package is a zip; its directory names the layer file and the shapefile.
         Dim package = File.ReadAllText(Path.Combine(m_portal.Files, itemId, "North.lpk"), Text.Encoding.GetEncoding(28591))
